@@ -1,0 +1,1632 @@
+using System;
+using System.Collections.Generic;
+using System.Collections.ObjectModel;
+using System.IO;
+using System.Windows;
+using System.Windows.Controls;
+using System.Windows.Controls.Primitives;
+using QSPR;
+using System.Linq;
+using WPFToolTip;
+using System.Diagnostics;
+using System.ComponentModel;
+using System.Windows.Media;
+using System.Runtime.CompilerServices;
+using TestPlanPlugin.Properties;
+
+namespace TestPlanPlugin
+{
+    public enum DevicePowerTypeEnum
+    {
+        PowerSupply,
+        Battery
+    }
+    public enum MeasAveragingTypeEnum
+    {
+        Mean,
+        Percentile_95th,
+        Max
+    }
+    public enum FTMAPI
+    {
+        Legacy,
+        RFFTM
+    }
+    public enum FilterProperty
+    {
+        VicTech,
+        VicBand,
+        AggBand,
+        Chan,
+        Bandwidth,
+        AggBandwidth,
+        AggTech,
+        ActiveSlot,
+        AggActiveSlot,
+        ID,
+        AggID,
+        PollType,
+        SelfDesense
+    };
+    //Delegate to control open and run testplan tree
+    public delegate void RunTreeDelegateType();
+    public delegate void OpenTreeDelegateType(string filename);
+    /// <summary>
+    /// Defines TestPlan Test Plan Plugin UI and functionality 
+    /// </summary>
+    public partial class TestPlanPlugin : System.Windows.Controls.UserControl, INotifyPropertyChanged
+    {
+        #region Private Members
+
+        /// <summary>
+        /// Project object 
+        /// </summary>
+        private QsprProject m_Project;
+
+        private System.Windows.Point ptStart;
+        private System.Windows.Point ptEnd;
+
+        /// <summary>
+        /// Progress signal handler class
+        /// </summary>
+        ProgressSignalHandler m_pProgressSignalHandler;
+
+        /// <summary>
+        /// Current porgess signal type
+        /// </summary>
+        ProgressSignalHandler.SignalType CurrentProgressSignal = ProgressSignalHandler.SignalType.Invalid;
+
+        /// <summary>
+        /// Progress signal lock
+        /// </summary>
+        Object pProgressSignalLock = new object();
+
+        /// <summary>
+        /// Path variable
+        /// </summary>
+        private static string CURRENT_DIR = QsprData.GetQsprBinFolder() + @"TestPlanPlugins\";
+
+        /// <summary>
+        /// TestPlan Tree path
+        /// </summary>
+        private string _strMenuTreeFile = @"Artifacts\TestPlanTree.XML";
+
+
+        /// <summary>
+        /// TestPlan Tree instance
+        /// </summary>
+        private static TestPlanTree.TestPlanTreeMenu _mainMenu;
+
+
+        /// <summary>
+        /// Initializes properites for support device power type
+        /// </summary>
+        private string _DevicePowerType;
+        /// <summary>
+        /// Initializes properites for measAvg DevicePower type
+        /// </summary>
+        private string _MeasAveragingType;
+        /// <summary>
+        /// creates a collection of vicbandwdth and fase0bw the list of BWs supported by a technology
+        /// </summary>
+        ObservableCollection<string> _TechScsBandIds;
+
+        /// <summary>
+        /// unique repeating channel numbers are grouped under each tech and will be dispalced in step 3 & 4
+        /// </summary>
+        private string _VicTech = "VicTech";
+        private string _Vicband = "Band";
+        private string _SCELL2 = "SCELL2";
+        private string _SCELL3 = "SCELL3";
+        private string _SCELL4 = "SCELL4";
+        private string _SCELL5 = "SCELL5";
+        private string _Bandwidth = "Bandwidth";
+        private string _ActiveSlot = "ActiveSlot";
+        private string _ID = "ID";
+        private string _SelfDesense = "SelfDesense";
+
+        /// <summary>
+        /// unique repeating channel numbers are grouped under each tech and will be dispalced in step 3 & 4
+        /// </summary>
+        private string _AggrTech = "AggrTech";
+        private string _AggrBand = "AggrBand";
+        private string _AggrgBandwidth = "AggrBandwidth";
+        private string _AggActiveSlot = "AggActiveSlot";
+        private string _AggrID = "AggrID";
+        private string _AggPollType = "AggPollType";
+
+        //MultiTech
+        private string _MultiAggrSelection = "MultiAggr";
+        private string _MultiSelfDesenseSelection = "MultiSD";
+
+        /// <summary>
+        /// Path variable
+        /// </summary>
+        private static string CURRENT_PLUGIN = CURRENT_DIR + @"TestPlanPlugin\";
+
+        public delegate void Log(QsprMessageCodes kMessageCode, string kMessage);
+        /// <summary>
+        /// Store Combobox Values as Lists
+        /// </summary>
+        public ObservableCollection<string> _SCEllList { get; set; }
+        public ObservableCollection<string> _VicBwList { get; set; }
+        public ObservableCollection<string> _AggBwList { get; set; }
+        public ObservableCollection<string> _TechList { get; set; }
+        public ObservableCollection<string> _PollTypeList { get; set; }
+        public ObservableCollection<string> _BandList { get; set; }
+        public bool SCELLEnable { get; set; }
+        /// <summary>
+        /// This only stores the value. PropertyChanged is not raised, so bound controls do not see
+        /// the change until they read it again.
+        /// </summary>
+        public void SetProperty<T>(ref T field, T value, string propertyName)
+        {
+            field = value;
+        }
+
+        public string SelectedSCELL
+        {
+            get { return _SelectedSCELL; }
+            set { _SelectedSCELL = value; }
+        }
+
+        /// <summary>
+        /// This property is used for setting Vicbw in MIMO modes.
+        /// </summary>
+        public string SelectedVicBW
+        {
+            get { return _SelectedVicBW; }
+            set { SetProperty(ref _SelectedVicBW, value, "SelectedVicBW"); }
+        }
+
+        public string SelectedAggBW
+        {
+            get { return _SelectedAggBW; }
+            set { SetProperty(ref _SelectedAggBW, value, "SelectedAggBW"); }
+        }
+
+        public ObservableCollection<string> _AvailableBands { get; private set; }
+        public ObservableCollection<string> _CAvailableBands { get; private set; }
+        public ObservableCollection<ChannelsBatch> _VicChannelBands { get; private set; }
+        public ObservableCollection<ChannelsBatch> _SCELLBatches { get; private set; }
+        public ObservableCollection<ChannelsBatch> _AggChannelBands { get; private set; }
+
+        /// <summary>
+        /// Test cases list
+        /// </summary>
+        private ObservableCollection<TestCase> _TestCasesList;
+        public ObservableCollection<TestCase> TestCasesList
+        {
+            get { return this._TestCasesList; }
+            set { this._TestCasesList = value; }
+        }
+
+        /// <summary>
+        /// Generates a combination of mulityple inputs from the user specific channels
+        /// </summary>
+        private ObservableCollection<TestCase> _TestCases;
+        private string _planName = "TestPlan1";
+        private string genNewError = string.Empty;
+        private string _SelectedBand;
+        private string _SelectedTechnology;
+        private string _SelectedCABand;
+        private string _SelectedPollType;
+        private string _SelectedBw;
+        private string _SelectedVicBW;
+        private string _SelectedAggBW;
+        private string _SelectedSCELL;
+        #endregion
+
+        #region CAvailable Bands
+        /// <summary>
+        /// CAvailable Bands reads all the scs BW supported by selected PCC tech
+        /// </summary>
+        public ObservableCollection<string> CAvailableBands
+        {
+            get { return _CAvailableBands; }
+            set { this._CAvailableBands = value; }
+        }
+
+        private ObservableCollection<ChannelsBatch> _Bands;
+        public ObservableCollection<ChannelsBatch> CABands
+        {
+            get { return this._Bands; }
+            set { this._Bands = value; }
+        }
+        #endregion
+
+        List<Qspr3GppNrRfBwSsb> m_BwSSBScellsModel;
+
+        #region Layout
+
+        internal GroupBox groupBoxStatus;
+        internal Grid gridStatus;
+        internal Label labelStatusMessage;
+        internal Grid gridHeader;
+        internal Label labelTestPlanDLLUpdate;
+        internal Label labelTestExecutionDLLUpdate;
+        internal GroupBox groupBoxAddTestCases;
+        internal Grid gridSelectionColumnsAndNotes;
+        internal Grid gridSelectionMisc;
+        internal Label labelCaseOptions;
+        internal ComboBox TestCaseTypeSelectcomboBox;
+        internal Label labelFTMAPIType;
+        internal CheckBox checkBoxFTMAPIType;
+        internal Label DeviceTypeLabel;
+        internal ComboBox DeviceTypeComboBox;
+        internal Label labelHWID;
+        internal TextBox textBoxHWId;
+        internal Label DevicePowerTypeLabel;
+        internal ComboBox DevicePowerTypeComboBox;
+        internal Label labelVoltage;
+        internal TextBox textBoxVoltage;
+        internal Label AveragingTypeLabel;
+        internal ComboBox AveragingTypeComboBox;
+        internal Label DLCALabel;
+        internal ComboBox DLCASelectcomboBox;
+        internal Label ULCALabel;
+        internal ComboBox ULCASelectcomboBox;
+        internal CheckBox checkBoxVictimTx;
+        internal Label labelVictimTx;
+        internal Label AggCountLabel;
+        internal ComboBox AggCountcomboBox;
+        internal Label labelAdditionalOptions;
+        internal CheckBox checkBoxJammerScan;
+        internal Label labelJammerScan;
+        internal Label labelMSIM;
+        internal CheckBox checkBoxMSIM;
+        internal Grid gridSelectionColumnsVic;
+        internal Label labelVictTech;
+        internal Label labelVictBand;
+        internal Label labelSCELL2Band;
+        internal Label labelSCELL3Band;
+        internal Label labelSCELL4Band;
+        internal Label labelSCELL5Band;
+        internal Label labelBandwidth;
+        internal Label labelStation;
+        internal Label labelID;
+        internal Label labelRBs;
+        internal ItemsControl itemsControlVicTech;
+        internal ItemsControl itemsControlVicBand;
+        internal ItemsControl itemsControlSCELL2Band;
+        internal ItemsControl itemsControlSCELL3Band;
+        internal ItemsControl itemsControlSCELL4Band;
+        internal ItemsControl itemsControlSCELL5Band;
+        internal ItemsControl itemsControlBandwidth;
+        internal ItemsControl itemsControlActiveSlot;
+        internal ItemsControl itemsControlID;
+        internal Label labelStartRBs;
+        internal TextBox textBoxStartRBs;
+        internal Label labelNumRBs;
+        internal TextBox textBoxNumRBs;
+        internal Grid ClearbuttonAlignmentgrid;
+        internal Button buttonClearCheckedSelections;
+        internal StackPanel spMultiTechProperties;
+        internal Grid grdMultiTechProperties;
+        internal Label labelVictStartRBs;
+        internal Label labelVictNumRBs;
+        internal Grid gridSelectionColumnsAgg1;
+        internal Label labelAggrTech;
+        internal Label labelAggrBand;
+        internal Label labelAggBandwidth;
+        internal Label labelAggrId;
+        internal Label labelPollType;
+        internal Label labelAggActiveSlot;
+        internal ItemsControl itemsControlAggrTech;
+        internal ItemsControl itemsControlAggrBand;
+        internal ItemsControl itemsControlAggBandwidth;
+        internal ItemsControl itemsControlAggID;
+        internal ItemsControl itemsControlPollType;
+        internal ItemsControl itemsControlAggActiveSlot;
+        internal Label labelAggStartRBs;
+        internal TextBox AggtextBoxStartRBs;
+        internal Label labelAggNumRBs;
+        internal TextBox AggtextBoxNumRBs;
+        internal StackPanel spAggrMultitechProperties;
+        internal Label labelAggBeamId;
+        internal TextBox AggtextBoxBeamId;
+        internal Label labelAggIsMIMO;
+        internal CheckBox checkBoxAggrMIMO;
+        internal Grid ClearbuttonAgg1Alignmentgrid;
+        internal Button buttonClearCheckedAggSelections;
+        internal Grid gridSelectionColumnsAgg2;
+        internal Label labelAggrTech2;
+        internal Label labelAggrBand2;
+        internal Label labelBandwidth2;
+        internal Label labelStation2;
+        internal Label labelID2;
+        internal Label labelPollType2;
+        internal Label labelRBs2;
+        internal Label labelStartRBs2;
+        internal TextBox textBoxStartRBsAgg2;
+        internal Label labelNumRBs2;
+        internal TextBox textBoxNumRBsAgg2;
+        internal ItemsControl itemsControlAggrTech2;
+        internal ItemsControl itemsControlAggrBand2;
+        internal ItemsControl itemsControlBandwidth2;
+        internal ItemsControl itemsControlActiveSlot2;
+        internal ItemsControl itemsControlID2;
+        internal ItemsControl itemsControlPollType2;
+        internal Grid ClearbuttonAgg2Alignmentgrid;
+        internal Button buttonClearCheckedAgg2Selections;
+        internal Grid gridSelectionColumnsAgg3;
+        internal Label labelAggrTech3;
+        internal Label labelAggrBand3;
+        internal Label labelBandwidth3;
+        internal Label labelStation3;
+        internal Label labelID3;
+        internal Label labelPollType3;
+        internal Label labelRBs3;
+        internal Label labelStartRBs3;
+        internal TextBox textBoxStartRBsAgg3;
+        internal Label labelNumRBs3;
+        internal TextBox textBoxNumRBsAgg3;
+        internal ItemsControl itemsControlAggrTech3;
+        internal ItemsControl itemsControlAggrBand3;
+        internal ItemsControl itemsControlBandwidth3;
+        internal ItemsControl itemsControlActiveSlot3;
+        internal ItemsControl itemsControlID3;
+        internal ItemsControl itemsControlPollType3;
+        internal Grid ClearbuttonAgg3Alignmentgrid;
+        internal Button buttonClearCheckedAgg3Selections;
+        internal Button buttonAddTestCases;
+        internal Label labelSelectionNotes;
+        internal GroupBox groupBoxTestCases;
+        internal Grid gridTestCases;
+        internal Grid gridModficationButtons;
+        internal Button buttonDeleteCases;
+        internal Button buttonLoadTetsPlan;
+        internal Button buttonSaveTestPlan;
+        internal DataGrid dataGridTestCases;
+        internal CheckBox checkBoxHeaderMaster;
+        internal GroupBox groupBoxTestPlanProperties;
+        internal TabControl tabControl1;
+        internal TabItem tabItem1;
+        internal Image img;
+        internal Grid gridTestPlanProperties;
+        internal Label labelPlanName;
+        internal Button buttonGenerateTree;
+        internal Button buttonOpenTreeFolder;
+        internal Label labelStatusMessage1;
+        internal TextBox textBoxPlanName;
+        internal TabItem tabItem2;
+        internal Image img1;
+        internal Grid grid1;
+        internal Label label1;
+        internal Button buttonGenerateXML;
+        internal Label label2;
+        internal Button button5;
+        internal TextBox tbOnDeviceFileName;
+        internal Button button4;
+        internal Image img4;
+        internal TabItem tabItem3;
+        internal Grid generateTestPlanProperties;
+        internal Label OutputFileName;
+        internal TextBox textBoxOututFileName;
+        internal Label VCOLabel;
+        internal Label MIMOLabel;
+        internal Label labelDeviceName;
+        internal Label labelRFCardName;
+        internal TextBox textDevicedName;
+        internal TextBox textBoxRFCardName;
+        internal Label labeltech;
+        internal ComboBox TECH;
+        internal ComboBox VCOComboBox;
+        internal ComboBox MIMO;
+        internal Button buttonGenerateTestPlan;
+        internal Button buttonOpenTestPlanFolder;
+        internal Label labelStatusMessage2;
+        internal TabItem tabItem4;
+        internal Grid generateOTestPlanProperties;
+        internal Label labelRFCPath;
+        internal Label labelSpurtoolPath;
+        internal Button buttonLoadRFCXml;
+        internal Button buttonLoadSpurToolData;
+        internal Button buttonGenerateOTestPlan;
+        internal Button buttonOpenOTestPlanFolder;
+        internal Label labelStatusMessage3;
+
+        /// <summary>
+        /// Builds the plugin controls and hooks up their event handlers
+        /// </summary>
+        public void InitializeComponent()
+        {
+            // Check box styles
+            Style genCheckBoxStyle = new Style(typeof(CheckBox));
+            genCheckBoxStyle.Setters.Add(new EventSetter(ToggleButton.CheckedEvent, new RoutedEventHandler(CheckBox_GenChecked)));
+            genCheckBoxStyle.Setters.Add(new EventSetter(ToggleButton.UncheckedEvent, new RoutedEventHandler(CheckBox_GenChecked)));
+            this.Resources.Add("GenCheckBoxStyle", genCheckBoxStyle);
+
+            Style multiTechCheckBoxStyle = new Style(typeof(CheckBox));
+            multiTechCheckBoxStyle.Setters.Add(new EventSetter(ToggleButton.CheckedEvent, new RoutedEventHandler(CheckBox_MultiTechChecked)));
+            multiTechCheckBoxStyle.Setters.Add(new EventSetter(ToggleButton.UncheckedEvent, new RoutedEventHandler(CheckBox_MultiTechChecked)));
+            this.Resources.Add("MultiTechCheckBoxStyle", multiTechCheckBoxStyle);
+
+            // Status
+            groupBoxStatus = new GroupBox { Name = "groupBoxStatus" };
+            gridStatus = new Grid { Name = "gridStatus" };
+            labelStatusMessage = new Label { Name = "labelStatusMessage" };
+            AddChildren(gridStatus, labelStatusMessage);
+            groupBoxStatus.Content = gridStatus;
+
+            // Header
+            gridHeader = new Grid { Name = "gridHeader" };
+            Button buttonTestPlanDLLUpdate = new Button();
+            buttonTestPlanDLLUpdate.Click += ButtonTestPlanDLLUpdate_Click;
+            labelTestPlanDLLUpdate = new Label { Name = "labelTestPlanDLLUpdate" };
+            Button buttonTestExecutionDLLUpdate = new Button();
+            buttonTestExecutionDLLUpdate.Click += ButtonTestExecutionDLLUpdate_Click;
+            labelTestExecutionDLLUpdate = new Label { Name = "labelTestExecutionDLLUpdate" };
+            AddChildren(gridHeader, buttonTestPlanDLLUpdate, labelTestPlanDLLUpdate, buttonTestExecutionDLLUpdate, labelTestExecutionDLLUpdate);
+
+            // Add test cases
+            groupBoxAddTestCases = new GroupBox { Name = "groupBoxAddTestCases" };
+            groupBoxAddTestCases.MouseLeftButtonDown += groupBox_MouseLeftButtonDown;
+            gridSelectionColumnsAndNotes = new Grid { Name = "gridSelectionColumnsAndNotes" };
+
+            // Case options
+            gridSelectionMisc = new Grid { Name = "gridSelectionMisc" };
+            labelCaseOptions = new Label { Name = "labelCaseOptions" };
+            TestCaseTypeSelectcomboBox = new ComboBox { Name = "TestCaseTypeSelectcomboBox" };
+            TestCaseTypeSelectcomboBox.SelectionChanged += TestCaseType_SelectionChanged;
+            labelFTMAPIType = new Label { Name = "labelFTMAPIType" };
+            labelFTMAPIType.MouseLeftButtonUp += labelFTMAPIType_Checked;
+            checkBoxFTMAPIType = new CheckBox { Name = "checkBoxFTMAPIType" };
+            DeviceTypeLabel = new Label { Name = "DeviceTypeLabel" };
+            DeviceTypeComboBox = new ComboBox { Name = "DeviceTypeComboBox" };
+            DeviceTypeComboBox.SelectionChanged += DeviceTypeComboBox_SelectionChanged;
+            labelHWID = new Label { Name = "labelHWID" };
+            textBoxHWId = new TextBox { Name = "textBoxHWId" };
+            textBoxHWId.LostFocus += projectProperty_LostFocus;
+            DevicePowerTypeLabel = new Label { Name = "DevicePowerTypeLabel" };
+            DevicePowerTypeComboBox = new ComboBox { Name = "DevicePowerTypeComboBox" };
+            DevicePowerTypeComboBox.SelectionChanged += DevicePowerTypeComboBox_SelectionChanged;
+            labelVoltage = new Label { Name = "labelVoltage" };
+            textBoxVoltage = new TextBox { Name = "textBoxVoltage" };
+            textBoxVoltage.LostFocus += projectProperty_LostFocus;
+            AveragingTypeLabel = new Label { Name = "AveragingTypeLabel" };
+            AveragingTypeComboBox = new ComboBox { Name = "AveragingTypeComboBox" };
+            AveragingTypeComboBox.SelectionChanged += DevicePowerTypeComboBox_SelectionChanged;
+            DLCALabel = new Label { Name = "DLCALabel" };
+            DLCASelectcomboBox = new ComboBox { Name = "DLCASelectcomboBox" };
+            DLCASelectcomboBox.SelectionChanged += DLCA_SelectionChanged;
+            ULCALabel = new Label { Name = "ULCALabel" };
+            ULCASelectcomboBox = new ComboBox { Name = "ULCASelectcomboBox" };
+            ULCASelectcomboBox.SelectionChanged += ULCA_SelectionChanged;
+            checkBoxVictimTx = new CheckBox { Name = "checkBoxVictimTx" };
+            checkBoxVictimTx.Checked += checkBoxVictimTx_Checked;
+            checkBoxVictimTx.Unchecked += checkBoxVictimTx_Checked;
+            labelVictimTx = new Label { Name = "labelVictimTx" };
+            labelVictimTx.MouseLeftButtonUp += checkBoxVictimTx_Toggle;
+            labelVictimTx.MouseDown += labelVictimTx_MouseDown;
+            AggCountLabel = new Label { Name = "AggCountLabel" };
+            AggCountcomboBox = new ComboBox { Name = "AggCountcomboBox" };
+            AggCountcomboBox.SelectionChanged += AggCountcomboBox_SelectionChanged;
+            labelAdditionalOptions = new Label { Name = "labelAdditionalOptions" };
+            checkBoxJammerScan = new CheckBox { Name = "checkBoxJammerScan" };
+            checkBoxJammerScan.MouseLeftButtonUp += checkBoxJammerScan_Toggle;
+            labelJammerScan = new Label { Name = "labelJammerScan" };
+            labelJammerScan.MouseLeftButtonUp += checkBoxJammerScan_Toggle;
+            labelMSIM = new Label { Name = "labelMSIM" };
+            checkBoxMSIM = new CheckBox { Name = "checkBoxMSIM" };
+            AddChildren(gridSelectionMisc, labelCaseOptions, TestCaseTypeSelectcomboBox, labelFTMAPIType, checkBoxFTMAPIType,
+                DeviceTypeLabel, DeviceTypeComboBox, labelHWID, textBoxHWId, DevicePowerTypeLabel, DevicePowerTypeComboBox,
+                labelVoltage, textBoxVoltage, AveragingTypeLabel, AveragingTypeComboBox, DLCALabel, DLCASelectcomboBox,
+                ULCALabel, ULCASelectcomboBox, checkBoxVictimTx, labelVictimTx, AggCountLabel, AggCountcomboBox,
+                labelAdditionalOptions, checkBoxJammerScan, labelJammerScan, labelMSIM, checkBoxMSIM);
+
+            // Victim columns
+            gridSelectionColumnsVic = new Grid { Name = "gridSelectionColumnsVic" };
+            labelVictTech = new Label { Name = "labelVictTech" };
+            labelVictBand = new Label { Name = "labelVictBand" };
+            labelSCELL2Band = new Label { Name = "labelSCELL2Band" };
+            labelSCELL3Band = new Label { Name = "labelSCELL3Band" };
+            labelSCELL4Band = new Label { Name = "labelSCELL4Band" };
+            labelSCELL5Band = new Label { Name = "labelSCELL5Band" };
+            labelBandwidth = new Label { Name = "labelBandwidth" };
+            labelStation = new Label { Name = "labelStation" };
+            labelID = new Label { Name = "labelID" };
+            labelRBs = new Label { Name = "labelRBs" };
+            itemsControlVicTech = new ItemsControl { Name = "itemsControlVicTech" };
+            itemsControlVicBand = new ItemsControl { Name = "itemsControlVicBand" };
+            itemsControlSCELL2Band = new ItemsControl { Name = "itemsControlSCELL2Band" };
+            itemsControlSCELL3Band = new ItemsControl { Name = "itemsControlSCELL3Band" };
+            itemsControlSCELL4Band = new ItemsControl { Name = "itemsControlSCELL4Band" };
+            itemsControlSCELL5Band = new ItemsControl { Name = "itemsControlSCELL5Band" };
+            itemsControlBandwidth = new ItemsControl { Name = "itemsControlBandwidth" };
+            itemsControlActiveSlot = new ItemsControl { Name = "itemsControlActiveSlot" };
+            itemsControlActiveSlot.ItemTemplate = CreateCheckBoxTemplate(CheckBox_ActiveSlotChecked, null);
+            itemsControlID = new ItemsControl { Name = "itemsControlID" };
+            itemsControlID.ItemTemplate = CreateCheckBoxTemplate(CheckBox_IDChecked, null);
+            labelStartRBs = new Label { Name = "labelStartRBs" };
+            textBoxStartRBs = new TextBox { Name = "textBoxStartRBs" };
+            textBoxStartRBs.LostFocus += projectProperty_LostFocus;
+            labelNumRBs = new Label { Name = "labelNumRBs" };
+            textBoxNumRBs = new TextBox { Name = "textBoxNumRBs" };
+            textBoxNumRBs.LostFocus += projectProperty_LostFocus;
+            ClearbuttonAlignmentgrid = new Grid { Name = "ClearbuttonAlignmentgrid" };
+            buttonClearCheckedSelections = new Button { Name = "buttonClearCheckedSelections" };
+            buttonClearCheckedSelections.Click += buttonClearCheckedSelections_Click;
+            AddChildren(ClearbuttonAlignmentgrid, buttonClearCheckedSelections);
+            spMultiTechProperties = new StackPanel { Name = "spMultiTechProperties" };
+            grdMultiTechProperties = new Grid { Name = "grdMultiTechProperties" };
+            AddChildren(spMultiTechProperties, grdMultiTechProperties);
+            labelVictStartRBs = new Label { Name = "labelVictStartRBs" };
+            labelVictNumRBs = new Label { Name = "labelVictNumRBs" };
+            AddChildren(gridSelectionColumnsVic, labelVictTech, labelVictBand, labelSCELL2Band, labelSCELL3Band, labelSCELL4Band,
+                labelSCELL5Band, labelBandwidth, labelStation, labelID, labelRBs, itemsControlVicTech, itemsControlVicBand,
+                itemsControlSCELL2Band, itemsControlSCELL3Band, itemsControlSCELL4Band, itemsControlSCELL5Band,
+                itemsControlBandwidth, itemsControlActiveSlot, itemsControlID, labelStartRBs, textBoxStartRBs, labelNumRBs,
+                textBoxNumRBs, ClearbuttonAlignmentgrid, spMultiTechProperties, labelVictStartRBs, labelVictNumRBs);
+
+            // Aggressor 1 columns
+            gridSelectionColumnsAgg1 = new Grid { Name = "gridSelectionColumnsAgg1" };
+            labelAggrTech = new Label { Name = "labelAggrTech" };
+            labelAggrBand = new Label { Name = "labelAggrBand" };
+            labelAggBandwidth = new Label { Name = "labelAggBandwidth" };
+            labelAggrId = new Label { Name = "labelAggrId" };
+            labelPollType = new Label { Name = "labelPollType" };
+            labelAggActiveSlot = new Label { Name = "labelAggActiveSlot" };
+            itemsControlAggrTech = new ItemsControl { Name = "itemsControlAggrTech" };
+            itemsControlAggrTech.ItemTemplate = CreateCheckBoxTemplate(CheckBox_TechChecked, CheckBox_TechUnchecked);
+            itemsControlAggrBand = new ItemsControl { Name = "itemsControlAggrBand" };
+            itemsControlAggBandwidth = new ItemsControl { Name = "itemsControlAggBandwidth" };
+            itemsControlAggID = new ItemsControl { Name = "itemsControlAggID" };
+            itemsControlAggID.ItemTemplate = CreateCheckBoxTemplate(CheckBox_AggIDChecked, null);
+            itemsControlPollType = new ItemsControl { Name = "itemsControlPollType" };
+            itemsControlPollType.ItemTemplate = CreateCheckBoxTemplate(CheckBox_PollTypeChecked, null);
+            itemsControlAggActiveSlot = new ItemsControl { Name = "itemsControlAggActiveSlot" };
+            itemsControlAggActiveSlot.ItemTemplate = CreateCheckBoxTemplate(CheckBox_AggActiveSlotChecked, null);
+            labelAggStartRBs = new Label { Name = "labelAggStartRBs" };
+            AggtextBoxStartRBs = new TextBox { Name = "AggtextBoxStartRBs" };
+            AggtextBoxStartRBs.LostFocus += projectProperty_LostFocus;
+            labelAggNumRBs = new Label { Name = "labelAggNumRBs" };
+            AggtextBoxNumRBs = new TextBox { Name = "AggtextBoxNumRBs" };
+            AggtextBoxNumRBs.LostFocus += projectProperty_LostFocus;
+            spAggrMultitechProperties = new StackPanel { Name = "spAggrMultitechProperties" };
+            labelAggBeamId = new Label { Name = "labelAggBeamId" };
+            AggtextBoxBeamId = new TextBox { Name = "AggtextBoxBeamId" };
+            labelAggIsMIMO = new Label { Name = "labelAggIsMIMO" };
+            checkBoxAggrMIMO = new CheckBox { Name = "checkBoxAggrMIMO" };
+            ClearbuttonAgg1Alignmentgrid = new Grid { Name = "ClearbuttonAgg1Alignmentgrid" };
+            buttonClearCheckedAggSelections = new Button { Name = "buttonClearCheckedAggSelections" };
+            buttonClearCheckedAggSelections.Click += buttonClearCheckedAggSelections_Click;
+            AddChildren(ClearbuttonAgg1Alignmentgrid, buttonClearCheckedAggSelections);
+            AddChildren(gridSelectionColumnsAgg1, labelAggrTech, labelAggrBand, labelAggBandwidth, labelAggrId, labelPollType,
+                labelAggActiveSlot, itemsControlAggrTech, itemsControlAggrBand, itemsControlAggBandwidth, itemsControlAggID,
+                itemsControlPollType, itemsControlAggActiveSlot, labelAggStartRBs, AggtextBoxStartRBs, labelAggNumRBs,
+                AggtextBoxNumRBs, spAggrMultitechProperties, labelAggBeamId, AggtextBoxBeamId, labelAggIsMIMO,
+                checkBoxAggrMIMO, ClearbuttonAgg1Alignmentgrid);
+
+            // Aggressor 2 columns
+            gridSelectionColumnsAgg2 = new Grid { Name = "gridSelectionColumnsAgg2" };
+            labelAggrTech2 = new Label { Name = "labelAggrTech2" };
+            labelAggrBand2 = new Label { Name = "labelAggrBand2" };
+            labelBandwidth2 = new Label { Name = "labelBandwidth2" };
+            labelStation2 = new Label { Name = "labelStation2" };
+            labelID2 = new Label { Name = "labelID2" };
+            labelPollType2 = new Label { Name = "labelPollType2" };
+            labelRBs2 = new Label { Name = "labelRBs2" };
+            labelStartRBs2 = new Label { Name = "labelStartRBs2" };
+            textBoxStartRBsAgg2 = new TextBox { Name = "textBoxStartRBsAgg2" };
+            textBoxStartRBsAgg2.LostFocus += projectProperty_LostFocus;
+            labelNumRBs2 = new Label { Name = "labelNumRBs2" };
+            textBoxNumRBsAgg2 = new TextBox { Name = "textBoxNumRBsAgg2" };
+            textBoxNumRBsAgg2.LostFocus += projectProperty_LostFocus;
+            itemsControlAggrTech2 = new ItemsControl { Name = "itemsControlAggrTech2" };
+            itemsControlAggrBand2 = new ItemsControl { Name = "itemsControlAggrBand2" };
+            itemsControlBandwidth2 = new ItemsControl { Name = "itemsControlBandwidth2" };
+            itemsControlActiveSlot2 = new ItemsControl { Name = "itemsControlActiveSlot2" };
+            itemsControlID2 = new ItemsControl { Name = "itemsControlID2" };
+            itemsControlPollType2 = new ItemsControl { Name = "itemsControlPollType2" };
+            ClearbuttonAgg2Alignmentgrid = new Grid { Name = "ClearbuttonAgg2Alignmentgrid" };
+            buttonClearCheckedAgg2Selections = new Button { Name = "buttonClearCheckedAgg2Selections" };
+            buttonClearCheckedAgg2Selections.Click += buttonClearCheckedAgg2Selections_Click;
+            AddChildren(ClearbuttonAgg2Alignmentgrid, buttonClearCheckedAgg2Selections);
+            AddChildren(gridSelectionColumnsAgg2, labelAggrTech2, labelAggrBand2, labelBandwidth2, labelStation2, labelID2,
+                labelPollType2, labelRBs2, labelStartRBs2, textBoxStartRBsAgg2, labelNumRBs2, textBoxNumRBsAgg2,
+                itemsControlAggrTech2, itemsControlAggrBand2, itemsControlBandwidth2, itemsControlActiveSlot2,
+                itemsControlID2, itemsControlPollType2, ClearbuttonAgg2Alignmentgrid);
+
+            // Aggressor 3 columns
+            gridSelectionColumnsAgg3 = new Grid { Name = "gridSelectionColumnsAgg3" };
+            labelAggrTech3 = new Label { Name = "labelAggrTech3" };
+            labelAggrBand3 = new Label { Name = "labelAggrBand3" };
+            labelBandwidth3 = new Label { Name = "labelBandwidth3" };
+            labelStation3 = new Label { Name = "labelStation3" };
+            labelID3 = new Label { Name = "labelID3" };
+            labelPollType3 = new Label { Name = "labelPollType3" };
+            labelRBs3 = new Label { Name = "labelRBs3" };
+            labelStartRBs3 = new Label { Name = "labelStartRBs3" };
+            textBoxStartRBsAgg3 = new TextBox { Name = "textBoxStartRBsAgg3" };
+            textBoxStartRBsAgg3.LostFocus += projectProperty_LostFocus;
+            labelNumRBs3 = new Label { Name = "labelNumRBs3" };
+            textBoxNumRBsAgg3 = new TextBox { Name = "textBoxNumRBsAgg3" };
+            textBoxNumRBsAgg3.LostFocus += projectProperty_LostFocus;
+            itemsControlAggrTech3 = new ItemsControl { Name = "itemsControlAggrTech3" };
+            itemsControlAggrBand3 = new ItemsControl { Name = "itemsControlAggrBand3" };
+            itemsControlBandwidth3 = new ItemsControl { Name = "itemsControlBandwidth3" };
+            itemsControlActiveSlot3 = new ItemsControl { Name = "itemsControlActiveSlot3" };
+            itemsControlID3 = new ItemsControl { Name = "itemsControlID3" };
+            itemsControlPollType3 = new ItemsControl { Name = "itemsControlPollType3" };
+            ClearbuttonAgg3Alignmentgrid = new Grid { Name = "ClearbuttonAgg3Alignmentgrid" };
+            buttonClearCheckedAgg3Selections = new Button { Name = "buttonClearCheckedAgg3Selections" };
+            buttonClearCheckedAgg3Selections.Click += buttonClearCheckedAgg3Selections_Click;
+            AddChildren(ClearbuttonAgg3Alignmentgrid, buttonClearCheckedAgg3Selections);
+            AddChildren(gridSelectionColumnsAgg3, labelAggrTech3, labelAggrBand3, labelBandwidth3, labelStation3, labelID3,
+                labelPollType3, labelRBs3, labelStartRBs3, textBoxStartRBsAgg3, labelNumRBs3, textBoxNumRBsAgg3,
+                itemsControlAggrTech3, itemsControlAggrBand3, itemsControlBandwidth3, itemsControlActiveSlot3,
+                itemsControlID3, itemsControlPollType3, ClearbuttonAgg3Alignmentgrid);
+
+            buttonAddTestCases = new Button { Name = "buttonAddTestCases" };
+            buttonAddTestCases.Click += buttonAddTestCases_Click;
+            labelSelectionNotes = new Label { Name = "labelSelectionNotes" };
+            AddChildren(gridSelectionColumnsAndNotes, gridSelectionMisc, gridSelectionColumnsVic, gridSelectionColumnsAgg1,
+                gridSelectionColumnsAgg2, gridSelectionColumnsAgg3, buttonAddTestCases, labelSelectionNotes);
+            groupBoxAddTestCases.Content = gridSelectionColumnsAndNotes;
+
+            // Test cases
+            groupBoxTestCases = new GroupBox { Name = "groupBoxTestCases" };
+            gridTestCases = new Grid { Name = "gridTestCases" };
+            gridModficationButtons = new Grid { Name = "gridModficationButtons" };
+            buttonDeleteCases = new Button { Name = "buttonDeleteCases" };
+            buttonDeleteCases.Click += buttonDeleteCases_Click;
+            buttonLoadTetsPlan = new Button { Name = "buttonLoadTetsPlan" };
+            buttonLoadTetsPlan.Click += buttonLoadTetsPlan_Click;
+            buttonSaveTestPlan = new Button { Name = "buttonSaveTestPlan" };
+            buttonSaveTestPlan.Click += buttonSaveTestPlan_Click;
+            AddChildren(gridModficationButtons, buttonDeleteCases, buttonLoadTetsPlan, buttonSaveTestPlan);
+            dataGridTestCases = new DataGrid { Name = "dataGridTestCases" };
+            dataGridTestCases.PreviewKeyDown += dataGridTestCases_PreviewKeyDown;
+            dataGridTestCases.LostFocus += dataGridTestCases_LostFocus;
+            dataGridTestCases.LostKeyboardFocus += dataGridTestCases_LostKeyboardFocus;
+            checkBoxHeaderMaster = new CheckBox { Name = "checkBoxHeaderMaster" };
+            checkBoxHeaderMaster.Checked += checkBoxHeaderMaster_Checked;
+            checkBoxHeaderMaster.Unchecked += checkBoxHeaderMaster_Unchecked;
+            dataGridTestCases.Columns.Add(new DataGridTemplateColumn
+            {
+                Header = checkBoxHeaderMaster,
+                CellTemplate = CreateCheckBoxTemplate(RowCheckBox_Checked, RowCheckBox_Unchecked)
+            });
+            AddChildren(gridTestCases, gridModficationButtons, dataGridTestCases);
+            groupBoxTestCases.Content = gridTestCases;
+
+            // Test plan properties
+            groupBoxTestPlanProperties = new GroupBox { Name = "groupBoxTestPlanProperties" };
+            tabControl1 = new TabControl { Name = "tabControl1" };
+
+            tabItem1 = new TabItem { Name = "tabItem1" };
+            img = new Image { Name = "img" };
+            gridTestPlanProperties = new Grid { Name = "gridTestPlanProperties" };
+            labelPlanName = new Label { Name = "labelPlanName" };
+            buttonGenerateTree = new Button { Name = "buttonGenerateTree" };
+            buttonGenerateTree.Click += buttonGenerateTree_Click;
+            buttonOpenTreeFolder = new Button { Name = "buttonOpenTreeFolder" };
+            buttonOpenTreeFolder.Click += buttonOpenTreeFolder_Click;
+            labelStatusMessage1 = new Label { Name = "labelStatusMessage1" };
+            textBoxPlanName = new TextBox { Name = "textBoxPlanName" };
+            textBoxPlanName.LostFocus += projectProperty_LostFocus;
+            AddChildren(gridTestPlanProperties, labelPlanName, buttonGenerateTree, buttonOpenTreeFolder, labelStatusMessage1, textBoxPlanName);
+            tabItem1.Header = img;
+            tabItem1.Content = gridTestPlanProperties;
+
+            tabItem2 = new TabItem { Name = "tabItem2" };
+            img1 = new Image { Name = "img1" };
+            grid1 = new Grid { Name = "grid1" };
+            label1 = new Label { Name = "label1" };
+            buttonGenerateXML = new Button { Name = "buttonGenerateXML" };
+            buttonGenerateXML.Click += buttonGenerateXML_Click;
+            label2 = new Label { Name = "label2" };
+            button5 = new Button { Name = "button5" };
+            button5.Click += XTTConverter_Click;
+            tbOnDeviceFileName = new TextBox { Name = "tbOnDeviceFileName" };
+            tbOnDeviceFileName.LostFocus += projectProperty_LostFocus;
+            button4 = new Button { Name = "button4" };
+            button4.Click += bnSyncFiles_Click;
+            img4 = new Image { Name = "img4" };
+            AddChildren(grid1, label1, buttonGenerateXML, label2, button5, tbOnDeviceFileName, button4, img4);
+            tabItem2.Header = img1;
+            tabItem2.Content = grid1;
+
+            tabItem3 = new TabItem { Name = "tabItem3" };
+            generateTestPlanProperties = new Grid { Name = "generateTestPlanProperties" };
+            OutputFileName = new Label { Name = "OutputFileName" };
+            textBoxOututFileName = new TextBox { Name = "textBoxOututFileName" };
+            textBoxOututFileName.LostFocus += projectProperty_LostFocus;
+            VCOLabel = new Label { Name = "VCOLabel" };
+            MIMOLabel = new Label { Name = "MIMOLabel" };
+            labelDeviceName = new Label { Name = "labelDeviceName" };
+            labelRFCardName = new Label { Name = "labelRFCardName" };
+            textDevicedName = new TextBox { Name = "textDevicedName" };
+            textDevicedName.LostFocus += projectProperty_LostFocus;
+            textBoxRFCardName = new TextBox { Name = "textBoxRFCardName" };
+            textBoxRFCardName.LostFocus += projectProperty_LostFocus;
+            labeltech = new Label { Name = "labeltech" };
+            TECH = new ComboBox { Name = "TECH" };
+            VCOComboBox = new ComboBox { Name = "VCOComboBox" };
+            MIMO = new ComboBox { Name = "MIMO" };
+            buttonGenerateTestPlan = new Button { Name = "buttonGenerateTestPlan" };
+            buttonGenerateTestPlan.Click += buttonLoadPRD_Click;
+            buttonOpenTestPlanFolder = new Button { Name = "buttonOpenTestPlanFolder" };
+            buttonOpenTestPlanFolder.Click += buttonOpenTestPlanFolder_Click;
+            labelStatusMessage2 = new Label { Name = "labelStatusMessage2" };
+            AddChildren(generateTestPlanProperties, OutputFileName, textBoxOututFileName, VCOLabel, MIMOLabel, labelDeviceName,
+                labelRFCardName, textDevicedName, textBoxRFCardName, labeltech, TECH, VCOComboBox, MIMO,
+                buttonGenerateTestPlan, buttonOpenTestPlanFolder, labelStatusMessage2);
+            tabItem3.Content = generateTestPlanProperties;
+
+            tabItem4 = new TabItem { Name = "tabItem4" };
+            generateOTestPlanProperties = new Grid { Name = "generateOTestPlanProperties" };
+            labelRFCPath = new Label { Name = "labelRFCPath" };
+            labelSpurtoolPath = new Label { Name = "labelSpurtoolPath" };
+            buttonLoadRFCXml = new Button { Name = "buttonLoadRFCXml" };
+            buttonLoadRFCXml.Click += buttonLoadRFC_Click;
+            buttonLoadSpurToolData = new Button { Name = "buttonLoadSpurToolData" };
+            buttonLoadSpurToolData.Click += buttonLoadSpur_Click;
+            buttonGenerateOTestPlan = new Button { Name = "buttonGenerateOTestPlan" };
+            buttonGenerateOTestPlan.Click += buttonLoadSpurChart_Click;
+            buttonOpenOTestPlanFolder = new Button { Name = "buttonOpenOTestPlanFolder" };
+            buttonOpenOTestPlanFolder.Click += buttonOpenOTestPlanFolder_Click;
+            labelStatusMessage3 = new Label { Name = "labelStatusMessage3" };
+            AddChildren(generateOTestPlanProperties, labelRFCPath, labelSpurtoolPath, buttonLoadRFCXml, buttonLoadSpurToolData,
+                buttonGenerateOTestPlan, buttonOpenOTestPlanFolder, labelStatusMessage3);
+            tabItem4.Content = generateOTestPlanProperties;
+
+            tabControl1.Items.Add(tabItem1);
+            tabControl1.Items.Add(tabItem2);
+            tabControl1.Items.Add(tabItem3);
+            tabControl1.Items.Add(tabItem4);
+            groupBoxTestPlanProperties.Content = tabControl1;
+
+            StackPanel layoutRoot = new StackPanel();
+            AddChildren(layoutRoot, groupBoxStatus, gridHeader, groupBoxAddTestCases, groupBoxTestCases, groupBoxTestPlanProperties);
+            this.Content = layoutRoot;
+        }
+
+        /// <summary>
+        /// Creates an item template holding a check box with the given handlers
+        /// </summary>
+        private static DataTemplate CreateCheckBoxTemplate(RoutedEventHandler checkedHandler, RoutedEventHandler uncheckedHandler)
+        {
+            // Each item gets its own check box from this factory, so every item in a list shares
+            // the same handlers.
+            FrameworkElementFactory checkBox = new FrameworkElementFactory(typeof(CheckBox));
+            checkBox.AddHandler(ToggleButton.CheckedEvent, checkedHandler);
+            // The unchecked handler is optional. With null, unchecking raises nothing from the
+            // template.
+            if (uncheckedHandler != null)
+                checkBox.AddHandler(ToggleButton.UncheckedEvent, uncheckedHandler);
+            return new DataTemplate { VisualTree = checkBox };
+        }
+
+        /// <summary>
+        /// Children are added in argument order, which is also their z-order when they overlap
+        /// within the panel.
+        /// </summary>
+        private static void AddChildren(Panel panel, params UIElement[] children)
+        {
+            foreach (UIElement child in children)
+                panel.Children.Add(child);
+        }
+
+        #endregion
+
+        #region Event Handlers
+
+        /// <summary>
+        /// Will be fired when the Plugin is loaded to to activate the form window
+        /// </summary>
+        private void eh_LoadUserControl(object sender, RoutedEventArgs e)
+        {
+
+            // The binding-project check only warns here. The cast to QsprProject below is what
+            // actually stops loading.
+            if (QsprData.GetProject().GetType() == typeof(BLQsprProject))
+            {
+                MessageBox.Show("Cannot execute test in binding project mode");
+            }
+
+            GetViewerPlugin();
+
+            if (QsprData.GetProject() != null)
+            {
+                m_pProgressSignalHandler = new ProgressSignalHandler(QsprData.GetProject(), pProgressSignalLock);
+            }
+            // The handler is added to a static event, so each load of the control adds one more
+            // subscription.
+            ProgressSignalHandler.ProgressSignalReceived += ProgressSignalHandler_ProgressSignalReceived;
+
+
+            try
+            {
+                //Folder path define for run TestPlan Generator 
+                NPTResources.LoadAllResources();
+                m_Project = QsprData.GetProject() as QsprProject;
+                // The cast yields null for any project that is not a QsprProject, and loading
+                // stops before any controls are filled.
+                if (m_Project == null)
+                {
+                    MessageBox.Show("Cannot execute test in binding project mode");
+                    return;
+                }
+                // SetProperties must run after m_Project is set, because it reads every field from
+                // it.
+                SetProperties();
+                // Create XML Tree 
+                _mainMenu = new TestPlanTree.TestPlanTreeMenu(QsprData.GetRunList());
+                // The tree file name is relative. The history, template and converter paths are
+                // absolute under the plugin folder.
+                _mainMenu.Filename = @"Artifacts\TestPlanTree.XML";
+                _mainMenu.HistoryPath = CURRENT_DIR + @"Artifacts\HistoryInputFiles\";
+                _mainMenu.TemplatePath = CURRENT_DIR + @"Artifacts\TemplateReportFiles\";
+                _mainMenu.XTTConvercerExe = CURRENT_DIR + @"Artifacts\XTTConverter\NPT-TestPlanConvertertoXTT.exe";
+            }
+            catch (Exception ex)
+            {
+                // Any load failure is kept as text in genNewError instead of being shown, and the
+                // active tree menu id is still set below.
+                genNewError = ex.Message;
+            }
+            QsprData.SetActiveTreeMenuId("TestPlanTab");
+        }
+
+
+        #endregion
+        #region Private Methods
+        private void ProgressSignalHandler_ProgressSignalReceived(ProgressSignalHandler.SignalType status, System.String message, System.String path)
+        {
+            ChangeGUIState(status, message);
+        }
+        private void ChangeGUIState(ProgressSignalHandler.SignalType status, System.String message)
+        {
+            // The signal is recorded only after a progress handler was created, which requires a
+            // project at load time.
+            if (m_pProgressSignalHandler != null)
+                CurrentProgressSignal = status;
+        }
+
+        /// <summary>
+        /// Method to set the controls data
+        /// </summary>
+        private void SetProperties()
+        {
+            textBoxOututFileName.Text = m_Project.OutputFileNameTestPlan;
+            textBoxPlanName.Text = m_Project.TestPlanName;
+            textDevicedName.Text = m_Project.DeviceName;
+            textBoxRFCardName.Text = m_Project.TestPlanRFCardName;
+            textBoxHWId.Text = m_Project.HWId;
+            // The combo indices come straight from the stored integers, so the item order in each
+            // combo box must match the values saved in the project.
+            DeviceTypeComboBox.SelectedIndex = m_Project.DeviceType;
+            textBoxVoltage.Text =Convert.ToString(m_Project.Voltage);
+            DevicePowerTypeComboBox.SelectedIndex = m_Project.DevicePowerType;
+            AveragingTypeComboBox.SelectedIndex = m_Project.MeasAveragingType;
+            ULCASelectcomboBox.SelectedIndex = m_Project.UlCa;
+            DLCASelectcomboBox.SelectedIndex = m_Project.DlCa;
+            checkBoxVictimTx.IsChecked = m_Project.VicTxState; 
+            AggCountcomboBox.SelectedIndex = m_Project.AggCount;
+            checkBoxJammerScan.IsChecked = m_Project.JammerScan; 
+            checkBoxMSIM.IsChecked = m_Project.MultiSimIdle;
+            textBoxStartRBs.Text = m_Project.VictimStartRBs.ToString();
+            textBoxNumRBs.Text = m_Project.VictimNumRBs.ToString();
+            TECH.SelectedIndex = m_Project.TECH;
+            textBoxOututFileName.TextAlignment = TextAlignment.Left;
+            textBoxPlanName.TextAlignment = TextAlignment.Left;
+            textDevicedName.TextAlignment = TextAlignment.Left;
+            textBoxRFCardName.TextAlignment = TextAlignment.Left;
+            textBoxHWId.TextAlignment = TextAlignment.Left;
+            textBoxVoltage.TextAlignment = TextAlignment.Left;
+            textBoxStartRBs.TextAlignment = TextAlignment.Left;
+            textBoxNumRBs.TextAlignment = TextAlignment.Left;
+            textBoxVoltage.HorizontalContentAlignment = HorizontalAlignment.Left;
+            m_BwSSBScellsModel = new List<Qspr3GppNrRfBwSsb>();
+            // Only entries with tech type "3GPP_NR" and SSB-on-BW set to exactly "Yes" are kept.
+            // The match is case-sensitive.
+            m_BwSSBScellsModel.AddRange(QsprData.GetMaxTxPower().Where(x => x.m_TechType == "3GPP_NR" && x.m_IsSSBonBW == "Yes"));
+        }
+
+        #endregion
+
+
+
+        #region UI Event Handler
+
+        #region Tab Actions
+
+        /// <summary>
+        /// Testplan Generator event handler, get values from UI and store in testplan object
+        /// </summary>
+        private void buttonGenerateTestPlan_Click(object sender, System.Windows.RoutedEventArgs e)
+        {
+            m_Project.TECH = TECH.SelectedIndex;
+            List<string> errorList = new List<string>();
+            // The status label is emptied before validation, so a message from an earlier run is
+            // never shown next to the new result.
+            if (this.labelStatusMessage2.Content == "Test plan XML was generated successfully.")
+                labelStatusMessage2.Content = "";
+            if (this.labelStatusMessage2.Content != null && this.labelStatusMessage2.Content != "")
+                labelStatusMessage2.Content = "";
+
+            if (this.labelStatusMessage2.Content != null && this.labelStatusMessage2.Content != "")
+                labelStatusMessage2.Content = "";
+            // Validation runs before any project field is touched. On failure only the red status
+            // text changes.
+            if (!isUserInputValid(TabActions.GenerateTestPlan))
+            {
+                labelStatusMessage2.Foreground = System.Windows.Media.Brushes.Red;
+                labelStatusMessage2.Content = "Test plan XML generation failed. Fix the issues in the testplan table data as they are highlighted.";
+                return;
+            }
+            foreach (var mActiveTechns in _VicChannelBands)
+            {
+                if (mActiveTechns.VictimSignalTechnology == "GSM")
+                {
+                    // A GSM victim row stops generation when its active slot is flagged (value 1)
+                    // or left empty. No file is written in that case, and the user is pointed to
+                    // the templates instead.
+                    if (mActiveTechns.IsActiveSlotChecked == 1 || String.IsNullOrEmpty(mActiveTechns.VictimActiveSlot))
+                    {
+                        labelStatusMessage2.Foreground = System.Windows.Media.Brushes.Red;
+                        labelStatusMessage2.Content = "Test plan XML generation failed. Fix the issues in the testplan table data as they are highlighted.";
+                        MessageBoxResult result = System.Windows.MessageBox.Show("GSM's Duplex configurations can't be set in Generate Testplan from QSPR.Please create the testplan XML and use the templates to add more configurations to GSM.");
+                        return;
+                    }
+                }
+            }
+            // DisplayOrder counts from 1 but grid rows count from 0, so DisplayOrder 3 maps to row
+            // j = 2. This line also reads the last row, so the multi-tech grid must hold at least
+            // one row when the plan is generated. The height is that last row's height plus 256;
+            // for example, a last row of 40 gives 296.
+            int mRows = grdMultiTechProperties.RowDefinitions.Count;
+            double mHeight = grdMultiTechProperties.RowDefinitions[mRows - 1].Height.Value + 256;
+            // Convert.ToInt32 throws on empty or non-numeric text, so both RB boxes must hold
+            // whole numbers before generation gets this far.
+            int VictimStartRB = Convert.ToInt32(textBoxStartRBs.Text);
+            int VictimNumRB = Convert.ToInt32(textBoxNumRBs.Text);
+            if (combineBandDetailsaggIntoViewModel())
+            {
+                // The plan data is built first. The UI values are copied into the project only
+                // when combineBandDetailsaggIntoViewModel returns true, so a failed combine leaves
+                // the saved project settings untouched.
+                menuTestPlan.Data = QueryTestPlanData(VictimStartRB, VictimNumRB, mRows, mHeight);
+                m_Project.OutputFileNameTestPlan = textBoxOututFileName.Text;
+                m_Project.TestPlanName = textBoxPlanName.Text;
+                m_Project.DeviceName = textDevicedName.Text;
+                m_Project.TestPlanRFCardName = textBoxRFCardName.Text;
+                m_Project.HWId = textBoxHWId.Text;
+                m_Project.DeviceType = DeviceTypeComboBox.SelectedIndex;
+                m_Project.Voltage = Convert.ToDouble(textBoxVoltage.Text);
+                m_Project.DevicePowerType = DevicePowerTypeComboBox.SelectedIndex;
+                m_Project.MeasAveragingType = AveragingTypeComboBox.SelectedIndex;
+                m_Project.UlCa = ULCASelectcomboBox.SelectedIndex;
+                m_Project.DlCa = DLCASelectcomboBox.SelectedIndex;
+                // A null (indeterminate) check state is stored as false, here and for the
+                // jammer-scan and multi-SIM boxes below.
+                m_Project.VicTxState= (checkBoxVictimTx.IsChecked == null) ? false : (bool)checkBoxVictimTx.IsChecked;
+                m_Project.AggCount = AggCountcomboBox.SelectedIndex;
+                m_Project.JammerScan = (checkBoxJammerScan.IsChecked == null) ? false : (bool)checkBoxJammerScan.IsChecked;
+                m_Project.MultiSimIdle= (checkBoxMSIM.IsChecked == null) ? false : (bool)checkBoxMSIM.IsChecked; 
+                m_Project.VictimStartRBs = VictimStartRB;
+                m_Project.VictimNumRBs = VictimNumRB;
+
+                //Reenabling filtering as dlca change may change resource count and hence filtering to be redone.
+                if (!string.IsNullOrEmpty(labelPlanName.Content.ToString()))
+                {
+                    disableFilter(false);
+                    labelPlanName.Content = "";
+                }
+            }
+        }
+
+        //Btn to show file in project tree
+        private void buttonOpenTreeFolder_Click(object sender, System.Windows.RoutedEventArgs e)
+        {
+            var path = (textBoxPlanName.Text);
+            m_Project.TestPlanName = path;
+            var prdPath = m_Project.TestPlansPath;
+            // CreateDirectory does nothing if the folder already exists. The plan name is appended
+            // to TestPlansPath with no separator, so that path must end with one.
+            Directory.CreateDirectory(m_Project.TestPlansPath + path);
+            QsprData.ShowInProject(prdPath + path);
+        }
+
+        // Btn to open folder
+        private void buttonOpenTestPlanFolder_Click(object sender, System.Windows.RoutedEventArgs e)
+        {
+            var path = Path.Combine(QsprData.GetProject().Path, "TestPlans");
+            try
+            {
+                // The folder is created first so that Process.Start opens it instead of failing on
+                // a missing path. Any error is shown in a message box.
+                if (!Directory.Exists(path))
+                    Directory.CreateDirectory(path);
+                System.Diagnostics.Process.Start(path);
+            }
+            catch (Exception ex)
+            {
+                System.Windows.MessageBox.Show(ex.Message);
+            }
+        }
+
+        private void buttonOpenOTestPlanFolder_Click(object sender, System.Windows.RoutedEventArgs e)
+        {
+            // This works the same way as the TestPlans folder button, but for the Otestplan folder
+            // under the project path.
+            var path = Path.Combine(QsprData.GetProject().Path, "Otestplan");
+            try
+            {
+                if (!Directory.Exists(path))
+                    Directory.CreateDirectory(path);
+                System.Diagnostics.Process.Start(path);
+            }
+            catch (Exception ex)
+            {
+                System.Windows.MessageBox.Show(ex.Message);
+            }
+        }
+        #endregion
+
+        #region Test Tree Action
+
+        //Btn to Create the Test Case Properties, Generate Test tree
+        private void buttonGenerateTree_Click(object sender, RoutedEventArgs e)
+        {
+            // The tree is generated from the cases as they are now. The returned text becomes the
+            // status message.
+            List<TemplateCaseProperties> Cases = CreateCases();
+            labelStatusMessage.Content = _mainMenu.GenerateXMLFile(Cases);
+        }
+
+
+        #endregion
+        /// <summary>
+        /// The clear starts by leaving row edit mode, and the status text is emptied before the
+        /// grid rows are examined.
+        /// </summary>
+        private void buttonClearCheckedSelections_Click(object sender, RoutedEventArgs e)
+        {
+            clearEditMode(TabActions.Row);
+            bool blankTechCheck = false;
+            if (this.labelStatusMessage.Content != null && this.labelStatusMessage.Content != "")
+                labelStatusMessage.Content = "";
+
+            for (int j = 0; j < grdMultiTechProperties.RowDefinitions.Count; j++)
+            {
+                bool isChecked = false;
+                bool isBlank = false;
+                for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                {
+                    // Every cell of the multi-tech grid, one per row and column, must hold a
+                    // CheckBox. Otherwise First throws InvalidOperationException.
+                    UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is CheckBox);
+                    if (((CheckBox)element).IsChecked == true)
+                    {
+                        isChecked = true;
+                        break;
+                    }
+                }
+                foreach (var mSource in itemsControlVicTech.ItemsSource)
+                {
+                    // DisplayOrder is 1-based while j is 0-based, hence the minus one. A victim
+                    // tech of "" on that row counts as blank only when the grid has more than one
+                    // column. With a single column, a blank tech row is still allowed to stay.
+                    if ((((mSource as ChannelsBatch).DisplayOrder - 1) == j) && (mSource as ChannelsBatch).VictimSignalTechnology == "")
+                    {
+                        //allow blank tests with 1 tech
+                        if (grdMultiTechProperties.ColumnDefinitions.Count == 1)
+                        {
+                            blankTechCheck = false;
+                            break;
+                        }
+                        else
+                        {
+                            blankTechCheck = true;
+                            break;
+                        }
+                    }
+                    else
+                        blankTechCheck = false;
+                }
+                // The && binds tighter than the ||. Edit mode is cleared either for row 0 when
+                // nothing in it is checked, or for any row whose tech is blank.
+                if (j == 0 && isChecked == false || blankTechCheck == true)
+                    clearEditMode(TabActions.Row, isChecked, j, false, "", "");
+
+                if (isChecked == false)
+                {
+                    for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                    {
+                        // Every cell must also hold a TextBox, for the same reason. One empty text
+                        // box is enough to mark the whole row as blank.
+                        UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is TextBox);
+                        if (((TextBox)element).Text == "")
+                            isBlank = true;
+                    }
+                    //If all entries are blank then delete everything
+                    if (isBlank)
+                        deleteCheckedRow(TabActions.Reset, j);
+
+                    //If Only some entries are blank and current row is not tech selection row then clear Edit mode
+                    if (!isBlank && j != 0)
+                        clearEditMode(TabActions.Row, false, j, false, "", "");
+                }
+            }
+            //Uncheckign selected row in vicband DG
+            foreach (var mSource in itemsControlVicBand.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).VicRow_IsChecked == 1)
+                {
+                    sender1.VicRow_IsChecked = 0;
+                }
+            }
+            //Uncheckign selected row in Scell DG
+            foreach (var Lsource in itemsControlSCELL2Band.ItemsSource)
+            {
+                ChannelsBatch result = (ChannelsBatch)Lsource;
+                if ((Lsource as ChannelsBatch).IsCASelected == 1)
+                {
+                    result.IsCASelected = 0;
+                }
+            }
+            foreach (var Lsource in itemsControlSCELL3Band.ItemsSource)
+            {
+                ChannelsBatch result = (ChannelsBatch)Lsource;
+                if ((Lsource as ChannelsBatch).IsCASelected == 1)
+                {
+                    result.IsCASelected = 0;
+                }
+            }
+            foreach (var Lsource in itemsControlSCELL4Band.ItemsSource)
+            {
+                ChannelsBatch result = (ChannelsBatch)Lsource;
+                if ((Lsource as ChannelsBatch).IsCASelected == 1)
+                {
+                    result.IsCASelected = 0;
+                }
+            }
+            foreach (var Lsource in itemsControlSCELL5Band.ItemsSource)
+            {
+                ChannelsBatch result = (ChannelsBatch)Lsource;
+                if ((Lsource as ChannelsBatch).IsCASelected == 1)
+                {
+                    result.IsCASelected = 0;
+                }
+            }
+
+            ObservableCollection<ChannelsBatch> selectedChannelBandsTechCols = new ObservableCollection<ChannelsBatch>();
+            selectedChannelBandsTechCols.Clear();
+            foreach (var mSource in _VicChannelBands)
+            {
+                // Rows in edit mode are reset, but rows whose FilterField is the multi-aggressor
+                // marker are left alone so that their selection survives the clear.
+                if (mSource.IsEditMode == true && _MultiAggrSelection != mSource.FilterField)
+                {
+                    foreach (ChannelsBatch mAggrSource in itemsControlAggrTech.ItemsSource)
+                    {
+                        mAggrSource.AggrRow_IsChecked = 0;
+                    }
+                    foreach (ChannelsBatch mAggrSource in itemsControlAggrTech2.ItemsSource)
+                    {
+                        mAggrSource.AggrRow_IsChecked2 = 0;
+                    }
+                    foreach (ChannelsBatch mAggrSource in itemsControlAggrTech3.ItemsSource)
+                    {
+                        mAggrSource.AggrRow_IsChecked3 = 0;
+                    }
+                    // The last three flags differ between the four clear buttons. This victim
+                    // clear passes false, true, false.
+                    handleMultiTechRowSelection(mSource, TabActions.Cell, 0, false, true, false, mSource.FilterField);
+                }
+            }
+            // Tech check flags are reset in all four columns, not only the victim one, so no tech
+            // stays checked after a clear.
+            foreach (ChannelsBatch mitem in itemsControlVicTech.ItemsSource)
+            {
+                mitem.VicTechIsChecked = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech.ItemsSource)
+            {
+                mitem.AggrTechIsChecked = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech2.ItemsSource)
+            {
+                mitem.AggrTechIsChecked2 = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech3.ItemsSource)
+            {
+                mitem.AggrTechIsChecked3 = 0;
+            }
+
+            // Rows tagged with the multi self-desense marker are dropped, so after a clear the
+            // victim tech list holds only the single-selection rows.
+            foreach (var item in itemsControlVicTech.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)item;
+                if (sender1.FilterField != _MultiSelfDesenseSelection)
+                    selectedChannelBandsTechCols.Add(sender1);
+            }
+            // The field is replaced by a new collection, so ItemsSource must be set again and
+            // refreshed. Otherwise the control keeps showing the old one.
+            _VicChannelBands = selectedChannelBandsTechCols;
+            itemsControlVicTech.ItemsSource = _VicChannelBands;
+            itemsControlVicTech.Items.Refresh();
+            // Validation is run again so that highlights from the cleared selections are
+            // recalculated.
+            isUserInputValid(TabActions.ClearChecked);
+        }
+
+        private void buttonClearCheckedAggSelections_Click(object sender, RoutedEventArgs e)
+        {
+            clearEditMode(TabActions.Row);
+            if (this.labelStatusMessage.Content != null && this.labelStatusMessage.Content != "")
+                labelStatusMessage.Content = "";
+            bool blankAggTechCheck = false;
+
+            for (int j = 0; j < grdMultiTechProperties.RowDefinitions.Count; j++)
+            {
+                bool isChecked = false;
+                bool isBlank = false;
+                for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                {
+                    UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is CheckBox);
+                    if (((CheckBox)element).IsChecked == true)
+                    {
+                        isChecked = true;
+                        break;
+                    }
+                }
+                foreach (var mSource in itemsControlAggrTech.ItemsSource)
+                {
+                    // Unlike the victim clear, a blank aggressor tech on a row always counts as
+                    // blank, whatever the column count.
+                    if (((mSource as ChannelsBatch).DisplayOrder - 1) == j && (mSource as ChannelsBatch).AggrTech == "")
+                    {
+                        blankAggTechCheck = true;
+                        break;
+                    }
+                    else
+                        blankAggTechCheck = false;
+                }
+                if (j == 0 && isChecked == false || blankAggTechCheck == true)
+                    clearEditMode(TabActions.Row, isChecked, j, false, "", "");
+                if (isChecked == false)
+                {
+                    for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                    {
+                        UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is TextBox);
+                        if (((TextBox)element).Text == "")
+                            isBlank = true;
+                    }
+                    //If all entries are blank then delete everything
+                    if (isBlank)
+                        deleteCheckedRow(TabActions.Reset, j);
+
+                    //If Only some entries are blank and current row is not tech selection row then clear Edit mode
+                    if (!isBlank && j != 0)
+                        clearEditMode(TabActions.Row, isChecked, j, false, "", "");
+                }
+            }
+
+            foreach (var mSource in itemsControlAggrBand.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked == 1)
+                {
+                    sender1.AggrRow_IsChecked = 0;
+                }
+            }
+
+
+            foreach (var mSource in itemsControlAggrBand2.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked2 == 1)
+                {
+                    sender1.AggrRow_IsChecked2 = 0;
+                }
+            }
+
+
+            foreach (var mSource in itemsControlAggrBand3.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked3 == 1)
+                {
+                    sender1.AggrRow_IsChecked3 = 0;
+                }
+            }
+
+            ObservableCollection<ChannelsBatch> selectedChannelBandsAggr = new ObservableCollection<ChannelsBatch>();
+            selectedChannelBandsAggr.Clear();
+            foreach (var mSource in _AggChannelBands)
+            {
+                if (mSource.IsEditMode == true)
+                {
+                    foreach (ChannelsBatch mVicSource in itemsControlVicTech.ItemsSource)
+                    {
+                        mVicSource.VicTechIsChecked = 0;
+                    }
+                    // The aggressor-1 clear passes false, true, false, matching the victim clear.
+                    // Aggressor 2 passes false, false, true, and aggressor 3 passes all false.
+                    handleMultiTechRowSelection(mSource, TabActions.Cell, 0, false, true, false, mSource.FilterField);
+                }
+            }
+            foreach (ChannelsBatch mitem in itemsControlVicTech.ItemsSource)
+            {
+                mitem.VicTechIsChecked = 0;
+            }
+
+            foreach (ChannelsBatch mitem in itemsControlAggrTech.ItemsSource)
+            {
+                mitem.AggrTechIsChecked = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech2.ItemsSource)
+            {
+                mitem.AggrTechIsChecked2 = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech3.ItemsSource)
+            {
+                mitem.AggrTechIsChecked3 = 0;
+            }
+            foreach (var item in itemsControlAggrTech.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)item;
+                selectedChannelBandsAggr.Add(sender1);
+            }
+            // _AggChannelBands is shared by the three aggressor columns. Each clear button
+            // rebuilds it only from its own column's items.
+            _AggChannelBands = selectedChannelBandsAggr;
+            itemsControlAggrTech.ItemsSource = _AggChannelBands;
+            itemsControlAggrTech.Items.Refresh();
+            isUserInputValid(TabActions.ClearChecked);
+        }
+
+        private void buttonClearCheckedAgg2Selections_Click(object sender, RoutedEventArgs e)
+        {
+            clearEditMode(TabActions.Row);
+            if (this.labelStatusMessage.Content != null && this.labelStatusMessage.Content != "")
+                labelStatusMessage.Content = "";
+            bool blankAggTechCheck = false;
+
+            for (int j = 0; j < grdMultiTechProperties.RowDefinitions.Count; j++)
+            {
+                bool isChecked = false;
+                bool isBlank = false;
+                for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                {
+                    UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is CheckBox);
+                    if (((CheckBox)element).IsChecked == true)
+                    {
+                        isChecked = true;
+                        break;
+                    }
+                }
+                foreach (var mSource in itemsControlAggrTech2.ItemsSource)
+                {
+                    if (((mSource as ChannelsBatch).DisplayOrder - 1) == j && (mSource as ChannelsBatch).AggrTech2 == "")
+                    {
+                        blankAggTechCheck = true;
+                        break;
+                    }
+                    else
+                        blankAggTechCheck = false;
+                }
+                if (j == 0 && isChecked == false || blankAggTechCheck == true)
+                    clearEditMode(TabActions.Row, isChecked, j, false, "", "");
+                if (isChecked == false)
+                {
+                    for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                    {
+                        UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is TextBox);
+                        if (((TextBox)element).Text == "")
+                            isBlank = true;
+                    }
+                    //If all entries are blank then delete everything
+                    if (isBlank)
+                        deleteCheckedRow(TabActions.Reset, j);
+
+                    //If Only some entries are blank and current row is not tech selection row then clear Edit mode
+                    if (!isBlank && j != 0)
+                        clearEditMode(TabActions.Row, isChecked, j, false, "", "");
+                }
+            }
+
+            foreach (var mSource in itemsControlAggrBand.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked == 1)
+                {
+                    sender1.AggrRow_IsChecked = 0;
+                }
+            }
+
+
+            foreach (var mSource in itemsControlAggrBand2.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked2 == 1)
+                {
+                    sender1.AggrRow_IsChecked2 = 0;
+                }
+            }
+
+
+            foreach (var mSource in itemsControlAggrBand3.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked3 == 1)
+                {
+                    sender1.AggrRow_IsChecked3 = 0;
+                }
+            }
+            ObservableCollection<ChannelsBatch> selectedChannelBandsAggr = new ObservableCollection<ChannelsBatch>();
+            selectedChannelBandsAggr.Clear();
+            foreach (var mSource in _AggChannelBands)
+            {
+                if (mSource.IsEditMode == true)
+                {
+                    foreach (ChannelsBatch mVicSource in itemsControlVicTech.ItemsSource)
+                    {
+                        mVicSource.VicTechIsChecked = 0;
+                    }
+                    // The flags false, false, true select the second aggressor column inside
+                    // handleMultiTechRowSelection.
+                    handleMultiTechRowSelection(mSource, TabActions.Cell, 0, false, false, true, mSource.FilterField);
+                }
+
+
+            }
+            foreach (ChannelsBatch mitem in itemsControlVicTech.ItemsSource)
+            {
+                mitem.VicTechIsChecked = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech.ItemsSource)
+            {
+                mitem.AggrTechIsChecked = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech2.ItemsSource)
+            {
+                mitem.AggrTechIsChecked2 = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech3.ItemsSource)
+            {
+                mitem.AggrTechIsChecked3 = 0;
+            }
+            foreach (var item in itemsControlAggrTech2.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)item;
+                selectedChannelBandsAggr.Add(sender1);
+            }
+            _AggChannelBands = selectedChannelBandsAggr;
+            itemsControlAggrTech2.ItemsSource = _AggChannelBands;
+            itemsControlAggrTech2.Items.Refresh();
+            isUserInputValid(TabActions.ClearChecked);
+        }
+
+        private void buttonClearCheckedAgg3Selections_Click(object sender, RoutedEventArgs e)
+        {
+            clearEditMode(TabActions.Row);
+            if (this.labelStatusMessage.Content != null && this.labelStatusMessage.Content != "")
+                labelStatusMessage.Content = "";
+            bool blankAggTechCheck = false;
+
+            for (int j = 0; j < grdMultiTechProperties.RowDefinitions.Count; j++)
+            {
+                bool isChecked = false;
+                bool isBlank = false;
+                for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                {
+                    UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is CheckBox);
+                    if (((CheckBox)element).IsChecked == true)
+                    {
+                        isChecked = true;
+                        break;
+                    }
+                }
+                foreach (var mSource in itemsControlAggrTech3.ItemsSource)
+                {
+                    if ((((mSource as ChannelsBatch).DisplayOrder - 1) == j) && (mSource as ChannelsBatch).AggrTech3 == "")
+                    {
+                        blankAggTechCheck = true;
+                        break;
+                    }
+                    else
+                        blankAggTechCheck = false;
+                }
+                if (j == 0 && isChecked == false || blankAggTechCheck == true)
+                    clearEditMode(TabActions.Row, isChecked, j, false, "", "");
+                if (isChecked == false)
+                {
+                    for (int i = 0; i < grdMultiTechProperties.ColumnDefinitions.Count; i++)
+                    {
+                        UIElement element = grdMultiTechProperties.Children.Cast<UIElement>().First(ele => Grid.GetRow(ele) == j && Grid.GetColumn(ele) == i && ele is TextBox);
+                        if (((TextBox)element).Text == "")
+                            isBlank = true;
+                    }
+                    //If all entries are blank then delete everything
+                    if (isBlank)
+                        deleteCheckedRow(TabActions.Reset, j);
+
+                    //If Only some entries are blank and current row is not tech selection row then clear Edit mode
+                    if (!isBlank && j != 0)
+                        clearEditMode(TabActions.Row, isChecked, j, false, "", "");
+                }
+            }
+
+            foreach (var mSource in itemsControlAggrBand.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked == 1)
+                {
+                    sender1.AggrRow_IsChecked = 0;
+                }
+            }
+
+
+            foreach (var mSource in itemsControlAggrBand2.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked2 == 1)
+                {
+                    sender1.AggrRow_IsChecked2 = 0;
+                }
+            }
+
+
+            foreach (var mSource in itemsControlAggrBand3.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)mSource;
+                if ((mSource as ChannelsBatch).AggrRow_IsChecked3 == 1)
+                {
+                    sender1.AggrRow_IsChecked3 = 0;
+                }
+            }
+            ObservableCollection<ChannelsBatch> selectedChannelBandsAggr = new ObservableCollection<ChannelsBatch>();
+            selectedChannelBandsAggr.Clear();
+            foreach (var mSource in _AggChannelBands)
+            {
+                if (mSource.IsEditMode == true)
+                {
+                    foreach (ChannelsBatch mVicSource in itemsControlVicTech.ItemsSource)
+                    {
+                        mVicSource.VicTechIsChecked = 0;
+                    }
+                    // All three flags are false for the third aggressor column.
+                    handleMultiTechRowSelection(mSource, TabActions.Cell, 0, false, false, false, mSource.FilterField);
+                }
+            }
+            foreach (ChannelsBatch mitem in itemsControlVicTech.ItemsSource)
+            {
+                mitem.VicTechIsChecked = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech.ItemsSource)
+            {
+                mitem.AggrTechIsChecked = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech2.ItemsSource)
+            {
+                mitem.AggrTechIsChecked2 = 0;
+            }
+            foreach (ChannelsBatch mitem in itemsControlAggrTech3.ItemsSource)
+            {
+                mitem.AggrTechIsChecked3 = 0;
+            }
+            foreach (var item in itemsControlAggrTech3.ItemsSource)
+            {
+                ChannelsBatch sender1 = (ChannelsBatch)item;
+                selectedChannelBandsAggr.Add(sender1);
+            }
+            _AggChannelBands = selectedChannelBandsAggr;
+            itemsControlAggrTech3.ItemsSource = _AggChannelBands;
+            itemsControlAggrTech3.Items.Refresh();
+            isUserInputValid(TabActions.ClearChecked);
+        }
+
+        private void eh_GenerateTab(object sender, RoutedEventArgs e)
+        {
+            labelStatusMessage.Content = "";
+        }
+        #endregion
+    }
+}
