@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using System.Collections;
 using QC.QTMInterface;
 using System.Text.RegularExpressions;
-using QC.Super2d3dGraphLibrary;
 
 
 namespace ThreeDChartsPlugin

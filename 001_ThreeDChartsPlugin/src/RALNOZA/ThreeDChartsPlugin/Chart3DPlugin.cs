@@ -3,7 +3,7 @@ using RALNOZA.CTDS.DM.ApplicationsManager;
 using RALNOZA.CTDS.DM.DataStructures.FormatDescriptorStructure;
 using RALNOZA.CTDS.DM.DataStructures.InputDataStructure;
 using RALNOZA.CTDS.DM.DataStructures.OutputDataStructure;
-using RALNOZA.QTMInterface;
+using QC.QTMInterface;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -78,7 +78,7 @@ namespace RALNOZA.ThreeDChartsPlugin
         /// Off-screen graph from which every saved PNG is taken.
         /// </summary>
         Super2d3dGraphLibrary.Super2d3dGraph oGraph = new Super2d3dGraphLibrary.Super2d3dGraph();
-        QTMInterface.ConfigInfo configInfo = new ConfigInfo();
+        QC.QTMInterface.ConfigInfo configInfo = new ConfigInfo();
 
         public struct TestDetails
         {
