@@ -139,6 +139,7 @@ namespace ThreeDChartsPlugin
                                     else
                                     {
                                         chart3DPlugin.AutoUpdateChartTitleTextBox(TestNodeName);
+                                        chart3DPlugin.SetFolderProcessMode(false);
                                         chart3DPlugin.AutoGenerateChart(suiteLogFilePath, null, null, true, true);
                                     }
 

@@ -165,7 +165,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             bool retValue = false;
             if (InvokeRequired)
             {
-                this.BeginInvoke(new MethodInvoker(() =>
+                this.Invoke(new MethodInvoker(() =>
                 {
                     if (cbOpenFolderAfterSave.Checked)
                         retValue = true;
@@ -949,17 +949,17 @@ namespace RALNOZA.ThreeDChartsPlugin
                             GetChartDataFromSuiteFile(fileOrFolderPath, testNameTextBox.Text, dataSetNamecomboBox.Text, zAxisParamcomboBox.Text, yAxisParam, xAxisParamcomboBox.Text);
                             if (EnablePlotOnUIInstance)
                             {
-                                PlotChartPointsFromDataGridView(ref graph, zAxisParamcomboBox.Text, yAxisParamcomboBox.Text, xAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
+                                PlotChartPointsFromDataGridView(ref graph, zAxisParamcomboBox.Text, yAxisParam, xAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
                             }
-                            PlotChartPointsFromDataGridView(ref oGraph, zAxisParamcomboBox.Text, yAxisParamcomboBox.Text, xAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
+                            PlotChartPointsFromDataGridView(ref oGraph, zAxisParamcomboBox.Text, yAxisParam, xAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
                         }
                         else
                         {
                             if (EnablePlotOnUIInstance)
                             {
-                                PlotChartPointsFromDataGridView(ref graph, xAxisParamcomboBox.Text, yAxisParamcomboBox.Text, zAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
+                                PlotChartPointsFromDataGridView(ref graph, xAxisParamcomboBox.Text, yAxisParam, zAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
                             }
-                            PlotChartPointsFromDataGridView(ref oGraph, xAxisParamcomboBox.Text, yAxisParamcomboBox.Text, zAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
+                            PlotChartPointsFromDataGridView(ref oGraph, xAxisParamcomboBox.Text, yAxisParam, zAxisParamcomboBox.Text, cbYmin.Text, cbYmax.Text, chartTitle);
                         }
                     }
                     else
@@ -1940,11 +1940,11 @@ namespace RALNOZA.ThreeDChartsPlugin
                     colIndexArray.Add(i);
                 }
             }
-            for (int i = 0; i < rowIndexArray.Count; i++)
+            for (int i = rowIndexArray.Count - 1; i >= 0; i--)
             {
                 dataGridView1.Rows.RemoveAt(rowIndexArray[i]);
             }
-            for (int i = 0; i < colIndexArray.Count; i++)
+            for (int i = colIndexArray.Count - 1; i >= 0; i--)
             {
                 dataGridView1.Columns.RemoveAt(colIndexArray[i]);
             }
