@@ -27,7 +27,7 @@ namespace IQCaptureControl
         {
             WindowsFormsHost host = new WindowsFormsHost();
             super2d3dGraphCurrent = new Super2d3dGraph();
-            super2d3dGraphCurrent.Style = Super2d3dGraphLibrary.STYLE2D3D.LINE;	
+            super2d3dGraphCurrent.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE2D_LINE;	
             super2d3dGraphCurrent.LicenseeIdentifier = "YOUR_LICENSEE_IDENTIFIER";
             host.Child = super2d3dGraphCurrent;
             grid1.Children.Add(host);
@@ -39,18 +39,18 @@ namespace IQCaptureControl
                 return;
             // Redraw is held off while settings change, and RefreshChart at the end draws once.
             super2d3dGraphCurrent.AutoRefresh = false;
-            super2d3dGraphCurrent.Style = STYLE2D3D.LINE;
+            super2d3dGraphCurrent.Style = STYLE2D3D.STYLE2D_LINE;
             super2d3dGraphCurrent.Title = title;
             super2d3dGraphCurrent.ShowValues = false;
             super2d3dGraphCurrent.ShowDataTable = false;
             super2d3dGraphCurrent.XAxisDividersCount = 5;
             super2d3dGraphCurrent.ShowSurface = false;
             super2d3dGraphCurrent.ShowPoints = false;
-            super2d3dGraphCurrent.WallsBackStyle = STYLEWALLBACKGROUND.PLAIN;
+            super2d3dGraphCurrent.WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_SOLID;
             super2d3dGraphCurrent.ShowDividersX = true;
             super2d3dGraphCurrent.ShowLegend = true;
             super2d3dGraphCurrent.ZoomEnabled = false;
-            super2d3dGraphCurrent.ZoomMode = ZOOM_MODE.XAXIS;
+            super2d3dGraphCurrent.ZoomMode = ZOOM_MODE.XAXIS_ONLY;
             // X-axis labels come from column 0. The index restarts at 0 for each file, so later
             // files overwrite earlier labels. A file with more than 10000 data lines overflows
             // this array.

@@ -294,8 +294,8 @@ namespace RALNOZA.ThreeDChartsPlugin
             }
             graph.AutoRefresh = false;
             graph.Quality = System.Drawing.Drawing2D.SmoothingMode.HighSpeed;
-            graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE2D3D_SURFACES_XYZ_WIRE;
-            graph.WallsBackStyle = Super2d3dGraphLibrary.STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_GRID1;
+            graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE3D_XYZ_SURFACE;
+            graph.WallsBackStyle = Super2d3dGraphLibrary.STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_SOLID;
             graph.ShowDataTable = false;
             graph.ShowValues = false;
             graph.ShowXAxis = true;
@@ -1733,13 +1733,13 @@ namespace RALNOZA.ThreeDChartsPlugin
             // RefreshChart at the end.
             graph.AutoRefresh = false;
             graph.LicenseeIdentifier = "YOUR_LICENSEE_ID";
-            graph.BackStyle = Super2d3dGraphLibrary.STYLEBACKGROUND.STYLEBACKGROUND_COLOR;
-            graph.WallsBackStyle = Super2d3dGraphLibrary.STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_GRID3;
+            graph.BackStyle = Super2d3dGraphLibrary.STYLEBACKGROUND.STYLEBACKGROUND_SOLID;
+            graph.WallsBackStyle = Super2d3dGraphLibrary.STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_SOLID;
             graph.WallsBackColorPrincipal = System.Drawing.Color.White;
             graph.ShowDataTable = false;
             graph.ShowValues = false;
             graph.ShowLegend = false;
-            graph.SurfaceGradientType = Super2d3dGraphLibrary.SURFACE_GRADIENT_TYPE.SURFACE_GRADIENT_TYPE_CONTINUOUS_YWIRE;
+            graph.SurfaceGradientType = Super2d3dGraphLibrary.SURFACE_GRADIENT_TYPE.TWO_COLORS_HUE_GRADIENT;
             graph.SurfaceGradientHueStart = new Super2d3dGraphLibrary.HsbColorUtil(0, 0.5, 1);
             graph.SurfaceGradientHueEnd = new Super2d3dGraphLibrary.HsbColorUtil(360, 0.5, 1);
             graph.SetAllSeriesLineStyle(new Pen(Color.Black));
@@ -1754,7 +1754,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             graph.XAxisLabelsRotated = true;
             graph.XAxisTitle = "X Axis (" + xAxisParamName + ")";
             graph.XAxisNumericFormat = "N1";
-            graph.XAxisScaleMode = Super2d3dGraphLibrary.SCALEMODE.SCALEMODE_MINIMUM_MAXIMUM_USER;
+            graph.XAxisScaleMode = Super2d3dGraphLibrary.SCALEMODE.SCALEMODE_FIXED;
             GetMinAndMaxForXAxis(out min, out max);
             graph.XAxisScaleMinimum = min;
             graph.XAxisScaleMaximum = max;
@@ -1771,7 +1771,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             graph.ShowYAxis = true;
             graph.YAxisTitle = "Y-Axis (" + yAxisParamName + ")";
             graph.YAxisNumericFormat = "N1";
-            graph.YAxisScaleMode = Super2d3dGraphLibrary.SCALEMODE.SCALEMODE_MINIMUM_MAXIMUM_USER;
+            graph.YAxisScaleMode = Super2d3dGraphLibrary.SCALEMODE.SCALEMODE_FIXED;
             GetMinAndMaxForYAxis(out min, out max);
             // "auto" is matched case-insensitively anywhere in the text. An unparsable value shows
             // a message box and returns before the data source is set, so the graph keeps its
@@ -1811,7 +1811,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             graph.ZAxisLabelsRotated = true;
             graph.ZAxisTitle = "Z-Axis (" + ZaxisParamName + ")";
             graph.ZAxisNumericFormat = "N1";
-            graph.ZAxisScaleMode = Super2d3dGraphLibrary.SCALEMODE.SCALEMODE_MINIMUM_MAXIMUM_USER;
+            graph.ZAxisScaleMode = Super2d3dGraphLibrary.SCALEMODE.SCALEMODE_FIXED;
             GetMinAndMaxForZAxis(out min, out max);
             graph.ZAxisScaleMinimum = min;
             graph.ZAxisScaleMaximum = max;
@@ -1830,13 +1830,13 @@ namespace RALNOZA.ThreeDChartsPlugin
             // One row or fewer is drawn as 2D lines; more rows are drawn as a surface.
             if (IsData2D())
             {
-                graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE2D3D_LINES_XY_TEXT_SMALL;
+                graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE3D_XYZ_LINE;
             }
             else
             {
-                graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE2D3D_SURFACES_XYZ_WIRE_TEXT_SMALL;
+                graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE3D_XYZ_SURFACE;
             }
-            graph.DataSourceMode = Super2d3dGraphLibrary.DATASOURCE_SCHEME.DATASOURCE_SCHEME_GRID_SELECTED_ROWS;
+            graph.DataSourceMode = Super2d3dGraphLibrary.DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS;
 
             //Auto Chart Title formating logic
             if (cbEnableAutoChartTitle.Checked)
@@ -3598,7 +3598,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             this.graph.Size = new Size(655, 376);
             this.graph.SlantX = 30F;
             this.graph.SlantY = 30F;
-            this.graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE2D3D_BARS_XY;
+            this.graph.Style = Super2d3dGraphLibrary.STYLE2D3D.STYLE2D_BAR;
             this.graph.SurfaceBrushMaxBrightness = 100;
             this.graph.SurfaceBrushMinBrightness = 0;
             this.graph.SurfaceGradientHueEnd = null;
@@ -3618,10 +3618,10 @@ namespace RALNOZA.ThreeDChartsPlugin
             this.graph.ValuesFont = new Font("Verdana", 11F);
             this.graph.ValuesFormat = "N";
             this.graph.ValuesLocationStyle = default(Super2d3dGraphLibrary.STYLECAPTIONLOCATION);
-            this.graph.ValuesStyle = Super2d3dGraphLibrary.STYLECAPTION.STYLECAPTION_VALUES;
+            this.graph.ValuesStyle = Super2d3dGraphLibrary.STYLECAPTION.STYLECAPTION_ROUNDED_SQUARE;
             this.graph.WallsBackColorPrincipal = Color.FromArgb(228, 249, 255);
             this.graph.WallsBackColorSecondary = Color.FromArgb(201, 243, 255);
-            this.graph.WallsBackStyle = Super2d3dGraphLibrary.STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_COLOR;
+            this.graph.WallsBackStyle = Super2d3dGraphLibrary.STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_SOLID;
             this.graph.WallStyle = default(Super2d3dGraphLibrary.STYLEWALLS);
             this.graph.XAxisAngle = 0.3141593F;
             this.graph.XAxisColor = Color.Black;
