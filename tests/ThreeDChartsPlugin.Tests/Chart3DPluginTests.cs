@@ -3,6 +3,7 @@ using System.Collections;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using RALNOZA.ThreeDChartsPlugin;
 using Xunit;
@@ -21,10 +22,18 @@ namespace ThreeDChartsPlugin.Tests
         readonly string log;
         readonly Chart3DPlugin chart;
 
+        [DllImport("libc")]
+        static extern int symlink(string target, string link);
+
         public Chart3DPluginTests()
         {
             Directory.CreateDirectory(Path.Combine(scratch, "C:", "Talvavan", "QDART", "NPTConfig"));
             Environment.CurrentDirectory = scratch;
+            // Mono's path mapping (MONO_IOMAP) opens C:\a\b as C:/a/b but File.Exists looks for the
+            // literal name; a link from the mapped name to the literal one makes both one file, as
+            // on Windows.
+            foreach (string file in new[] { "NPTAutoPlotConfig.csv", "3DChartsPluginSettings.xml" })
+                symlink(@"../../../../C:\Talvavan\QDART\NPTConfig\" + file, "C:/Talvavan/QDART/NPTConfig/" + file);
             log = Path.Combine(scratch, "SN0001_1201_0930.xml");
             File.Copy(Path.Combine(RepoRoot(), "001_ThreeDChartsPlugin", "example", "SN0001_1201_0930.xml"), log);
             chart = new Chart3DPlugin();
@@ -86,7 +95,7 @@ namespace ThreeDChartsPlugin.Tests
             Configure("Vic_RxAGC");
 
             CheckedListBox list = Field<CheckedListBox>("checkedListBox_Aggressors");
-            Assert.Equal(new[] { "Agg2_State", "Agg_Chan_ULFreq" }, list.Items.Cast<string>().OrderBy(n => n));
+            Assert.Equal(new[] { "Agg_Chan_ULFreq", "Agg2_State" }, list.Items.Cast<string>());
             ArrayList names = new ArrayList(), values = new ArrayList();
             chart.GetPlugInConfigInfo(ref names, ref values);
             Assert.Equal(log, values[names.IndexOf("SuiteFileFolderName")]);
