@@ -42,6 +42,7 @@ namespace ThreeDChartsPlugin.Tests
         public void Dispose()
         {
             chart.Dispose();
+            Directory.Delete(scratch, true);
         }
 
         static string RepoRoot()
