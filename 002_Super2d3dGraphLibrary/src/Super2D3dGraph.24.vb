@@ -20,7 +20,7 @@ Partial Public Class Super2d3dGraph
     ''' is always a further darkening of c1/c2, at alpha 128 when blnSombraTransparente is set and
     ''' opaque otherwise.
     ''' </summary>
-    Protected Sub m_CalculateColorRampFromItem(ByRef serieIndex As Integer, ByRef itemIndex As Integer, ByRef c1 As Color, ByRef c2 As Color, ByRef c1a As Color, ByRef c2a As Color, ByRef blnSombraTransparente As Boolean, Optional ByRef percentage As Single = 0.2)
+    Protected Sub m_CalculateColorRampFromItem(ByRef serieIndex As Integer, ByRef itemIndex As Integer, ByRef c1 As Color, ByRef c2 As Color, ByRef c1a As Color, ByRef c2a As Color, Optional ByRef blnSombraTransparente As Boolean = False, Optional ByRef percentage As Single = 0.2)
         Dim c As Color
         If (m_blnIsPie() Or m_lngStyle = STYLE2D3D.STYLE2D_GANTT) And m_arrSeriesColor.Length > itemIndex Then
             c = Me.m_arrSeriesColor(itemIndex)

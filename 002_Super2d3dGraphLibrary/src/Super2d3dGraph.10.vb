@@ -393,9 +393,9 @@ Partial Public Class Super2d3dGraph
 		For i As Integer = 1 To m_Charts.Count
 			' Every chart, including the first, contributes to the widest left and right y axis.
 			' All charts then share these widths, so their plot areas line up.
-			intYAxisCurrentWidth = m_Charts.Item(i).YAxisCurrentWidth(Super2d3dGraph.STYLEYAXISLOCATION.STYLEYAXISLOCATION_LEFT)
+			intYAxisCurrentWidth = m_Charts.Item(i).YAxisCurrentWidth(STYLEYAXISLOCATION.STYLEYAXISLOCATION_LEFT)
 			intYAxisLeftWidth = Math.Max(intYAxisCurrentWidth, intYAxisLeftWidth)
-			intYAxisCurrentWidth = m_Charts.Item(i).YAxisCurrentWidth(Super2d3dGraph.STYLEYAXISLOCATION.STYLEYAXISLOCATION_RIGHT)
+			intYAxisCurrentWidth = m_Charts.Item(i).YAxisCurrentWidth(STYLEYAXISLOCATION.STYLEYAXISLOCATION_RIGHT)
 			intYAxisRightWidth = Math.Max(intYAxisCurrentWidth, intYAxisRightWidth)
 		Next
 		m_YAxisLeftWidth = intYAxisLeftWidth

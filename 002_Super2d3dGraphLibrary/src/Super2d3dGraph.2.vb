@@ -11,20 +11,6 @@ Partial Public Class Super2d3dGraph
     Inherits System.Windows.Forms.UserControl
     Implements System.ICloneable
 
-    Private values() As STYLE2D3D
-
-    Friend m_blnAutoRefresh As Boolean '//if you set to true, then graph is refreshed when user changes settings
-    Friend m_BultInDialogLanguage As LANGUAGE
-
-    Friend m_intMarginRight As Integer
-    Friend m_intMarginLeft As Integer
-    Friend m_intMarginTop As Integer
-    Friend m_intMarginBottom As Integer
-    Friend m_intShadowOffset As Integer
-    Friend m_ZoomTargetFactor As Single
-    Friend m_ZoomMode As ZOOM_MODE
-
-    Private f As Object
 
     Private Sub ContextMenu_SelectionValueAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Val reads only the leading number and always uses a period as the decimal point, so

@@ -235,11 +235,11 @@ Partial Public Class Super2d3dGraph
                             ' before it is stored.
                             If IsArray(valor) Then
                                 Select Case ChartThis.Style
-                                    Case Super2d3dGraph.STYLE2D3D.STYLE2D_CANDLESTICK
+                                    Case STYLE2D3D.STYLE2D_CANDLESTICK
                                         valorCell = CSng(valor(3) - valor(2))
-                                    Case Super2d3dGraph.STYLE2D3D.STYLE2D_HIGHLOWCLOSE
+                                    Case STYLE2D3D.STYLE2D_HIGHLOWCLOSE
                                         valorCell = CSng(valor(2))
-                                    Case Super2d3dGraph.STYLE2D3D.STYLE2D_HIGHLOW
+                                    Case STYLE2D3D.STYLE2D_HIGHLOW
                                         valorCell = CSng(valor(1) - valor(0))
                                     Case Else
                                         valorCell = CSng(valor(UBound(valor)))

@@ -193,13 +193,13 @@ Partial Public Class Super2d3dGraph
 	Private m_SurfaceBrushMaxBrightness As Integer = 100
 	Private m_sngSeriesGap As Single = 0.25F
 	Private m_blnSeriesFillStyleSet As Boolean = False
-	Private m_GaugeRangeColors() As Color = Nothing
+	Private m_GaugeRangeColors() As ArrayList = Nothing
 	Private m_GaugeTitles() As String = Nothing
 	Private m_GaugeTitlesFont As Font = New Font("Verdana", 10)
 	Private m_HotSpotHitTestPrecision As Integer = 10
 	Private m_GaugesScaleMode() As SCALEMODE = Nothing
-	Private m_GaugesScaleMinimum() As Double = Nothing
-	Private m_GaugesScaleMaximum() As Double = Nothing
+	Private m_GaugesScaleMinimum() As Single = Nothing
+	Private m_GaugesScaleMaximum() As Single = Nothing
 	Private m_GaugesNumericFormat() As String = Nothing
 	Private m_GaugesDividersCount() As Integer = Nothing
 	Private m_GaugesMin() As Double = Nothing

@@ -165,6 +165,21 @@ Imports System.Drawing.Drawing2D
 
     End Sub
 
+    ''' <summary>
+    ''' Caption whose marked point is its own position; the numeric value is read from the value.
+    ''' </summary>
+    Public Sub New(ByVal seriesIndex As Integer, ByVal itemIndex As Integer, ByVal sngPosX As Single, ByVal sngPosY As Single, ByVal value As Object)
+        Me.New(seriesIndex, itemIndex, sngPosX, sngPosY, value, sngPosX, sngPosY)
+    End Sub
+
+    Public Sub New(ByVal seriesIndex As Integer, ByVal itemIndex As Integer, ByVal sngPosX As Single, ByVal sngPosY As Single, ByVal value As Object, ByVal numericValue As Double)
+        Me.New(seriesIndex, itemIndex, sngPosX, sngPosY, CStr(value), numericValue, sngPosX, sngPosY, 0, 0)
+    End Sub
+
+    Public Sub New(ByVal seriesIndex As Integer, ByVal itemIndex As Integer, ByVal sngPosX As Single, ByVal sngPosY As Single, ByVal value As Object, ByVal sngHotSpotX As Single, ByVal sngHotSpotY As Single)
+        Me.New(seriesIndex, itemIndex, sngPosX, sngPosY, CStr(value), If(IsNumeric(value), CDbl(value), 0), sngHotSpotX, sngHotSpotY, 0, 0)
+    End Sub
+
     ReadOnly Property RECT() As Rectangle
         Get
             With m_path.GetBounds
@@ -259,6 +274,12 @@ Imports System.Drawing.Drawing2D
                 Return m_strValue
             End If
 
+        End Get
+    End Property
+
+    Default Public ReadOnly Property Item(ByVal strValueFormat As String) As String
+        Get
+            Return Value(strValueFormat)
         End Get
     End Property
 

@@ -1,0 +1,142 @@
+Imports System.Reflection
+
+Public Class ChartTests
+    Private Shared ReadOnly Green As Color = Color.FromArgb(0, 150, 0)
+
+    ''' <summary>A chart of one series in plain green, solid colours, no captions, drawn once.</summary>
+    Private Shared Function Draw(ByVal style As STYLE2D3D, ByVal serie As ArrayList, Optional ByVal series As Integer = 1) As Super2d3dGraph
+        Dim chart As New Super2d3dGraph
+        chart.AutoRefresh = False
+        chart.Style = style
+        chart.ShowSolidColors = True
+        chart.ShowLegend = False
+        chart.Calculation = CALCULATION.CALCULATION_NONE
+        chart.WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_TRANSPARENT
+        Dim data(series - 1) As ArrayList
+        Dim colours(series - 1) As Color
+        For i As Integer = 0 To series - 1
+            data(i) = serie : colours(i) = Green
+        Next
+        chart.Series = data
+        chart.SeriesColor = colours
+        chart.SetAllSeriesLineStyle(New Pen(Green, 3))
+        chart.ItemsLegend = New String() {"A", "B", "C", "D"}
+        chart.RefreshChart()
+        Return chart
+    End Function
+
+    Private Shared Function GreenPixels(ByVal chart As Super2d3dGraph) As Integer
+        Dim n As Integer
+        Dim bmp As Bitmap = chart.Image
+        For x As Integer = 0 To bmp.Width - 1 Step 2
+            For y As Integer = 0 To bmp.Height - 1 Step 2
+                Dim c As Color = bmp.GetPixel(x, y)
+                If c.G > 110 And c.R < 60 And c.B < 60 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    Private Shared Function Values(ParamArray items() As Object) As ArrayList
+        Return New ArrayList(items)
+    End Function
+
+    <Theory>
+    <InlineData(STYLE2D3D.STYLE2D_BAR)>
+    <InlineData(STYLE2D3D.STYLE2D_ACUM_FIXED)>
+    <InlineData(STYLE2D3D.STYLE2D_LINE)>
+    <InlineData(STYLE2D3D.STYLE2D_SPLINE)>
+    <InlineData(STYLE2D3D.STYLE2D_PIE)>
+    <InlineData(STYLE2D3D.STYLE2D_DOUGHNUT)>
+    <InlineData(STYLE2D3D.STYLE2D_STACKED_AREA)>
+    <InlineData(STYLE2D3D.STYLE2D_SPLINE_AREA)>
+    <InlineData(STYLE2D3D.STYLE2D_PYRAMID)>
+    <InlineData(STYLE2D3D.STYLE2D_CYLINDER)>
+    <InlineData(STYLE2D3D.STYLE2D_ROUNDED_BAR)>
+    <InlineData(STYLE2D3D.STYLE2D_GAUGE)>
+    <InlineData(STYLE2D3D.STYLE3D_COLUMN)>
+    <InlineData(STYLE2D3D.STYLE3D_STACKED_BAR)>
+    <InlineData(STYLE2D3D.STYLE3D_CYLINDER)>
+    <InlineData(STYLE2D3D.STYLE3D_PIE)>
+    <InlineData(STYLE2D3D.STYLE3D_LINE)>
+    <InlineData(STYLE2D3D.STYLE3D_SPLINE_STACKED_AREA)>
+    Public Sub NumberStylesDrawInTheSeriesColour(ByVal style As STYLE2D3D)
+        Dim chart As Super2d3dGraph = Draw(style, Values(10.0, 30.0, 20.0, 40.0))
+        Assert.True(GreenPixels(chart) > 100, style.ToString() & " drew " & GreenPixels(chart) & " green pixels")
+    End Sub
+
+    <Fact>
+    Public Sub ArrayStylesDrawInTheSeriesColour()
+        Dim sf As New SeriesFactory
+        sf.AddPoint(1, 10) : sf.AddPoint(2, 40) : sf.AddPoint(3, 25)
+        Assert.True(GreenPixels(Draw(STYLE2D3D.STYLE2D_XY_LINE, sf.Series(0))) > 100)
+        sf = New SeriesFactory
+        sf.AddBubble(1, 10, 5) : sf.AddBubble(2, 40, 9) : sf.AddBubble(3, 25, 2)
+        Assert.True(GreenPixels(Draw(STYLE2D3D.STYLE2D_BUBBLE, sf.Series(0))) > 100)
+        sf = New SeriesFactory
+        sf.AddHighLowOpenClose(40, 5, 10, 30) : sf.AddHighLowOpenClose(50, 15, 45, 20)
+        Assert.True(GreenPixels(Draw(STYLE2D3D.STYLE2D_CANDLESTICK, sf.Series(0))) > 100)
+        sf = New SeriesFactory
+        sf.AddTask(#1/1/2024#, #1/9/2024#, 0.4) : sf.AddTask(#1/5/2024#, #1/20/2024#, 0.8)
+        Dim gantt As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_GANTT, sf.Series(0))
+        Assert.True(GreenPixels(gantt) > 100)
+    End Sub
+
+    <Fact>
+    Public Sub ResetRestoresDefaultsAndKeepsDataUnlessCleared()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_LINE, Values(1.0, 2.0))
+        chart.Title = "Sales"
+        chart.Reset(False)
+        Assert.Equal(New Super2d3dGraph().Title, chart.Title)
+        Assert.Equal(STYLE2D3D.STYLE2D_BAR, chart.Style)
+        Assert.Equal(2, chart.Series(0).Count)
+        chart.Reset(True)
+        Assert.True(chart.Series Is Nothing OrElse chart.Series(0).Count <> 2)
+    End Sub
+
+    <Fact>
+    Public Sub CloneCopiesStyleAndData()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_PIE, Values(5.0, 7.0))
+        chart.Title = "Share"
+        Dim copy As Super2d3dGraph = CType(chart.Clone(), Super2d3dGraph)
+        Assert.Equal(STYLE2D3D.STYLE2D_PIE, copy.Style)
+        Assert.Equal("Share", copy.Title)
+        Assert.Equal(7.0, CDbl(copy.Series(0)(1)))
+    End Sub
+
+    Private Shared Function Field(ByVal chart As Super2d3dGraph, ByVal name As String) As Object
+        Return GetType(Super2d3dGraph).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(chart)
+    End Function
+
+    <Fact>
+    Public Sub ExtentsFollowTheScaleMode()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_BAR, Values(-5.0, 15.0, 5.0))
+        Assert.Equal(-5.0, CDbl(Field(chart, "m_dblSeriesMinY")))
+        Assert.Equal(20.0, CDbl(Field(chart, "m_dblSeriesRangeY")))
+        Assert.Equal(5.0, CDbl(Field(chart, "m_dblSeriesMiddleY")))
+        ' Stacked totals add the series point by point.
+        chart = Draw(STYLE2D3D.STYLE2D_ACUM_FIXED, Values(2.0, 3.0), 2)
+        Assert.Equal(6.0, CDbl(Field(chart, "m_dblSeriesMaxYAcum")))
+        chart.YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
+        chart.Series = New ArrayList() {Values(4.0, 8.0)}
+        Assert.Equal(0.0, CDbl(Field(chart, "m_dblSeriesMinY")))
+        ' X/Y points extend the X axis.
+        Dim sf As New SeriesFactory
+        sf.AddPoint(-2, 1) : sf.AddPoint(6, 3)
+        chart = Draw(STYLE2D3D.STYLE2D_XY, sf.Series(0))
+        Assert.Equal(8.0, CDbl(Field(chart, "m_dblSeriesRangeX")))
+    End Sub
+
+    <Fact>
+    Public Sub ValidateParametersPadsLegendsAndColours()
+        Dim chart As New Super2d3dGraph
+        chart.AutoRefresh = False
+        chart.Series = New ArrayList() {Values(1.0, 2.0, 3.0), Values(4.0, 5.0, 6.0)}
+        chart.ItemsLegend = New String() {"Jan"}
+        chart.SeriesColor = New Color() {Color.Red}
+        chart.ValidateParameters()
+        Assert.Equal(New String() {"Jan", "Item 2", "Item 3"}, chart.ItemsLegend)
+        Assert.Equal(2, chart.SeriesColor.Length)
+        Assert.Equal(Color.Red, chart.SeriesColor(0))
+    End Sub
+End Class
