@@ -604,9 +604,19 @@ Partial Public Class Super2d3dGraph
                 _g.FillPolygon(New SolidBrush(c1), front.ToArray())
                 _g.DrawPolygon(New Pen(c3), front.ToArray())
             End If
-            For k As Integer = 1 To edge.Length - 1
-                Dim seg As New Line3dRenderer(_g, RectangleF.FromLTRB(edge(k - 1).X, edge(k - 1).Y, edge(k).X, edge(k).Y), stepX, stepY, r, c2, c3)
-            Next
+            If blnSpline Then
+                ' One band along the whole curve, so its many short pieces show no seams.
+                Dim band As New List(Of PointF)(edge)
+                For k As Integer = edge.Length - 1 To 0 Step -1
+                    band.Add(New PointF(edge(k).X + stepX, edge(k).Y - stepY))
+                Next
+                _g.FillPolygon(New SolidBrush(c2), band.ToArray())
+                _g.DrawPolygon(New Pen(c3), band.ToArray())
+            Else
+                For k As Integer = 1 To edge.Length - 1
+                    Dim seg As New Line3dRenderer(_g, RectangleF.FromLTRB(edge(k - 1).X, edge(k - 1).Y, edge(k).X, edge(k).Y), stepX, stepY, r, c2, c3)
+                Next
+            End If
             m_AddPointCaptions(s, points, items, m_arrSeries(s))
         Next
         m_DrawGrid3d_End(r)
@@ -639,6 +649,7 @@ Partial Public Class Super2d3dGraph
             points.Add(New PointF(x, CSng(r.Bottom - (m_arrCalculation(i) - dblMin) / dblRange * r.Height)))
         Next
         If points.Count < 2 Then Exit Sub
+        If intKind <> 0 Then points.Sort(Function(a, b) a.X.CompareTo(b.X))
         m_DrawOpenLine(m_CalculationLineStyle, points.ToArray(), blnSpline)
     End Sub
 
