@@ -47,32 +47,4 @@ namespace OnDeviceTestCaseNs
         /// </summary>
         public List<string> ValueList { get; set; }
     }//Parameter
-
-    /// <summary>
-    /// A named, indexed group of parameters inside a test case, such as the aggressor or victim
-    /// group. An Index of 0 means the group was never filled in and is left out of the test case.
-    /// </summary>
-    public class ParameterGroup
-    {
-        /// <summary>
-        /// Starts with an empty list so callers can add parameters without a null check.
-        /// </summary>
-        public ParameterGroup()
-        {
-            this.parameters = new List<Parameter>();
-        }
-        /// <summary>
-        /// parameters for aggressor
-        /// </summary>
-        public List<Parameter> parameters { set; get; }
-
-        /// <summary>
-        /// Stays 0 until the converter assigns a group, and the converter checks that value to
-        /// decide whether to add the group.
-        /// </summary>
-        public int Index { get; set; }
-        public string group { get; set; }
-        public String Name { get; set; }
-
-    }
 }

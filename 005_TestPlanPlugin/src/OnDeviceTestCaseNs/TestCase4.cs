@@ -62,24 +62,6 @@ namespace OnDeviceTestCaseNs
         /// </summary>
         public List<Parameter> parameters { get; set; }
     }
-    public class Parameter
-    {
-        /// <summary>
-        /// Left empty for XmlSerializer, so Name and Value stay null until they are set.
-        /// </summary>
-        public Parameter()
-        {
-        }
-
-        public Parameter(string name, string value)
-        {
-            Name = name;
-            Value = value;
-        }
-
-        public string Name { get; set; }
-        public string Value { get; set; }
-    }
 
 
 

@@ -331,7 +331,7 @@ namespace TestPlanPlugin
                 testCaseFolderNode.AddTest("RFCal_QDART_InitializeDataLogging", "InitializeDataLogging");
 
                 // Power Supply
-                if (testCase.DevicePowerType == DevicePowerTypeEnum.External)
+                if (testCase.DevicePowerType == DevicePowerTypeEnum.PowerSupply)
                 {
                     // The supply step is added twice per case. Here output state 1 powers the
                     // phone. The cleanup copy uses 0, with the same limit, voltage and delay.
@@ -655,7 +655,7 @@ namespace TestPlanPlugin
                 if (testScriptTestNode == null)
                 {
                     // still didnt find it. Error, report and exit.
-                    System.Windows.MessageBox.Show("Test Node for " + testCaseName + " not found in dll. Tree creation failed.");
+                    System.Windows.Forms.MessageBox.Show("Test Node for " + testCaseName + " not found in dll. Tree creation failed.");
                     result = false;
                     qsprApp.Exit();
                     return;
@@ -769,9 +769,9 @@ namespace TestPlanPlugin
 
                 testScriptTestNode.SetTestParameter("Calibration Scan", testCase.JammerScan?1:0);
 
-                // Test and Fusion devices both map to target type 0. All other device types map to
+                // MSM/MDM and Fusion devices both map to target type 0. All other device types map to
                 // 1.
-                if (testCase.TargetDeviceType == TargetDeviceTypeEnum.Test || testCase.TargetDeviceType == TargetDeviceTypeEnum.Fusion)
+                if (testCase.TargetDeviceType == TargetDeviceTypeEnum.MSM_MDM || testCase.TargetDeviceType == TargetDeviceTypeEnum.Fusion)
                 {
                     testScriptTestNode.SetTestParameter("Target Device Type", 0);
                 }
@@ -781,7 +781,7 @@ namespace TestPlanPlugin
                 }
                 // A MeasAveragingType outside these three values leaves the parameter at the
                 // node's default.
-                if (testCase.MeasAveragingType == MeasAveragingTypeEnum.None)
+                if (testCase.MeasAveragingType == MeasAveragingTypeEnum.Mean)
                 {
                     testScriptTestNode.SetTestParameter("Meas Averaging Mode", 0);
                 }
@@ -795,7 +795,7 @@ namespace TestPlanPlugin
                 }
 
                 // The same applies to an FTM API type other than these two.
-                if (testCase.FTMAPIType == FTMAPI.DirectServicesTest)
+                if (testCase.FTMAPIType == FTMAPI.Legacy)
                 {
                     testScriptTestNode.SetTestParameter("FTM API Type", 0);
                 }
@@ -1672,7 +1672,7 @@ namespace TestPlanPlugin
                 }
 
                 // Power Supply Cleanup
-                if (testCase.DevicePowerType == DevicePowerTypeEnum.External)
+                if (testCase.DevicePowerType == DevicePowerTypeEnum.PowerSupply)
                 {
                     TestNode powerOffTest = testCaseFolderNode.AddTest("NPT_InitPowerSupply", "NPT_InitPowerSupply");
                     powerOffTest.SetTestParameter("Phone Poweroff Method", 1);
@@ -1766,7 +1766,7 @@ namespace TestPlanPlugin
             testNode.SetTestParameter("Aggressor1 Channel List", aggChans2);
             testNode.SetTestParameter("Aggressor ID", aggTechID2);
 
-            if (testCase.TargetDeviceType == TargetDeviceTypeEnum.Test || testCase.TargetDeviceType == TargetDeviceTypeEnum.Fusion)
+            if (testCase.TargetDeviceType == TargetDeviceTypeEnum.MSM_MDM || testCase.TargetDeviceType == TargetDeviceTypeEnum.Fusion)
             {
                 testNode.SetTestParameter("Target Device Type", 0);
             }
@@ -1775,7 +1775,7 @@ namespace TestPlanPlugin
                 testNode.SetTestParameter("Target Device Type", 1);
             }
 
-            if (testCase.FTMAPIType == FTMAPI.DirectServicesTest)
+            if (testCase.FTMAPIType == FTMAPI.Legacy)
             {
                 testNode.SetTestParameter("FTM API Type", 0);
             }
@@ -1852,7 +1852,7 @@ namespace TestPlanPlugin
                     // now check what we need to...
                     if (param.CompatibleConnID != null)
                     {
-                        include = include && (testCase.AggID.Split(' ')[1].Trim() == param.CompatibleConnID);
+                        include = include && (aggConnID2.Split(' ')[1].Trim() == param.CompatibleConnID);
                     }
                    
                     if (include)
@@ -1886,7 +1886,7 @@ namespace TestPlanPlugin
             testNode.SetTestParameter("Aggressor1 Channel List", aggChans3);
             testNode.SetTestParameter("Aggressor ID", aggTechID3);
 
-            if (testCase.TargetDeviceType == TargetDeviceTypeEnum.Test || testCase.TargetDeviceType == TargetDeviceTypeEnum.Fusion)
+            if (testCase.TargetDeviceType == TargetDeviceTypeEnum.MSM_MDM || testCase.TargetDeviceType == TargetDeviceTypeEnum.Fusion)
             {
                 testNode.SetTestParameter("Target Device Type", 0);
             }
@@ -1895,7 +1895,7 @@ namespace TestPlanPlugin
                 testNode.SetTestParameter("Target Device Type", 1);
             }
 
-            if (testCase.FTMAPIType == FTMAPI.DirectServicesTest)
+            if (testCase.FTMAPIType == FTMAPI.Legacy)
             {
                 testNode.SetTestParameter("FTM API Type", 0);
             }
@@ -1977,7 +1977,7 @@ namespace TestPlanPlugin
                     // now check what we need to...
                     if (param.CompatibleConnID != null)
                     {
-                        include = include && (testCase.AggID.Split(' ')[1].Trim() == param.CompatibleConnID);
+                        include = include && (aggConnID3.Split(' ')[1].Trim() == param.CompatibleConnID);
                     }
                     
                     if (include)

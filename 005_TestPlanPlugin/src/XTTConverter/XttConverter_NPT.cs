@@ -163,8 +163,8 @@ namespace XTTConverter
                     {
                         l2 = ((QC.QSPRTreeSchemaLibrary.FolderTest)t1).TestList;
 
-                        // The cast throws if a subfolder holds anything other than a hive test.
-                        foreach (QC.QSPRTreeSchemaLibrary.HiveTest t2 in l2)
+                        // Folders nested in a test case (the aggressor loop folders) are left out.
+                        foreach (QC.QSPRTreeSchemaLibrary.HiveTest t2 in l2.OfType<QC.QSPRTreeSchemaLibrary.HiveTest>())
                         {
                             if (t2.HiveProperties.TestName.Contains("NPT_") && t2.HiveProperties.TestName.Contains("vs"))
                             {
