@@ -72,6 +72,7 @@ namespace WindowsFormsApplication2
             {
                 tmp = qsr.ReadLine();
             } while ((!tmp.StartsWith("***")) && !ReachedEndOfFile());
+            lastLineRead = tmp;
             return tmp;
         }
 

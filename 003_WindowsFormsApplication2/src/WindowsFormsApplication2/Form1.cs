@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 using System.ComponentModel;
 using System.Text.RegularExpressions;
-using SplashLibrary;
 
 namespace WindowsFormsApplication2
 {
@@ -1390,8 +1389,8 @@ namespace WindowsFormsApplication2
                     HilightBox_Series_State HilightBoxLTE_FDD_Series = new HilightBox_Series_State(); // remove unassigned warning
                     HilightBox_Series_State HilightBoxLTE_TDD_MF_Series = new HilightBox_Series_State(); // remove unassigned warning
                     // Peeks without consuming so the two optional band boxes are read only when
-                    // the next line is not a "3333" or "****" delimiter. The peeked line is reused
-                    // as Last_Delimiter further down.
+                    // the next line is not a "3333" or "****" delimiter. The peeked line is then
+                    // read as the next delimiter further down.
                     string buffer = BsvReader.PeekLine();
                     if (!buffer.StartsWith("3333") && !buffer.StartsWith("****"))
                     {
@@ -1453,7 +1452,7 @@ namespace WindowsFormsApplication2
                     }
                     else
                     {
-                        Last_Delimiter = buffer;
+                        Last_Delimiter = BsvReader.ReadNextLine()[0];
                     }
                 } // 3333
                 if (Last_Delimiter == "3333")
@@ -1462,6 +1461,7 @@ namespace WindowsFormsApplication2
                     HilightBox_Series.HilightBox_Data.HilightBox_Name = "Wide Band Jammer";
                     HilightBox_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 255, 128, 0);
                     PlotState.HilightBoxList.Add(HilightBox_Series.HilightBox_Data);
+                    Last_Delimiter = BsvReader.ReadLine();
                 }
                 //==========================================================================================
                 if (Last_Delimiter == "******Start")    // if there is an annotation block, read it and store it.
@@ -1568,6 +1568,7 @@ namespace WindowsFormsApplication2
                     Annotation_State Annotation_Series = GetAnnotation(BsvReader);
                     if (Annotation_Series.Annotation.Annotation_strings.Count > 0)
                         PlotState.Annotations.Add(Annotation_Series.Annotation);
+                    Last_Delimiter = Annotation_Series.Last_Delimiter;
                 }
             } // -- end of while WHILE (!EoF)
             return true;
