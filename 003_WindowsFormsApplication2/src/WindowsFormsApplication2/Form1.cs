@@ -1448,11 +1448,11 @@ namespace WindowsFormsApplication2
                         HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Valid == true)
                     {
                         str = BsvReader.ReadNextLine();
-                        Last_Delimiter = str[0];
+                        Last_Delimiter = str?[0];
                     }
                     else
                     {
-                        Last_Delimiter = BsvReader.ReadNextLine()[0];
+                        Last_Delimiter = BsvReader.ReadNextLine()?[0];
                     }
                 } // 3333
                 if (Last_Delimiter == "3333")
