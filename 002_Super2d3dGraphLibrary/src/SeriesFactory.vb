@@ -122,9 +122,9 @@ Public Class SeriesFactory
         Dim mesh As New ArrayList
         For Each t As Integer() In tris
             If t(0) < n And t(1) < n And t(2) < n Then
-                For Each k As Integer In t
-                    mesh.Add(pts(k))
-                Next
+                ' Clockwise over x/z, as the quads of rows and columns in ascending order run, so
+                ' the triangle surface shows the same side of the data the quad surface shows.
+                mesh.Add(pts(t(0))) : mesh.Add(pts(t(2))) : mesh.Add(pts(t(1)))
             End If
         Next
         m_series(0) = mesh

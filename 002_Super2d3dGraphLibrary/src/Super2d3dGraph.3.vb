@@ -111,8 +111,8 @@ Partial Public Class Super2d3dGraph
 #Region "Properties"
     ''' <summary>
     ''' When zoom is enabled, turns every automatic axis scale into a fixed one, using the
-    ''' current series extremes. Zooming then works on stable ranges. Axes that are already
-    ''' fixed are left untouched. Doubles are narrowed to Single here, so very large or very
+    ''' current series extremes, which also become the scales ZoomRestore returns to. Zooming
+    ''' then works on stable ranges. Axes that are already fixed are left untouched. Doubles are narrowed to Single here, so very large or very
     ''' precise extremes lose digits.
     ''' </summary>
     Private Sub ValidateZoomScaleParameters()
@@ -122,6 +122,8 @@ Partial Public Class Super2d3dGraph
             m_XAxisScaleMaximumDateTime = m_XAxisMaxDateTime
             m_XAxisScaleMinimumNumeric = CSng(m_dblSeriesMinX)
             m_XAxisScaleMaximumNumeric = CSng(m_dblSeriesMaxX)
+            m_ZoomXAxisScaleMinOriginal = m_XAxisScaleMinimumNumeric
+            m_ZoomXAxisSCaleMaxOriginal = m_XAxisScaleMaximumNumeric
 
             ' Only the two date-time XY styles get FIXED_DATETIME. Every other style gets a
             ' numeric fixed X scale.
@@ -135,6 +137,8 @@ Partial Public Class Super2d3dGraph
         If m_YAxisScaleMode <> SCALEMODE.SCALEMODE_FIXED Then
             m_YAxisScaleMinimum = CSng(m_dblSeriesMinY)
             m_YAxisScaleMaximum = CSng(m_dblSeriesMaxY)
+            m_ZoomYAxisScaleMinOriginal = m_YAxisScaleMinimum
+            m_ZoomYAxisScaleMaxOriginal = m_YAxisScaleMaximum
 
             m_YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
         End If
@@ -142,6 +146,8 @@ Partial Public Class Super2d3dGraph
         If m_ZAxisScaleMode <> SCALEMODE.SCALEMODE_FIXED Then
             m_ZAxisScaleMinimumNumeric = CSng(m_dblSeriesMinZ)
             m_ZAxisScaleMaximumNumeric = CSng(m_dblSeriesMaxZ)
+            m_ZoomZAxisScaleMinOriginal = m_ZAxisScaleMinimumNumeric
+            m_ZoomZAxisScaleMaxOriginal = m_ZAxisScaleMaximumNumeric
 
             m_ZAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
         End If

@@ -13,26 +13,6 @@ Partial Public Class Super2d3dGraph
         Throw New NotImplementedException("m_DrawRadarGraph")
     End Sub
 
-    Private Sub m_DrawGridXYZ_Start(ByVal r As Rectangle, ByVal blnBack As Boolean, ByVal blnDraw As Boolean)
-        Throw New NotImplementedException("m_DrawGridXYZ_Start")
-    End Sub
-
-    Private Sub m_DrawGridXYZ_Box(ByVal r As Rectangle, ByVal blnDraw As Boolean)
-        Throw New NotImplementedException("m_DrawGridXYZ_Box")
-    End Sub
-
-    Friend Function m_transformToXY(ByVal r As Rectangle, ByVal z As Single, ByVal y As Single, ByVal x As Single) As PointF
-        Throw New NotImplementedException("m_transformToXY")
-    End Function
-
-    Friend Function m_transformVector(ByVal z As Single, ByVal y As Single, ByVal x As Single) As vector
-        Throw New NotImplementedException("m_transformVector")
-    End Function
-
-    Private Sub m_ZoomApply()
-        Throw New NotImplementedException("m_ZoomApply")
-    End Sub
-
     Private Sub m_DrawCalculationAverageSplineHorizontal(ByVal r As Rectangle)
         Throw New NotImplementedException("m_DrawCalculationAverageSplineHorizontal")
     End Sub
