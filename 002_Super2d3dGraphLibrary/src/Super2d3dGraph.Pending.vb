@@ -5,18 +5,6 @@ Partial Public Class Super2d3dGraph
     ' Members the X/Y/Z, horizontal, radar and zoom work (issue 5) and the menu work (issue 6)
     ' write; until then they stop here.
 
-    Private Sub m_RefreshGraphHorizontal(ByVal r As Rectangle)
-        Throw New NotImplementedException("m_RefreshGraphHorizontal")
-    End Sub
-
-    Private Sub m_DrawRadarGraph(ByVal r As Rectangle)
-        Throw New NotImplementedException("m_DrawRadarGraph")
-    End Sub
-
-    Private Sub m_DrawCalculationAverageSplineHorizontal(ByVal r As Rectangle)
-        Throw New NotImplementedException("m_DrawCalculationAverageSplineHorizontal")
-    End Sub
-
     ' The style, series and language setters call this on every change, so until the menu is
     ' built it leaves the control's menu as it is.
     Private Sub m_RefreshContextualMenu()
