@@ -28,6 +28,8 @@ Module Program
             chart.Image.Save(args(1), Imaging.ImageFormat.Png)
             Return
         End If
+        ' In the window the wheel zooms and a drag pans; on X/Y/Z charts a drag turns the box.
+        chart.ZoomEnabled = True
         Dim frm As New Form
         frm.Text = "Super2d3dGraph"
         frm.ClientSize = New Size(800, 600)

@@ -125,6 +125,21 @@ Partial Public Class Super2d3dGraph
         If m_blnXAxis Then m_XYZ_Axis(r, 0, New Single() {0, by, 1 - bz}, m_XAxisColor, m_XAxisValuesFont, m_XAxisTitle, m_XAxisTitleFont)
         If m_blnYAxis Then m_XYZ_Axis(r, 1, New Single() {1 - bx, 0, bz}, m_YAxisColor, m_YAxisValuesFont, m_YAxisTitle, m_YAxisTitleFont)
         If m_blnZAxis Then m_XYZ_Axis(r, 2, New Single() {1 - bx, by, 0}, m_ZAxisColor, m_ZAxisValuesFont, m_ZAxisTitle, m_ZAxisTitleFont)
+
+        ' Zoomed, the data reach past the narrowed scales: they are cut at the outline of the
+        ' box, which the three back walls cover, until m_DrawGridXYZ_Box.
+        If m_ZoomEnabled Then
+            Dim outline As New GraphicsPath(FillMode.Winding)
+            For Each w As Integer() In {New Integer() {bx, -1, -1}, New Integer() {-1, by, -1}, New Integer() {-1, -1, bz}}
+                Dim face As New List(Of PointF)
+                For Each uv As Integer() In {New Integer() {0, 0}, New Integer() {1, 0}, New Integer() {1, 1}, New Integer() {0, 1}}
+                    Dim c As New Queue(Of Integer)(uv)
+                    face.Add(m_XYZ_Corner(r, If(w(0) < 0, c.Dequeue(), w(0)), If(w(1) < 0, c.Dequeue(), w(1)), If(w(2) < 0, c.Dequeue(), w(2))))
+                Next
+                outline.AddPolygon(face.ToArray())
+            Next
+            _g.g.SetClip(outline)
+        End If
     End Sub
 
     ''' <summary>The side s of the box across the given axis, filled and divided along the other two.</summary>
@@ -204,10 +219,12 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     ''' <summary>
-    ''' Closes the box over the data: with boxed walls, the edges of the box not behind the data.
+    ''' Ends the cut of zoomed data and closes the box over the data: with boxed walls, its edges.
     ''' </summary>
     Private Sub m_DrawGridXYZ_Box(ByVal r As Rectangle, ByVal blnDraw As Boolean)
-        If Not blnDraw Or m_WallsStyle <> STYLEWALLS.STYLEWALLS_BOXED Or m_blnCompositeMode Then Exit Sub
+        If Not blnDraw Then Exit Sub
+        If m_ZoomEnabled Then _g.g.ResetClip()
+        If m_WallsStyle <> STYLEWALLS.STYLEWALLS_BOXED Or m_blnCompositeMode Then Exit Sub
         Dim pen As New Pen(m_YAxisColor)
         For c As Integer = 0 To 7
             For axis As Integer = 0 To 2
