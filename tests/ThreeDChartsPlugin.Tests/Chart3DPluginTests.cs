@@ -18,7 +18,6 @@ namespace ThreeDChartsPlugin.Tests
     public class Chart3DPluginTests : IDisposable
     {
         const string Test = "MultiRadioNoiseProfiler";
-        const string WaitsOnXyzDrawing = "waits on part 002 drawing XYZ surfaces and lines (issue 5)";
         const string ConfigFile = @"C:\Talvavan\QDART\NPTConfig\NPTAutoPlotConfig.csv";
         readonly string scratch = Path.Combine(Path.GetTempPath(), "charts3d-" + Guid.NewGuid().ToString("N"));
         readonly string log;
@@ -106,7 +105,7 @@ namespace ThreeDChartsPlugin.Tests
             Assert.Equal("Vic_RxAGC", values[names.IndexOf("YAxisParamName")]);
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void GenerateChartFillsTheSortedGridOfTheFirstCombinationAndTrackbarsPickAnother()
         {
             Configure("Vic_RxAGC");
@@ -123,7 +122,7 @@ namespace ThreeDChartsPlugin.Tests
             Assert.Equal("-102.2", Cell("1710", "1930"));
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void LegacyModeBuildsTheGridFromTheConverterRowsOfTheDataSet()
         {
             Configure("Vic_RxDelta", "MEASUREMENTS: Noise Profiler");
@@ -136,7 +135,7 @@ namespace ThreeDChartsPlugin.Tests
             Assert.Equal("1.8", Cell("1710", "1930"));
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void RedrawUsesTheTypedYLimits()
         {
             Configure("Vic_RxAGC");
@@ -150,7 +149,7 @@ namespace ThreeDChartsPlugin.Tests
             Assert.Equal(-70f, Graph("graph").YAxisScaleMaximum);
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void AutoPlotWritesTheDefaultChartsSplitByTheFileDiscriminators()
         {
             chart.AutoGenerateChart(log, null, null, true, true);
@@ -166,7 +165,7 @@ namespace ThreeDChartsPlugin.Tests
             }, Pngs(scratch));
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void AutoPlotTakesYLimitsForTheVictimTechnologyFromTheConfig()
         {
             File.WriteAllLines(ConfigFile, new[]
@@ -182,7 +181,7 @@ namespace ThreeDChartsPlugin.Tests
             Assert.Equal(2, Pngs(scratch).Length);
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void ProcessFolderSavesDefaultPlotsOrOneChartPerYName()
         {
             string input = Path.Combine(scratch, "in"), output = Path.Combine(scratch, "out");
@@ -223,7 +222,7 @@ namespace ThreeDChartsPlugin.Tests
             Assert.Empty(Pngs(scratch));
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void ResetUIClearsTheBoxesTheListAndTheGrid()
         {
             Configure("Vic_RxAGC");
@@ -237,7 +236,7 @@ namespace ThreeDChartsPlugin.Tests
             Assert.Equal(0, Grid.Rows.Count);
         }
 
-        [Fact(Skip = WaitsOnXyzDrawing)]
+        [Fact]
         public void GetChartDataReadsThePointsThatPlotChartPointsDraws()
         {
             string small = Path.Combine(scratch, "small.xml");
