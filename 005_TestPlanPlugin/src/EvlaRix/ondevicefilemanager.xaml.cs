@@ -1,4 +1,3 @@
-using QSPR_AutomationCustomTestPlanPlugin;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;

@@ -8,8 +8,6 @@ using System.Linq;
 using System.Runtime.CompilerServices;
 using System.Windows;
 using System.Windows.Controls;
-using QSPR.TaskAutomation;
-using QSPR.TRS;
 using System.ComponentModel;
 using System.Diagnostics;
 

@@ -4,10 +4,8 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Data;
 using System.Windows.Input;
-using CommonFunctions;
 using System.Windows.Threading;
 using System.ComponentModel;
-using QSPR.Automation;
 using EvlaRix;
 
 namespace TestPlanPlugin

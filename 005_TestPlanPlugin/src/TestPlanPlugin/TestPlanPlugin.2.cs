@@ -10,18 +10,15 @@ using System.Windows.Media;
 using System.Windows.Media.Media3D;
 using System.Windows.Media.Animation;
 using System.Runtime.CompilerServices;
-using QSPR.Automation.Interface;
-using OBVIRO.NPTPluginTestPlan;
 using System.Windows.Markup;
 using System.Security.Cryptography;
 using System.Windows.Documents;
-using QSPR.ExtensionMethods;
 
 namespace TestPlanPlugin
 {
     /// <summary> Interaction logic for TestPlanPlugin.xaml</summary>
 
-    public partial class TestPlanPlugin : UserControl, INotifyPropertyChanged, IComponentConnector, IStyleConnector
+    public partial class TestPlanPlugin : UserControl, INotifyPropertyChanged
     {
         /// <summary>
         /// Only the visible (filtered) rows are unticked. Rows hidden by the current filter keep
@@ -68,14 +65,13 @@ namespace TestPlanPlugin
         }
 
         /// <summary>
-        /// This uses the same list as CheckBox_TechChecked, so the first and second technology
-        /// boxes share one exclusive selection.
+        /// The second aggressor's technology boxes act as single choice in the same way.
         /// </summary>
         private void CheckBox_Tech2Checked(object sender, RoutedEventArgs e)
         {
             var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
-            foreach (var x in SelectionAggTech)
+            foreach (var x in SelectionAggTech2)
             {
                 if (x != checkbox)
                 {
@@ -325,6 +321,46 @@ namespace TestPlanPlugin
         {
             ButtonActionLabel = "Generating Execution Tree...";
             GenerateTestCaseFile(false, false);
+        }
+
+        /// <summary>
+        /// Writes the plan's cases as an execution tree, named after the plan, into the generated
+        /// trees folder and has the host open it (and run it when asked). For the phone, the tree
+        /// is named after the on-device file name and converted into the on-device XML folder.
+        /// </summary>
+        private void GenerateTestCaseFile(bool run, bool tree)
+        {
+            string name = tree ? textBoxPlanName.Text : tbOnDeviceFileName.Text;
+            TestPlan plan = CurrentPlan.Clone();
+            plan.TestPlanName = name;
+            plan.TestCases.AddRange(CurrentCases);
+
+            bool result;
+            string treeFolder = "C:\\Talvavan\\QDART\\NPT Plugin Generated Trees";
+            new TestTreeGenerator(plan, treeFolder, name + ".xtt", run, out result);
+            string treePath = System.IO.Path.Combine(treeFolder, name + ".xtt");
+            if (!result)
+            {
+                ButtonActionLabel = "Execution tree generation failed.";
+                ButtonActionLabel_OnDevice = "";
+            }
+            else if (tree)
+            {
+                ButtonActionLabel = "Execution tree generated: " + treePath;
+                if (OpenTreeDelegate != null)
+                    OpenTreeDelegate(treePath);
+                if (run && RunTreeDelegate != null)
+                    RunTreeDelegate();
+            }
+            else
+            {
+                System.Xml.Linq.XDocument doc = new XTTConverter.XttConverter_NPT().ConvertXttToXML(treePath);
+                System.IO.Directory.CreateDirectory(OnDeviceXMLFolder);
+                string xmlPath = System.IO.Path.Combine(OnDeviceXMLFolder, name + "_OnDevice.xml");
+                doc.Save(xmlPath);
+                ButtonActionLabel = "";
+                ButtonActionLabel_OnDevice = "On-device test cases written: " + xmlPath;
+            }
         }
 
         private void RowCheckBox_Checked(object sender, RoutedEventArgs e)

@@ -9,10 +9,6 @@ namespace TestPlanPlugin
 {
     public partial class TestPlanPlugin : UserControl, INotifyPropertyChanged
     {
-        public bool m_selfDesense;
-
-        public System.Collections.ObjectModel.ObservableCollection<TestCase> UnplannedCases { get; set; }
-
         /// <summary>
         /// Offers the values of the Targeted property that still fit every selection, in two
         /// stages. First each selected list narrows the cases, where any value in the list may
@@ -189,6 +185,31 @@ namespace TestPlanPlugin
 
             // An empty list means no value of Targeted fits every current selection together.
             return prietargeted;
+        }
+
+        /// <summary>
+        /// The Targeted property's value of each case, in case order; duplicates stay.
+        /// </summary>
+        private List<string> GetTargetedValues(FilterProperty Targeted, List<TestCase> cases)
+        {
+            Func<TestCase, string> value;
+            switch (Targeted)
+            {
+                case FilterProperty.VicTech: value = x => x.VicTech; break;
+                case FilterProperty.VicBand: value = x => x.VicBand; break;
+                case FilterProperty.AggBand: value = x => x.AggBand; break;
+                case FilterProperty.Chan: value = x => x.AggChans; break;
+                case FilterProperty.Bandwidth: value = x => x.Bandwidth; break;
+                case FilterProperty.AggBandwidth: value = x => x.AggBandwidth; break;
+                case FilterProperty.AggTech: value = x => x.AggTech; break;
+                case FilterProperty.ActiveSlot: value = x => x.ActiveSlot; break;
+                case FilterProperty.AggActiveSlot: value = x => x.AggActiveSlot; break;
+                case FilterProperty.ID: value = x => x.ID; break;
+                case FilterProperty.AggID: value = x => x.AggID; break;
+                case FilterProperty.PollType: value = x => x.PollType; break;
+                default: value = x => x.SelfDesense.ToString(); break;
+            }
+            return cases.Select(value).ToList();
         }
     }
 }

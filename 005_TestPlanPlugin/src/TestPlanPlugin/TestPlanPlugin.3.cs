@@ -5,9 +5,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Documents;
 using Microsoft.Win32;
-using QSPR.AutomationInterface;
-using QSPR.TreeSchema;
-using QSPRTreeSchemaLibrary;
 
 namespace TestPlanPlugin
 {

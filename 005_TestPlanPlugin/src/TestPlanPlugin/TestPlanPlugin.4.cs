@@ -13,8 +13,6 @@ using System.Windows.Xps.Packaging;
 using System.Windows.Xps.Serialization;
 using System.Collections.ObjectModel;
 using System.Windows.Threading;
-using QSPR.TreeSchema;
-using QSPRClient;
 
 
 namespace TestPlanPlugin

@@ -3,16 +3,12 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Controls;
 using Microsoft.Win32;
-using ACTest;
 using System.ComponentModel;
 using System.IO;
 using System.Diagnostics;
 using System.Windows;
 using System.Windows.Input;
 using System.Windows.Media;
-using ACTest.SafeMessageBox;
-using ACTest.RegistryCopyRename;
-using System.Windows.Controls.DataVisualization.Charting;
 
 
 

@@ -11,12 +11,6 @@ using EvlaRix;
 namespace TestPlanPlugin
 {
     /// <summary>
-    /// Parameterless, so the host decides which tree is opened and run; the plugin passes no
-    /// arguments.
-    /// </summary>
-    public delegate void OpenTreeDelegateType();
-    public delegate void RunTreeDelegateType();
-    /// <summary>
     /// GUI class for the test plan plugin.
     /// </summary>
     public partial class TestPlanPlugin : System.Windows.Controls.UserControl, INotifyPropertyChanged
@@ -116,10 +110,5 @@ namespace TestPlanPlugin
         private ObservableCollection<CheckedListBoxItem> selectionID3;
         private ObservableCollection<CheckedListBoxItem> selectionPollType3;
         #endregion data
-
-        /// <summary>
-        /// Notify the GUI that the selected projects have changed.
-        /// </summary>
-        public event PropertyChangedEventHandler PropertyChanged;
     }
 }

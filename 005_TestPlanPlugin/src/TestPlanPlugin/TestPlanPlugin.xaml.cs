@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Collections.ObjectModel;
 using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
@@ -7,8 +8,6 @@ using System.Windows.Documents;
 using System.Windows.Markup;
 using System.ComponentModel;
 using System.Windows.Threading;
-using S_QSPRinterface;
-using S_QSPRinterface.Plugins;
 
 namespace TestPlanPlugin
 {
@@ -243,7 +242,35 @@ namespace TestPlanPlugin
             OnPropertyChanged("SelectionSCELL4Band");
             OnPropertyChanged("SelectionSCELL5Band");
         }
-    
+
+        /// <summary>
+        /// The second and third aggressors' lists, narrowed over their own cases in the same way.
+        /// </summary>
+        private void UpdateSelectionBoxes2()
+        {
+            UpdateAggOnlySelectionBoxes(UnplannedAgg2Cases, SelectionAggTech2, SelectionAggBand2, SelectionChan2, SelectionBandwidth2, SelectionActiveSlot2, SelectionID2, SelectionPollType2);
+        }
+
+        private void UpdateSelectionBoxes3()
+        {
+            UpdateAggOnlySelectionBoxes(UnplannedAgg3Cases, SelectionAggTech3, SelectionAggBand3, SelectionChan3, SelectionBandwidth3, SelectionActiveSlot3, SelectionID3, SelectionPollType3);
+        }
+
+        /// <summary>
+        /// Each list (tech, band, channels, bandwidth, active slot, ID, poll type) keeps the values
+        /// found among the cases that match the checked boxes of every other list.
+        /// </summary>
+        private void UpdateAggOnlySelectionBoxes(IEnumerable<AggOnlyTestCase> cases, params ObservableCollection<CheckedListBoxItem>[] lists)
+        {
+            Func<AggOnlyTestCase, string>[] values = { x => x.AggTech, x => x.AggBand, x => x.AggChans, x => x.Bandwidth, x => x.ActiveSlot, x => x.ID, x => x.PollType };
+            List<string>[] checkedItems = lists.Select(list => list.Where(x => x.IsChecked).Select(x => x.Item).ToList()).ToArray();
+            for (int i = 0; i < lists.Length; i++)
+            {
+                var matching = cases.Where(c => Enumerable.Range(0, lists.Length).All(j => j == i || checkedItems[j].Count == 0 || checkedItems[j].Contains(values[j](c))));
+                UpdateFilter(matching.Select(values[i]).Where(x => x != string.Empty).Distinct().ToList(), lists[i], false);
+            }
+        }
+
         private void UpdateNumRBs(List<string> bandWidths)
         {
             if (bandWidths.Count == 1)

@@ -1,6 +1,4 @@
 using OnDeviceTestCaseNs;
-using QSPR;
-using ReadXmlTestCases;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -14,7 +12,6 @@ using System.Windows.Documents;
 using System.Windows.Markup;
 using System.IO;
 using System.Windows.Forms;
-using XmlTestCaseFile;
 using XTTConverter;
 
 namespace XTTConverterWPF
