@@ -1,6 +1,8 @@
 // Stand-in for the test-manager host's plug-in interface (QC.QTMInterface): the base class a
-// test-result plug-in derives from and the message and configuration types the host hands it.
+// test-result or test-tree plug-in derives from and the message and configuration types the
+// host and the plug-in hand each other.
 // The host itself is not part of this project; this only lets a plug-in be built and driven.
+using System;
 using System.Collections;
 using System.Windows.Forms;
 
@@ -19,6 +21,48 @@ namespace QC.QTMInterface
         public abstract void OnMsg(ArrayList mList);
 
         public abstract ConfigInfo PlugInConfigInfo { get; set; }
+    }
+
+    /// <summary>
+    /// A test-tree plug-in is a control the host shows; it sends its requests to the host through
+    /// OnTTDPluginHandler, which passes them on to whoever subscribed to TTDPluginHandler.
+    /// </summary>
+    public abstract class TTDPlugIn : UserControl
+    {
+        public event EventHandler<TTDPluginEventArgs> TTDPluginHandler;
+
+        public abstract string Caption { get; }
+
+        public abstract bool Closing();
+
+        protected void OnTTDPluginHandler(object sender, TTDPluginEventArgs e)
+        {
+            if (TTDPluginHandler != null)
+                TTDPluginHandler(sender, e);
+        }
+    }
+
+    /// <summary>
+    /// One request to the host: Key names it, Message carries its argument.
+    /// </summary>
+    public class TTDPluginEventArgs : EventArgs
+    {
+        public CallbackCategory MessageCategory { get; set; }
+        public object Message { get; set; }
+        public string Key { get; set; }
+    }
+
+    public enum CallbackCategory
+    {
+        Fail
+    }
+
+    /// <summary>
+    /// What a "Run Tree" request runs the tree for.
+    /// </summary>
+    public class RunTreeInfo
+    {
+        public string UUT_SN { get; set; }
     }
 
     /// <summary>

@@ -1,6 +1,8 @@
 using System;
 using System.IO;
+using System.Linq;
 using ADBHelper;
+using EvlaRix;
 using TestPlanPlugin;
 using Xunit;
 
@@ -32,13 +34,43 @@ namespace TestPlanPluginTests
             Assert.Equal(newer ? Path.Combine(scratch, "share", installer) : "", path);
         }
 
+        // The adb stand-in serves each folder under ADB_STANDIN_ROOT as one phone.
+        static void UsePhonesIn(string root)
+        {
+            string repository = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."));
+            Environment.SetEnvironmentVariable("PATH", Path.Combine(repository, "stubs", "adb") + Path.PathSeparator + Environment.GetEnvironmentVariable("PATH"));
+            Environment.SetEnvironmentVariable("ADB_STANDIN_ROOT", root);
+        }
+
+        [Fact]
+        public void FileManager_ListsTheReportFoldersOnThePhoneAndOnThePC()
+        {
+            UsePhonesIn(scratch);
+            string run = Path.Combine(scratch, "NPT0002", "sdcard", "npt", "report", "Run1");
+            Directory.CreateDirectory(run);
+            File.WriteAllText(Path.Combine(run, "result.xml"), "<r />");
+            File.WriteAllText(Path.Combine(run, "trace.log"), "");
+            string pc = Path.Combine(scratch, "pc");
+            Directory.CreateDirectory(Path.Combine(pc, "Run1"));
+            File.WriteAllText(Path.Combine(pc, "Run1", "result.xml"), "<r />");
+            File.WriteAllText(Path.Combine(pc, "notes.txt"), "");
+
+            var device = (Folder_Item)new ItemProvider_LA().GetItems("NPT0002", "/sdcard/npt/report/").Single();
+            Assert.Equal(new[] { "Run1", "/sdcard/npt/report/Run1" }, new[] { device.Name, device.Path });
+            Assert.Equal(new[] { "/sdcard/npt/report/Run1/result.xml", "/sdcard/npt/report/Run1/trace.log" },
+                         device.Items.Select(i => i.Path));
+
+            var onPC = new ItemProvider_PC().GetItems(pc);
+            Assert.Equal(new[] { "Run1", "notes.txt" }, onPC.Select(i => i.Name));
+            Assert.Equal(Path.Combine(pc, "Run1", "result.xml"), ((Folder_Item)onPC[0]).Items.Single().Path);
+            Assert.IsType<File_Item>(onPC[1]);
+            Assert.Empty(new ItemProvider_PC().GetItems(Path.Combine(pc, "missing")));
+        }
+
         [Fact]
         public void ADB_ListsThePhoneAndPushesListsAndDeletesAFile()
         {
-            // The adb stand-in serves each folder under ADB_STANDIN_ROOT as one phone.
-            string repository = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."));
-            Environment.SetEnvironmentVariable("PATH", Path.Combine(repository, "stubs", "adb") + Path.PathSeparator + Environment.GetEnvironmentVariable("PATH"));
-            Environment.SetEnvironmentVariable("ADB_STANDIN_ROOT", scratch);
+            UsePhonesIn(scratch);
             Directory.CreateDirectory(Path.Combine(scratch, "NPT0001", "system"));
             File.WriteAllText(Path.Combine(scratch, "NPT0001", "system", "build.prop"), "ro.product.model=SDM855\n");
             string testCases = Path.Combine(scratch, "NPT0001", "sdcard", "NPT", "testcases");

@@ -522,14 +522,16 @@ namespace EvlaRix
                 sno = ((cbDevicesitemXML)cbDevices.SelectionBoxItem).Sno;
             }));
 
+            bool offline = false;
             this.Dispatcher.Invoke(new Action(() =>
             {
-                if (((cbDevicesitemXML)cbDevices.SelectionBoxItem).IsOffline)
-                {
-                    FileListStale = false;
-                    return;
-                }
+                offline = ((cbDevicesitemXML)cbDevices.SelectionBoxItem).IsOffline;
             }));
+            if (offline)
+            {
+                FileListStale = false;
+                return;
+            }
 
             IsBusy = true;
             BnDownLoadOutputIsEnabled = false;
@@ -724,7 +726,7 @@ namespace EvlaRix
                             StatusLabelContent = "Please Wait, Creating HTML for File #" + count;
                             string html = ConvertXMLToHTML(item.destinationPath, this.StyleSheet);
 
-                            string OutputHTMLFile = item.destinationPath.Replace("xml", "html");
+                            string OutputHTMLFile = Path.ChangeExtension(item.destinationPath, ".html");
                             File.WriteAllText(OutputHTMLFile, html);
                         }
                     }

@@ -27,9 +27,9 @@ namespace TestPlanPlugin
         {
 
             // The style is looked up before InitializeComponent, so the resource keyed by
-            // typeof(UserControl) has to be reachable from the application resources. If it is
-            // not, FindResource throws and construction fails.
-            Style = (Style)FindResource(typeof(UserControl));
+            // typeof(UserControl) comes from the host's application resources; a host without one
+            // (the Windows Forms wrapper) leaves the default style.
+            Style = (Style)TryFindResource(typeof(UserControl));
             InitializeComponent();
 
             // The control is its own DataContext, so the XAML binds straight to these properties
@@ -82,9 +82,6 @@ namespace TestPlanPlugin
 
             PluginStatus = "Initialization Complete";
 
-            // MultiTechProperties is assigned last, after PopulateElements and the selection-box
-            // setup, so nothing called earlier in the constructor can rely on it being set.
-            MultiTechProperties = new List<EvlaRix.MultiTechCAViewModel>();
 
         }
 
@@ -162,19 +159,19 @@ namespace TestPlanPlugin
 
         public ObservableCollection<string> DLCASelectionContents
         {
-            get;
-            private set;
+            get { return dlcaSelectionContents; }
+            private set { dlcaSelectionContents = value; OnPropertyChanged("DLCASelectionContents"); }
         }
 
         public ObservableCollection<string> ULCASelectionContents
         {
-            get;
-            private set;
+            get { return ulcaSelectionContents; }
+            private set { ulcaSelectionContents = value; OnPropertyChanged("ULCASelectionContents"); }
         }
         public ObservableCollection<string> TestCaseTypeSelectionContents
         {
-            get;
-            private set;
+            get { return testCaseTypeSelectionContents; }
+            private set { testCaseTypeSelectionContents = value; OnPropertyChanged("TestCaseTypeSelectionContents"); }
         }
 
         /// <summary>
@@ -475,10 +472,7 @@ namespace TestPlanPlugin
             set
             {
                 buttonActionLabel = value;
-                // The name raised here starts with a lowercase b and so is not the property name
-                // ButtonActionLabel. A binding on ButtonActionLabel does not refresh from this
-                // notification.
-                OnPropertyChanged("buttonActionLabel");
+                OnPropertyChanged("ButtonActionLabel");
             }
         }
 
@@ -495,9 +489,7 @@ namespace TestPlanPlugin
             set
             {
                 buttonActionLabel1 = value;
-                // Like the one above, the raised name differs in case from the property
-                // ButtonActionLabel1.
-                OnPropertyChanged("buttonActionLabel1");
+                OnPropertyChanged("ButtonActionLabel1");
             }
         }
         public String ButtonActionLabel_OnDevice

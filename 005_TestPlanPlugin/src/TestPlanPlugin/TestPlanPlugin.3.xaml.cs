@@ -411,10 +411,10 @@ namespace TestPlanPlugin
 
             // Header
             gridHeader = new Grid { Name = "gridHeader" };
-            Button buttonTestPlanDLLUpdate = new Button();
+            Button buttonTestPlanDLLUpdate = new Button { Content = "Test Plan Update" };
             buttonTestPlanDLLUpdate.Click += ButtonTestPlanDLLUpdate_Click;
             labelTestPlanDLLUpdate = new Label { Name = "labelTestPlanDLLUpdate" };
-            Button buttonTestExecutionDLLUpdate = new Button();
+            Button buttonTestExecutionDLLUpdate = new Button { Content = "Test Execution Update" };
             buttonTestExecutionDLLUpdate.Click += ButtonTestExecutionDLLUpdate_Click;
             labelTestExecutionDLLUpdate = new Label { Name = "labelTestExecutionDLLUpdate" };
             AddChildren(gridHeader, buttonTestPlanDLLUpdate, labelTestPlanDLLUpdate, buttonTestExecutionDLLUpdate, labelTestExecutionDLLUpdate);
@@ -505,7 +505,7 @@ namespace TestPlanPlugin
             textBoxNumRBs = new TextBox { Name = "textBoxNumRBs" };
             textBoxNumRBs.LostFocus += projectProperty_LostFocus;
             ClearbuttonAlignmentgrid = new Grid { Name = "ClearbuttonAlignmentgrid" };
-            buttonClearCheckedSelections = new Button { Name = "buttonClearCheckedSelections" };
+            buttonClearCheckedSelections = new Button { Name = "buttonClearCheckedSelections", Content = "Clear" };
             buttonClearCheckedSelections.Click += buttonClearCheckedSelections_Click;
             AddChildren(ClearbuttonAlignmentgrid, buttonClearCheckedSelections);
             spMultiTechProperties = new StackPanel { Name = "spMultiTechProperties" };
@@ -549,7 +549,7 @@ namespace TestPlanPlugin
             labelAggIsMIMO = new Label { Name = "labelAggIsMIMO" };
             checkBoxAggrMIMO = new CheckBox { Name = "checkBoxAggrMIMO" };
             ClearbuttonAgg1Alignmentgrid = new Grid { Name = "ClearbuttonAgg1Alignmentgrid" };
-            buttonClearCheckedAggSelections = new Button { Name = "buttonClearCheckedAggSelections" };
+            buttonClearCheckedAggSelections = new Button { Name = "buttonClearCheckedAggSelections", Content = "Clear" };
             buttonClearCheckedAggSelections.Click += buttonClearCheckedAggSelections_Click;
             AddChildren(ClearbuttonAgg1Alignmentgrid, buttonClearCheckedAggSelections);
             AddChildren(gridSelectionColumnsAgg1, labelAggrTech, labelAggrBand, labelAggBandwidth, labelAggrId, labelPollType,
@@ -574,13 +574,14 @@ namespace TestPlanPlugin
             textBoxNumRBsAgg2 = new TextBox { Name = "textBoxNumRBsAgg2" };
             textBoxNumRBsAgg2.LostFocus += projectProperty_LostFocus;
             itemsControlAggrTech2 = new ItemsControl { Name = "itemsControlAggrTech2" };
+            itemsControlAggrTech2.ItemTemplate = CreateCheckBoxTemplate(CheckBox_Tech2Checked, CheckBox_Tech2Unchecked);
             itemsControlAggrBand2 = new ItemsControl { Name = "itemsControlAggrBand2" };
             itemsControlBandwidth2 = new ItemsControl { Name = "itemsControlBandwidth2" };
             itemsControlActiveSlot2 = new ItemsControl { Name = "itemsControlActiveSlot2" };
             itemsControlID2 = new ItemsControl { Name = "itemsControlID2" };
             itemsControlPollType2 = new ItemsControl { Name = "itemsControlPollType2" };
             ClearbuttonAgg2Alignmentgrid = new Grid { Name = "ClearbuttonAgg2Alignmentgrid" };
-            buttonClearCheckedAgg2Selections = new Button { Name = "buttonClearCheckedAgg2Selections" };
+            buttonClearCheckedAgg2Selections = new Button { Name = "buttonClearCheckedAgg2Selections", Content = "Clear" };
             buttonClearCheckedAgg2Selections.Click += buttonClearCheckedAgg2Selections_Click;
             AddChildren(ClearbuttonAgg2Alignmentgrid, buttonClearCheckedAgg2Selections);
             AddChildren(gridSelectionColumnsAgg2, labelAggrTech2, labelAggrBand2, labelBandwidth2, labelStation2, labelID2,
@@ -610,7 +611,7 @@ namespace TestPlanPlugin
             itemsControlID3 = new ItemsControl { Name = "itemsControlID3" };
             itemsControlPollType3 = new ItemsControl { Name = "itemsControlPollType3" };
             ClearbuttonAgg3Alignmentgrid = new Grid { Name = "ClearbuttonAgg3Alignmentgrid" };
-            buttonClearCheckedAgg3Selections = new Button { Name = "buttonClearCheckedAgg3Selections" };
+            buttonClearCheckedAgg3Selections = new Button { Name = "buttonClearCheckedAgg3Selections", Content = "Clear" };
             buttonClearCheckedAgg3Selections.Click += buttonClearCheckedAgg3Selections_Click;
             AddChildren(ClearbuttonAgg3Alignmentgrid, buttonClearCheckedAgg3Selections);
             AddChildren(gridSelectionColumnsAgg3, labelAggrTech3, labelAggrBand3, labelBandwidth3, labelStation3, labelID3,
@@ -618,7 +619,7 @@ namespace TestPlanPlugin
                 itemsControlAggrTech3, itemsControlAggrBand3, itemsControlBandwidth3, itemsControlActiveSlot3,
                 itemsControlID3, itemsControlPollType3, ClearbuttonAgg3Alignmentgrid);
 
-            buttonAddTestCases = new Button { Name = "buttonAddTestCases" };
+            buttonAddTestCases = new Button { Name = "buttonAddTestCases", Content = "Add Test Cases" };
             buttonAddTestCases.Click += buttonAddTestCases_Click;
             labelSelectionNotes = new Label { Name = "labelSelectionNotes" };
             AddChildren(gridSelectionColumnsAndNotes, gridSelectionMisc, gridSelectionColumnsVic, gridSelectionColumnsAgg1,
@@ -629,11 +630,11 @@ namespace TestPlanPlugin
             groupBoxTestCases = new GroupBox { Name = "groupBoxTestCases" };
             gridTestCases = new Grid { Name = "gridTestCases" };
             gridModficationButtons = new Grid { Name = "gridModficationButtons" };
-            buttonDeleteCases = new Button { Name = "buttonDeleteCases" };
+            buttonDeleteCases = new Button { Name = "buttonDeleteCases", Content = "Delete Checked" };
             buttonDeleteCases.Click += buttonDeleteCases_Click;
-            buttonLoadTetsPlan = new Button { Name = "buttonLoadTetsPlan" };
+            buttonLoadTetsPlan = new Button { Name = "buttonLoadTetsPlan", Content = "Load Test Plan" };
             buttonLoadTetsPlan.Click += buttonLoadTetsPlan_Click;
-            buttonSaveTestPlan = new Button { Name = "buttonSaveTestPlan" };
+            buttonSaveTestPlan = new Button { Name = "buttonSaveTestPlan", Content = "Save Test Plan" };
             buttonSaveTestPlan.Click += buttonSaveTestPlan_Click;
             AddChildren(gridModficationButtons, buttonDeleteCases, buttonLoadTetsPlan, buttonSaveTestPlan);
             dataGridTestCases = new DataGrid { Name = "dataGridTestCases" };
@@ -646,7 +647,7 @@ namespace TestPlanPlugin
             dataGridTestCases.Columns.Add(new DataGridTemplateColumn
             {
                 Header = checkBoxHeaderMaster,
-                CellTemplate = CreateCheckBoxTemplate(RowCheckBox_Checked, RowCheckBox_Unchecked)
+                CellTemplate = CreateCheckBoxTemplate(RowCheckBox_Checked, RowCheckBox_Unchecked, null)
             });
             AddChildren(gridTestCases, gridModficationButtons, dataGridTestCases);
             groupBoxTestCases.Content = gridTestCases;
@@ -659,14 +660,16 @@ namespace TestPlanPlugin
             img = new Image { Name = "img" };
             gridTestPlanProperties = new Grid { Name = "gridTestPlanProperties" };
             labelPlanName = new Label { Name = "labelPlanName" };
-            buttonGenerateTree = new Button { Name = "buttonGenerateTree" };
+            buttonGenerateTree = new Button { Name = "buttonGenerateTree", Content = "Generate Tree" };
             buttonGenerateTree.Click += buttonGenerateTree_Click;
-            buttonOpenTreeFolder = new Button { Name = "buttonOpenTreeFolder" };
+            buttonOpenTreeFolder = new Button { Name = "buttonOpenTreeFolder", Content = "Open Tree Folder" };
             buttonOpenTreeFolder.Click += buttonOpenTreeFolder_Click;
+            Button buttonGenerateAndRunTree = new Button { Content = "Generate and Run Tree" };
+            buttonGenerateAndRunTree.Click += buttonGenerateAndRunTree_Click;
             labelStatusMessage1 = new Label { Name = "labelStatusMessage1" };
             textBoxPlanName = new TextBox { Name = "textBoxPlanName" };
             textBoxPlanName.LostFocus += projectProperty_LostFocus;
-            AddChildren(gridTestPlanProperties, labelPlanName, buttonGenerateTree, buttonOpenTreeFolder, labelStatusMessage1, textBoxPlanName);
+            AddChildren(gridTestPlanProperties, labelPlanName, buttonGenerateTree, buttonGenerateAndRunTree, buttonOpenTreeFolder, labelStatusMessage1, textBoxPlanName);
             tabItem1.Header = img;
             tabItem1.Content = gridTestPlanProperties;
 
@@ -674,14 +677,14 @@ namespace TestPlanPlugin
             img1 = new Image { Name = "img1" };
             grid1 = new Grid { Name = "grid1" };
             label1 = new Label { Name = "label1" };
-            buttonGenerateXML = new Button { Name = "buttonGenerateXML" };
+            buttonGenerateXML = new Button { Name = "buttonGenerateXML", Content = "Generate XML" };
             buttonGenerateXML.Click += buttonGenerateXML_Click;
             label2 = new Label { Name = "label2" };
-            button5 = new Button { Name = "button5" };
+            button5 = new Button { Name = "button5", Content = "XTT to XML Converter" };
             button5.Click += XTTConverter_Click;
             tbOnDeviceFileName = new TextBox { Name = "tbOnDeviceFileName" };
             tbOnDeviceFileName.LostFocus += projectProperty_LostFocus;
-            button4 = new Button { Name = "button4" };
+            button4 = new Button { Name = "button4", Content = "On-Device File Manager" };
             button4.Click += bnSyncFiles_Click;
             img4 = new Image { Name = "img4" };
             AddChildren(grid1, label1, buttonGenerateXML, label2, button5, tbOnDeviceFileName, button4, img4);
@@ -705,9 +708,10 @@ namespace TestPlanPlugin
             TECH = new ComboBox { Name = "TECH" };
             VCOComboBox = new ComboBox { Name = "VCOComboBox" };
             MIMO = new ComboBox { Name = "MIMO" };
-            buttonGenerateTestPlan = new Button { Name = "buttonGenerateTestPlan" };
+            buttonGenerateTestPlan = new Button { Name = "buttonGenerateTestPlan", Content = "Generate Test Plan" };
             buttonGenerateTestPlan.Click += buttonLoadPRD_Click;
-            buttonOpenTestPlanFolder = new Button { Name = "buttonOpenTestPlanFolder" };
+            buttonGenerateTestPlan.Click += buttonGenerateTestPlan_Click;
+            buttonOpenTestPlanFolder = new Button { Name = "buttonOpenTestPlanFolder", Content = "Open Test Plan Folder" };
             buttonOpenTestPlanFolder.Click += buttonOpenTestPlanFolder_Click;
             labelStatusMessage2 = new Label { Name = "labelStatusMessage2" };
             AddChildren(generateTestPlanProperties, OutputFileName, textBoxOututFileName, VCOLabel, MIMOLabel, labelDeviceName,
@@ -719,13 +723,13 @@ namespace TestPlanPlugin
             generateOTestPlanProperties = new Grid { Name = "generateOTestPlanProperties" };
             labelRFCPath = new Label { Name = "labelRFCPath" };
             labelSpurtoolPath = new Label { Name = "labelSpurtoolPath" };
-            buttonLoadRFCXml = new Button { Name = "buttonLoadRFCXml" };
+            buttonLoadRFCXml = new Button { Name = "buttonLoadRFCXml", Content = "Load RFC" };
             buttonLoadRFCXml.Click += buttonLoadRFC_Click;
-            buttonLoadSpurToolData = new Button { Name = "buttonLoadSpurToolData" };
+            buttonLoadSpurToolData = new Button { Name = "buttonLoadSpurToolData", Content = "Load Spur Tool Data" };
             buttonLoadSpurToolData.Click += buttonLoadSpur_Click;
-            buttonGenerateOTestPlan = new Button { Name = "buttonGenerateOTestPlan" };
+            buttonGenerateOTestPlan = new Button { Name = "buttonGenerateOTestPlan", Content = "Generate Test Plan" };
             buttonGenerateOTestPlan.Click += buttonLoadSpurChart_Click;
-            buttonOpenOTestPlanFolder = new Button { Name = "buttonOpenOTestPlanFolder" };
+            buttonOpenOTestPlanFolder = new Button { Name = "buttonOpenOTestPlanFolder", Content = "Open Test Plan Folder" };
             buttonOpenOTestPlanFolder.Click += buttonOpenOTestPlanFolder_Click;
             labelStatusMessage3 = new Label { Name = "labelStatusMessage3" };
             AddChildren(generateOTestPlanProperties, labelRFCPath, labelSpurtoolPath, buttonLoadRFCXml, buttonLoadSpurToolData,
@@ -738,20 +742,76 @@ namespace TestPlanPlugin
             tabControl1.Items.Add(tabItem4);
             groupBoxTestPlanProperties.Content = tabControl1;
 
+            // Contents, bindings and the selection lists' options
+            this.Resources.Add("SelectionBoxStyle", new Style(typeof(ComboBox)));
+            this.Resources.Add("CheckBoxDataTemplate", CreateCheckBoxTemplate(null, null, "MultiTechCheckBoxStyle"));
+            grdMultiTechProperties.ColumnDefinitions.Add(new ColumnDefinition { Width = GridLength.Auto });
+            for (int row = 0; row < 8; row++)
+                grdMultiTechProperties.RowDefinitions.Add(new RowDefinition { Height = GridLength.Auto });
+            DeviceTypeComboBox.ItemsSource = new[] { "MSM/MDM", "APQ", "Fusion" };
+            DevicePowerTypeComboBox.ItemsSource = new[] { "Power Supply(GPIB)", "Battery" };
+            AveragingTypeComboBox.ItemsSource = new[] { "Mean", "95thPercentile", "Max" };
+            AggCountcomboBox.ItemsSource = new[] { "Not Used", "2", "3" };
+            TestCaseTypeSelectcomboBox.SetBinding(ItemsControl.ItemsSourceProperty, "TestCaseTypeSelectionContents");
+            DLCASelectcomboBox.SetBinding(ItemsControl.ItemsSourceProperty, "DLCASelectionContents");
+            ULCASelectcomboBox.SetBinding(ItemsControl.ItemsSourceProperty, "ULCASelectionContents");
+            labelStatusMessage.SetBinding(ContentControl.ContentProperty, "PluginStatus");
+            labelSelectionNotes.SetBinding(ContentControl.ContentProperty, "SelectionNotes");
+            labelStatusMessage1.SetBinding(ContentControl.ContentProperty, "ButtonActionLabel");
+            label2.SetBinding(ContentControl.ContentProperty, "ButtonActionLabel_OnDevice");
+            labelPlanName.Content = "Plan Name";
+            textBoxPlanName.Text = _planName;
+            dataGridTestCases.SetBinding(ItemsControl.ItemsSourceProperty, "CurrentCases");
+            foreach (var box in new[] { new { Box = textBoxVoltage, Path = "Voltage" }, new { Box = textBoxStartRBs, Path = "StartRBs" },
+                new { Box = textBoxNumRBs, Path = "NumRBs" }, new { Box = AggtextBoxStartRBs, Path = "StartRBs1" },
+                new { Box = AggtextBoxNumRBs, Path = "NumRBs1" }, new { Box = textBoxStartRBsAgg2, Path = "StartRBs2" },
+                new { Box = textBoxNumRBsAgg2, Path = "NumRBs2" }, new { Box = textBoxStartRBsAgg3, Path = "StartRBs3" },
+                new { Box = textBoxNumRBsAgg3, Path = "NumRBs3" }, new { Box = AggtextBoxBeamId, Path = "AggrBeamId" } })
+                box.Box.SetBinding(TextBox.TextProperty, "CurrentPlan." + box.Path);
+            checkBoxAggrMIMO.SetBinding(ToggleButton.IsCheckedProperty, "CurrentPlan.IsAggrMIMO");
+            foreach (var list in new[] {
+                new { List = itemsControlVicTech, Options = "SelectionVicTech" }, new { List = itemsControlVicBand, Options = "SelectionVicBand" },
+                new { List = itemsControlSCELL2Band, Options = "SelectionSCELL2Band" }, new { List = itemsControlSCELL3Band, Options = "SelectionSCELL3Band" },
+                new { List = itemsControlSCELL4Band, Options = "SelectionSCELL4Band" }, new { List = itemsControlSCELL5Band, Options = "SelectionSCELL5Band" },
+                new { List = itemsControlBandwidth, Options = "SelectionBandwidth" }, new { List = itemsControlActiveSlot, Options = "SelectionActiveSlot" },
+                new { List = itemsControlID, Options = "SelectionID" }, new { List = itemsControlAggrTech, Options = "SelectionAggTech" },
+                new { List = itemsControlAggrBand, Options = "SelectionAggBand" }, new { List = itemsControlAggBandwidth, Options = "SelectionAggBandwidth" },
+                new { List = itemsControlAggID, Options = "SelectionAggID" }, new { List = itemsControlPollType, Options = "SelectionPollType" },
+                new { List = itemsControlAggActiveSlot, Options = "SelectionAggActiveSlot" },
+                new { List = itemsControlAggrTech2, Options = "SelectionAggTech2" }, new { List = itemsControlAggrBand2, Options = "SelectionAggBand2" },
+                new { List = itemsControlBandwidth2, Options = "SelectionBandwidth2" }, new { List = itemsControlActiveSlot2, Options = "SelectionActiveSlot2" },
+                new { List = itemsControlID2, Options = "SelectionID2" }, new { List = itemsControlPollType2, Options = "SelectionPollType2" },
+                new { List = itemsControlAggrTech3, Options = "SelectionAggTech3" }, new { List = itemsControlAggrBand3, Options = "SelectionAggBand3" },
+                new { List = itemsControlBandwidth3, Options = "SelectionBandwidth3" }, new { List = itemsControlActiveSlot3, Options = "SelectionActiveSlot3" },
+                new { List = itemsControlID3, Options = "SelectionID3" }, new { List = itemsControlPollType3, Options = "SelectionPollType3" } })
+            {
+                list.List.SetBinding(ItemsControl.ItemsSourceProperty, list.Options);
+                if (list.List.ItemTemplate == null)
+                    list.List.ItemTemplate = CreateCheckBoxTemplate(null, null);
+            }
+            Loaded += eh_LoadUserControl;
+
             StackPanel layoutRoot = new StackPanel();
             AddChildren(layoutRoot, groupBoxStatus, gridHeader, groupBoxAddTestCases, groupBoxTestCases, groupBoxTestPlanProperties);
             this.Content = layoutRoot;
         }
 
         /// <summary>
-        /// Creates an item template holding a check box with the given handlers
+        /// Creates an item template holding a check box bound to the item's IsChecked and showing
+        /// its Item, with the given handlers and style (by default the one that refreshes the
+        /// filters).
         /// </summary>
-        private static DataTemplate CreateCheckBoxTemplate(RoutedEventHandler checkedHandler, RoutedEventHandler uncheckedHandler)
+        private static DataTemplate CreateCheckBoxTemplate(RoutedEventHandler checkedHandler, RoutedEventHandler uncheckedHandler, string styleKey = "GenCheckBoxStyle")
         {
             // Each item gets its own check box from this factory, so every item in a list shares
             // the same handlers.
             FrameworkElementFactory checkBox = new FrameworkElementFactory(typeof(CheckBox));
-            checkBox.AddHandler(ToggleButton.CheckedEvent, checkedHandler);
+            checkBox.SetBinding(ToggleButton.IsCheckedProperty, new System.Windows.Data.Binding("IsChecked") { Mode = System.Windows.Data.BindingMode.TwoWay });
+            checkBox.SetBinding(ContentControl.ContentProperty, new System.Windows.Data.Binding("Item"));
+            if (styleKey != null)
+                checkBox.SetResourceReference(FrameworkElement.StyleProperty, styleKey);
+            if (checkedHandler != null)
+                checkBox.AddHandler(ToggleButton.CheckedEvent, checkedHandler);
             // The unchecked handler is optional. With null, unchecking raises nothing from the
             // template.
             if (uncheckedHandler != null)
@@ -760,13 +820,20 @@ namespace TestPlanPlugin
         }
 
         /// <summary>
-        /// Children are added in argument order, which is also their z-order when they overlap
-        /// within the panel.
+        /// Children are added in argument order; in a grid each takes the next column.
         /// </summary>
         private static void AddChildren(Panel panel, params UIElement[] children)
         {
             foreach (UIElement child in children)
+            {
+                Grid grid = panel as Grid;
+                if (grid != null)
+                {
+                    grid.ColumnDefinitions.Add(new ColumnDefinition { Width = GridLength.Auto });
+                    Grid.SetColumn(child, grid.ColumnDefinitions.Count - 1);
+                }
                 panel.Children.Add(child);
+            }
         }
 
         #endregion

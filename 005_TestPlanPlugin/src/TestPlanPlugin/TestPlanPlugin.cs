@@ -40,7 +40,7 @@ namespace TestPlanPlugin
         public string ULCACarriers;
 
         // local Variable used for multitech charachteristics, where some items has multiple multitech 
-        private List<MultiTechCAViewModel> MultiTechProperties;
+        private List<MultiTechCAViewModel> MultiTechProperties = new List<MultiTechCAViewModel>();
         // Variables that are bound to the GUI controls.
         private ObservableCollection<string> planStatusValues;
         private ObservableCollection<ProjectStub> projectStubs;
@@ -55,6 +55,9 @@ namespace TestPlanPlugin
         private ObservableCollection<AggOnlyTestCase> unplannedAgg2Cases;
         private ObservableCollection<AggOnlyTestCase> unplannedAgg3Cases;
         private ObservableCollection<string> caBands;
+        private ObservableCollection<string> dlcaSelectionContents;
+        private ObservableCollection<string> ulcaSelectionContents;
+        private ObservableCollection<string> testCaseTypeSelectionContents;
 
         /// <summary>
         /// The current and loaded plans, and their cases, are held as separate fields so both can
