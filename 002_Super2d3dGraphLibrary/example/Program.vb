@@ -1,6 +1,7 @@
 ' The chart control's example: a window showing the library's sample chart in the style named
 ' on the command line (a STYLE2D3D name, e.g. STYLE2D_BAR); with a file name after it, saves
-' the chart as PNG and exits.
+' the chart and exits: as SVG text for a .svg name, as an animated GIF for a .gif name, else as
+' PNG.
 Module Program
     Sub Main(ByVal args As String())
         Dim chart As New Super2d3dGraph
@@ -25,7 +26,11 @@ Module Program
         End If
         chart.RefreshChart()
         If args.Length > 1 Then
-            chart.Image.Save(args(1), Imaging.ImageFormat.Png)
+            Select Case IO.Path.GetExtension(args(1)).ToLowerInvariant()
+                Case ".svg" : IO.File.WriteAllText(args(1), chart.CreateSVG(True))
+                Case ".gif" : chart.CreateAnimatedGIF(10, 10, True, STYLEANIMATION.STYLEANIMATION_RISE).Save(args(1), Imaging.ImageFormat.Gif)
+                Case Else : chart.Image.Save(args(1), Imaging.ImageFormat.Png)
+            End Select
             Return
         End If
         Dim frm As New Form

@@ -187,9 +187,9 @@ Public Class CustomGraphics
     End Function
 
     Public Sub FillBubble(ByVal bs As Brush, ByVal r As Rectangle)
-        ' In svgMode the brush must be a PathGradientBrush, or the cast throws before anything is
-        ' drawn on screen.
-        If _svgMode Then _svg.FillBubble(CType(bs, PathGradientBrush), r)
+        ' A plain brush is recorded as a plain ellipse.
+        If _svgMode AndAlso TypeOf bs Is PathGradientBrush Then _svg.FillBubble(CType(bs, PathGradientBrush), r)
+        If _svgMode AndAlso TypeOf bs Is SolidBrush Then _svg.FillEllipse(CType(bs, SolidBrush).Color, r)
         _g.FillEllipse(bs, r)
     End Sub
     Public Sub FillEllipse(ByVal bs As SolidBrush, ByVal r As Rectangle)

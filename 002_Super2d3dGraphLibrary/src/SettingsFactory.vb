@@ -24,9 +24,10 @@ Public Class SettingsFactory
 
 
   ''' <summary>
-  ''' This emits a VB date literal #M/D/YYYY# and drops the time of day.
+  ''' This emits a VB date literal #M/D/YYYY# (a new DateTime in C#) and drops the time of day.
   ''' </summary>
   Private Function m_WriteDateTime(ByVal d As DateTime) As String
+    If lang = CODE_LANGUAGE.CSHARP Then Return "new DateTime(" & d.Year & ", " & d.Month & ", " & d.Day & ")"
     Return "#" & d.Month & "/" & d.Day & "/" & d.Year & "#"
   End Function
 
@@ -165,13 +166,13 @@ Public Class SettingsFactory
         Case "Pen"
           pen = CType(obj, Pen)
           s = s & " type=""" & type.Name & """ color=""" & pen.Color.ToArgb & """ width=""" & pen.Width & """"
-          code = code & "" & newKW & " Pen(Color.FromArgb(" & pen.Color.ToArgb & "), " & pen.Width & ")"
+          code = code & "" & newKW & " Pen(Color.FromArgb(" & pen.Color.ToArgb & "), " & m_WriteNumber(pen.Width) & "F)"
 
         Case "Font"
           f = CType(obj, Font)
           ' Only family and size are recorded, and the font is rebuilt from those two alone.
-          s = s & " type=""" & type.Name & """ family=""" & f.FontFamily.ToString & """ size=""" & m_WriteNumber(f.Size) & """"
-          code = code & "" & newKW & " Font(""" & f.FontFamily.ToString & """, " & m_WriteNumber(f.Size) & ")"
+          s = s & " type=""" & type.Name & """ family=""" & f.FontFamily.Name & """ size=""" & m_WriteNumber(f.Size) & """"
+          code = code & "" & newKW & " Font(""" & f.FontFamily.Name & """, " & m_WriteNumber(f.Size) & "F)"
 
         Case "String"
           ' Escaping keeps quotes, ampersands and angle brackets from breaking the attribute.
@@ -184,19 +185,19 @@ Public Class SettingsFactory
 
         Case "Single", "Double"
           ' Same comma-to-period rule. Val in m_ReadObject always reads the period as the decimal
-          ' separator, so the value round-trips under any culture.
-          s = s & " type=""" & type.Name & """ value=""" & obj.ToString.Replace(",", ".") & """"
-          code = code & m_WriteNumber(obj.ToString)
+          ' separator, so the value round-trips under any culture; "R" keeps every digit.
+          s = s & " type=""" & type.Name & """ value=""" & CType(obj, IFormattable).ToString("R", Nothing).Replace(",", ".") & """"
+          code = code & m_WriteNumber(CType(obj, IFormattable).ToString("R", Nothing)) & IIf(type.Name = "Single", "F", "")
 
         Case "Boolean"
           s = s & " type=""" & type.Name & """"
           If CType(obj, Boolean) Then
             ' Booleans are stored as -1 or 0, and m_ReadObject treats only "-1" as True.
             s = s & " value=""-1"""
-            code = code & "True"
+            code = code & IIf(lang = CODE_LANGUAGE.VBNET, "True", "true")
           Else
             s = s & " value=""0"""
-            code = code & "False"
+            code = code & IIf(lang = CODE_LANGUAGE.VBNET, "False", "false")
           End If
 
         Case "Size"
@@ -442,13 +443,19 @@ Public Class SettingsFactory
           Next
           Return al
 
-        Case "Object[]"
+        Case "Object[]", "Double[]"
           Dim count As Integer
 
           count = Integer.Parse(xr.GetAttribute("count"))
           ReDim array(count - 1)
           Call m_ReadArray("array", xr, array)
-          Return array
+          If type = "Object[]" Then Return array
+          ' Points of X/Y, bubble and other multi-value series are Double arrays.
+          Dim numbers(count - 1) As Double
+          For i = 1 To count
+            numbers(i - 1) = CDbl(array(i - 1))
+          Next
+          Return numbers
 
         Case "SolidBrush"
           Dim brush As System.Drawing.SolidBrush
@@ -612,7 +619,7 @@ Public Class SettingsFactory
               Select Case type
                 Case "Pen" : ReDim pens(length) : m_ReadArray(name, xr, pens) : value = pens
                 Case "Single" : ReDim singles(length) : m_ReadArray(name, xr, singles) : value = singles
-                Case "Image" : ReDim images(length) : m_ReadArray(name, xr, images)
+                Case "Image" : ReDim images(length) : m_ReadArray(name, xr, images) : value = images
                 Case "String" : ReDim strings(length) : m_ReadArray(name, xr, strings) : value = strings
                 Case "ArrayList" : ReDim arrays(length) : m_ReadArray(name, xr, arrays) : value = arrays
                 Case "Brush" : ReDim brushes(length) : m_ReadArray(name, xr, brushes) : value = brushes
@@ -646,14 +653,15 @@ Public Class SettingsFactory
 
   Public Sub Apply(ByVal settings As String, Optional ByVal discardData As Boolean = True)
     Dim b As Byte()
-    Dim ae As ASCIIEncoding
+    Dim ae As Encoding
     Dim s As String
 
     b = System.Convert.FromBase64String(settings)
-    ae = New ASCIIEncoding()
+    ae = Encoding.GetEncoding("ISO-8859-1")
     ' Reset runs first because only settings that differ from a new chart's defaults are ever
-    ' saved. Anything absent from the text must fall back to its default.
-    _chart.Reset(discardData)
+    ' saved. Anything absent from the text must fall back to its default. The chart keeps its
+    ' own data unless the settings bring theirs.
+    _chart.Reset(Not discardData)
     ' If the payload cannot be decompressed, DecompressByte gives Nothing and GetString throws,
     ' after Reset has already run.
     s = ae.GetString(DecompressByte(b))
@@ -661,15 +669,15 @@ Public Class SettingsFactory
   End Sub
 
   ''' <summary>
-  ''' Returns Base64 of gzip-compressed ASCII XML, the form Apply expects.
+  ''' Returns Base64 of gzip-compressed ISO-8859-1 XML, the form Apply expects.
   ''' </summary>
   Public Function GetSettings(Optional ByVal discardData As Boolean = True) As String
     Dim b As Byte()
-    Dim ae As ASCIIEncoding
+    Dim ae As Encoding
 
     m_Collect(discardData)
 
-    ae = New ASCIIEncoding()
+    ae = Encoding.GetEncoding("ISO-8859-1")
     b = ae.GetBytes(s)
     Return Convert.ToBase64String(CompressByte(b))
   End Function
@@ -733,7 +741,7 @@ Public Class SettingsFactory
           Case STYLE2D3D.STYLE2D_XY, STYLE2D3D.STYLE2D_XY_SPLINE
             result = result & "  sf.AddPoint(" & m_WriteNumber(_chart.Series(i - 1)(c - 1)(0)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ")"
           Case STYLE2D3D.STYLE2D_XY_SPLINE_DEV
-            result = result & "  sf.AddPoint(" & m_WriteNumber(_chart.Series(i - 1)(c - 1)(0)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ")"
+            result = result & "  sf.AddPoint(" & m_WriteNumber(_chart.Series(i - 1)(c - 1)(0)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(2)) & ")"
           Case Else
             result = result & "  sf.AddValue(" & m_WriteNumber(_chart.Series(i - 1)(c - 1)) & ")"
         End Select

@@ -457,7 +457,7 @@ Partial Public Class Super2d3dGraph
             ' Values are drawn only on the final frame. Because that frame sets the flag back to
             ' True, the original setting survives the loop.
             If blnMostrarValores Then Me.m_blnShowValues = (i = intFrames)
-            Me.m_AnimateOne(percentageOneFrame, percentageOneFrame, style, 1)
+            Me.m_AnimateOne(percentageOneFrame, percentageOneFrame, style, 1, False)
             percentageOneFrame = percentageOneFrame + 100 / intFrames
             Dim q As New ImageQuantization.OctreeQuantizer(255, 8)
 
@@ -467,8 +467,14 @@ Partial Public Class Super2d3dGraph
             arr = binImagen.ToArray
             ' The first 13 bytes of the first frame's encoding are written once. Every frame then
             ' adds its own byte ranges.
+            ' The encoder may put a graphic control block before the image descriptor and a
+            ' local palette after it; the frame's data starts after both.
+            Dim intDescriptor As Integer = If(arr(781) = 33, 789, 781)
+            Dim intData As Integer = intDescriptor + 10
+            If (arr(intDescriptor + 9) And 128) <> 0 Then intData += 3 << ((arr(intDescriptor + 9) And 7) + 1)
             If i = 0 Then
                 arr(10) = arr(10) - 128
+                arr(4) = 57 ' GIF89a: the version that holds the blocks below
 
                 binWriter.Write(arr, 0, 13)
 
@@ -477,24 +483,23 @@ Partial Public Class Super2d3dGraph
 
             End If
             binWriter.Write(arrSpeed, 0, 8)
-            arr(798) = 135
-            binWriter.Write(arr, 789, 10)
+            arr(intDescriptor + 9) = 135
+            binWriter.Write(arr, intDescriptor, 10)
 
             binWriter.Write(arr, 13, 768) 'colores
-            ' Each frame's last byte is left out, and one ";" is written after the final frame
-            ' only.
-            binWriter.Write(arr, 799, arr.Length - 800)
+            ' Each frame's last byte (the trailer) is left out, and one trailer byte is written
+            ' after the final frame only.
+            binWriter.Write(arr, intData, arr.Length - intData - 1)
 
             'Fin
-            If i = intFrames Then binWriter.Write(";")
+            If i = intFrames Then binWriter.Write(CByte(59))
             ' Reusing the buffer requires emptying it, otherwise the next Save appends to this
             ' frame's bytes.
             binImagen.SetLength(0)
         Next
+        ' The image reads its frames from the stream as it needs them, so the stream stays open.
         CreateAnimatedGIF = Image.FromStream(binSalida)
-
-
-        binWriter.Close()
+        m_RefreshGraph(True)
     End Function
 
     Public Sub SampleData()

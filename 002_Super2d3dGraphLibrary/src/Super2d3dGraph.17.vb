@@ -115,7 +115,7 @@ Partial Public Class Super2d3dGraph
                     ' join into one ring segment when the figure is closed.
                     gp.AddArc(rectInner, sngStartAngle + sngExtentAngle, -sngExtentAngle)
                     gp.CloseFigure()
-                    _g.g.FillPath(New LinearGradientBrush(rectbigoriginal, clrCenter1, clrCenter2, LinearGradientMode.Vertical), gp)
+                    _g.FillPath(New LinearGradientBrush(rectbigoriginal, clrCenter1, clrCenter2, LinearGradientMode.Vertical), gp)
                     ' Restore the unshifted circle before the next slice.
                     rectbigoriginal = rectOriginal
 
@@ -171,9 +171,9 @@ Partial Public Class Super2d3dGraph
 
                     gp.CloseFigure()
 
-                    _g.g.FillPath(New LinearGradientBrush(rectbig, clrBack1, clrBack2, LinearGradientMode.Vertical), gp)
+                    _g.FillPath(New LinearGradientBrush(rectbig, clrBack1, clrBack2, LinearGradientMode.Vertical), gp)
                     Dim penBorder As New Pen(clrCenter1)
-                    _g.g.DrawPath(penBorder, gp)
+                    _g.DrawPath(penBorder, gp)
                     ' Captions below are placed relative to the unshifted circle. The hot zone
                     ' path keeps the shifted shape.
                     rectbig = rectOriginal
@@ -336,9 +336,9 @@ Partial Public Class Super2d3dGraph
                         ' Side layers use the second colour pair and the top face uses the
                         ' first.
                         If iPie > 0 Then
-                            _g.g.FillPie(New LinearGradientBrush(rectOriginal, clrBack2, clrCenter2, LinearGradientMode.Vertical), rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
+                            _g.FillPie(New LinearGradientBrush(rectOriginal, clrBack2, clrCenter2, LinearGradientMode.Vertical), rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
                         Else
-                            _g.g.FillPie(New LinearGradientBrush(rectOriginal, clrBack1, clrCenter1, LinearGradientMode.Vertical), rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
+                            _g.FillPie(New LinearGradientBrush(rectOriginal, clrBack1, clrCenter1, LinearGradientMode.Vertical), rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
                         End If
 
                         ' Captions, border and hot spot are added only on the top face. When
@@ -347,7 +347,7 @@ Partial Public Class Super2d3dGraph
                         If iPie <> m_intDepth AndAlso iPie = 0 AndAlso (m_blnShowValues Or m_blnHotSpots) Then
                             ' A transparent border pen means no outline is drawn.
                             If Not m_PieBorderStyle.Color = Color.Transparent Then
-                                _g.g.DrawPie(m_PieBorderStyle, rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
+                                _g.DrawPie(m_PieBorderStyle, rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
                             End If
                             Dim x As Single = Cos(sngStartAngle * PI / 180) * (rectanglebigOuter3d.Width / 2)
                             Dim desp As Single = Cos((sngStartAngle + sngExtentAngle) * PI / 180) * (rectanglebigOuter3d.Width / 2)

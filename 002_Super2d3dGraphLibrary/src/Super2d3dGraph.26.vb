@@ -34,7 +34,7 @@ Partial Public Class Super2d3dGraph
 	''' </summary>
 	Private Sub m_AnimateOne(ByVal intStart As Single, _
 		ByVal intEnd As Single, ByVal style As STYLEANIMATION, _
-		ByVal intStep As Single)
+		ByVal intStep As Single, Optional ByVal blnRedrawRestored As Boolean = True)
 		Dim i As Single
 		Dim j As Integer
 		Dim k As Integer
@@ -334,8 +334,9 @@ Partial Public Class Super2d3dGraph
 		m_arrSeries = totalKnotValues
 		m_arrSeriesAcum = totalKnotValuesAcum
 		' The flag is cleared before the last refresh, so the final drawing is a normal one.
+		' Without that refresh the image keeps the last frame drawn (the GIF export takes it).
 		m_blnAnimating = False
-		m_RefreshGraph(True)
+		If blnRedrawRestored Then m_RefreshGraph(True)
 
 	End Sub
 #End Region

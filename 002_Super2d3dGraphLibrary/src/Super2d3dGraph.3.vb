@@ -981,7 +981,7 @@ Partial Public Class Super2d3dGraph
         ' is cleared. Changing this order would capture no drawing or a stale one.
         _g.svgMode = True
         RefreshChart()
-        Dim ret As String = _g.ToString(scaleToFit)
+        Dim ret As String = _g.svgText(scaleToFit)
         _g.svgMode = False
         Return ret
     End Function

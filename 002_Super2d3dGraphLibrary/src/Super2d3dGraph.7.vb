@@ -54,6 +54,8 @@ Partial Public Class Super2d3dGraph
             Else
                 m_DoCalcMulti()
             End If
+            ' The overlay follows the new points too.
+            m_DoCalcAdditional()
             Exit Sub
         End If
 

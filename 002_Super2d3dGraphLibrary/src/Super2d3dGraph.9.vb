@@ -193,7 +193,7 @@ Partial Public Class Super2d3dGraph
                         key = New Rectangle(r.Left + r.Width / 2 - masterEllipsisW / 2, r.Top + r.Height / 2 - masterEllipsisH / 2, masterEllipsisW, masterEllipsisH)
                         path.AddArc(key, startAngle + rangeAngle, -rangeAngle)
                         path.CloseFigure()
-                        _g.g.FillPath(New SolidBrush(rangeColor), path)
+                        _g.FillPath(New SolidBrush(rangeColor), path)
                         r = newRect
                         startAngle += rangeAngle
                     Next

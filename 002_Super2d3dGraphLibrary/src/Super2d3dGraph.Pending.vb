@@ -36,13 +36,4 @@ Partial Public Class Super2d3dGraph
     Private Sub m_DrawCalculationAverageSplineHorizontal(ByVal r As Rectangle)
         Throw New NotImplementedException("m_DrawCalculationAverageSplineHorizontal")
     End Sub
-
-    ' The style, series and language setters call this on every change, so until the menu is
-    ' built it leaves the control's menu as it is.
-    Private Sub m_RefreshContextualMenu()
-    End Sub
-
-    Private Function ContextMenu_SelectChart() As Integer
-        Throw New NotImplementedException("ContextMenu_SelectChart")
-    End Function
 End Class

@@ -525,8 +525,9 @@ Public Class SVG
         ByVal startAngle As Single, ByVal sweepAngle As Single)
         Dim p As New GraphicsPath
         p.AddPie(rect, startAngle, sweepAngle)
-        ' The brush must be a LinearGradientBrush; only its first color is used, as a solid fill.
-        mAddPath(p, Nothing, New SolidBrush(CType(brush, LinearGradientBrush).LinearColors(0)))
+        ' A LinearGradientBrush gives only its first color, as a solid fill.
+        If TypeOf brush Is LinearGradientBrush Then brush = New SolidBrush(CType(brush, LinearGradientBrush).LinearColors(0))
+        mAddPath(p, Nothing, brush)
 
     End Sub
 
