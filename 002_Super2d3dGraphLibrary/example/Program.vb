@@ -33,6 +33,8 @@ Module Program
             End Select
             Return
         End If
+        ' In the window the wheel zooms and a drag pans; on X/Y/Z charts a drag turns the box.
+        chart.ZoomEnabled = True
         Dim frm As New Form
         frm.Text = "Super2d3dGraph"
         frm.ClientSize = New Size(800, 600)
