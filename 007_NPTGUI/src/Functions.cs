@@ -1,4 +1,3 @@
-using HiveSubsys;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;

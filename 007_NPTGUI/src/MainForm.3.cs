@@ -42,20 +42,36 @@ namespace NPTGUI
         [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
             EntryPoint = "SetNptGuiParam", SetLastError = true)]
         static extern void SetNptGuiParam(string ParamName, string Value);
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "CheckPhoneConnection", SetLastError = true)]
+        static extern bool CheckPhoneConnection();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "SetFTMMode", SetLastError = true)]
+        static extern byte SetFTMMode();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "NPTGUI_RUN", SetLastError = true)]
+        static extern void NPTGUI_RUN();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "Shutdown", SetLastError = true)]
+        static extern void Shutdown();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "SetOnlineMode", SetLastError = true)]
+        static extern void SetOnlineMode();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "GetULChannel", SetLastError = true)]
+        static extern int GetULChannel(int rfModeEnum, int dlChannel);
+
+        [System.Runtime.InteropServices.DllImport("kernel32.dll")]
+        static extern bool AttachConsole(int dwProcessId);
+
+        internal const string nptDllName = "SubSysNPT_NET.dll";
         
-        bool IsSelectedModeWWAN;
-        bool IsSelectedModeWWAN5G;
-
-        List<Result> ResList;
-        List<Result> ParentDataResList;
-
-        private string ChipID;
-        private string eepFName, GNSSConstellationType,GNSSCollectMode, GNSSTestEquipmentAutomationType, GLOHWChannel, GNSSkiloSamples, GNSSIntegrations, GNSSAutoSwitchExtLNA, GNSSOTFSADisabled, GNSSGenerateFFTBinFiles, GNSSCal_ConfigName;
-        private string WLAN2GRxGainIndex, WLAN5GRxGainIndex, WLAN2GxLNAState, WLAN5GxLNAState, FTMTxMeasure;
-        private string LTERx2Rx3bitmap, adcbits, ADCClipVoltage, rfgain;
-        private string ParentMode;
-        private string ParentBand;
-        private string measAveragingType;
         private string victim_preRef, victim_daemonCheck;
         bool DebugLoggingEnabled = false;
 

@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using System.Threading;
 using System.Windows.Forms.DataVisualization.Charting;
 using System.Drawing;
-using Splash;
 
 namespace NPTGUI
 {

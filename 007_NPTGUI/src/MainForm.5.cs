@@ -8,14 +8,8 @@ using System.Xml.Serialization;
 using System.Resources;
 using System.Threading;
 using System.Text;
-using SNPEngine;
-using DataStructures;
-using RFModeLib;
-using XMLConfiguration;
-using SplashLibrary;
 using System.Runtime.ExceptionServices;
 using System.Windows.Forms.DataVisualization.Charting;
-using NoisePatterningTool.gui;
 
 namespace NPTGUI
 {

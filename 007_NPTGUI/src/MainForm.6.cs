@@ -1,10 +1,8 @@
 using ToolsManagement;
-using HiveSubsys;
 using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
-using QRCT;
 using System.Security.Principal;
 using System.Xml.XPath;
 using System.Drawing.Imaging;

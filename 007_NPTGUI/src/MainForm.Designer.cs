@@ -2,6 +2,24 @@ namespace NPTGUI
 {
     partial class MainForm
     {
+        /// <summary>
+        /// Required designer variable.
+        /// </summary>
+        private System.ComponentModel.IContainer components = null;
+
+        /// <summary>
+        /// Clean up any resources being used.
+        /// </summary>
+        /// <param name="disposing">true if managed resources should be disposed; otherwise, false.</param>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && (components != null))
+            {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
         #region Windows Form Designer generated code
 
         private void InitializeComponent()
@@ -1918,5 +1936,165 @@ namespace NPTGUI
 
         #endregion
 
+        private System.Windows.Forms.Button bnRunStop;
+        private System.Windows.Forms.Timer timer1;
+        private System.Windows.Forms.DataVisualization.Charting.Chart chart1;
+        private System.Windows.Forms.GroupBox groupBoxUUTConfig;
+        private System.Windows.Forms.CheckBox chkbxFTMDaemon;
+        private System.Windows.Forms.GroupBox gbWLANCtrls;
+        private System.Windows.Forms.Button bnWLANmore;
+        private System.Windows.Forms.Label label29;
+        private System.Windows.Forms.Label label26;
+        private System.Windows.Forms.Label label27;
+        private System.Windows.Forms.CheckBox chkBxWLANCh0;
+        private System.Windows.Forms.ComboBox cbMeasMode;
+        private System.Windows.Forms.CheckBox chkBxWLANCh1;
+        private System.Windows.Forms.Label lbPhyId;
+        private System.Windows.Forms.ComboBox cbWLANPhyId;
+        private System.Windows.Forms.GroupBox gbWWAN_ChainCtrl;
+        private System.Windows.Forms.Label label_BmId;
+        private System.Windows.Forms.NumericUpDown numeric_BmId;
+        private System.Windows.Forms.CheckBox cb_LTEC2C3;
+        private System.Windows.Forms.Label lbAntennaSw;
+        private System.Windows.Forms.ComboBox cbAntennaSwitch;
+        private System.Windows.Forms.Label lbChainSub;
+        private System.Windows.Forms.ComboBox cbChain;
+        private System.Windows.Forms.CheckBox cbDiversity;
+        private System.Windows.Forms.Label label25;
+        private System.Windows.Forms.Label label23;
+        private System.Windows.Forms.ComboBox cbTxBW;
+        private System.Windows.Forms.ComboBox cbModemType;
+        private System.Windows.Forms.Label label12;
+        private System.Windows.Forms.ComboBox cbChipID;
+        private System.Windows.Forms.GroupBox gbReceiver;
+        private System.Windows.Forms.ComboBox cbRSSIType;
+        private System.Windows.Forms.Label lbSamples;
+        private System.Windows.Forms.TextBox tbNoOfAverages;
+        private System.Windows.Forms.GroupBox GroupBoxTransmitter;
+        private System.Windows.Forms.GroupBox groupBoxRB;
+        private System.Windows.Forms.Label label7;
+        private System.Windows.Forms.Label label6;
+        private System.Windows.Forms.TextBox tbNumRB;
+        private System.Windows.Forms.TextBox tbStartRB;
+        private System.Windows.Forms.CheckBox chkboxMaxPower;
+        private System.Windows.Forms.Label label9;
+        private System.Windows.Forms.TextBox tbPower;
+        private System.Windows.Forms.CheckBox chkBoxEnableTx;
+        private System.Windows.Forms.Label label8;
+        private System.Windows.Forms.ComboBox cbBW;
+        private System.Windows.Forms.GroupBox groupBox2;
+        private System.Windows.Forms.NumericUpDown ncSingleChannel;
+        private System.Windows.Forms.CheckBox chkBoxSingleChMode;
+        private System.Windows.Forms.CheckBox chkboxChList5;
+        private System.Windows.Forms.TextBox tbStep5;
+        private System.Windows.Forms.NumericUpDown ncStop5;
+        private System.Windows.Forms.NumericUpDown ncStart5;
+        private System.Windows.Forms.CheckBox chkboxChList4;
+        private System.Windows.Forms.CheckBox chkboxChList3;
+        private System.Windows.Forms.CheckBox chkboxChList2;
+        private System.Windows.Forms.CheckBox chkboxChList1;
+        private System.Windows.Forms.Label label5;
+        private System.Windows.Forms.Label label4;
+        private System.Windows.Forms.Label label3;
+        private System.Windows.Forms.TextBox tbStep4;
+        private System.Windows.Forms.TextBox tbStep3;
+        private System.Windows.Forms.TextBox tbStep2;
+        private System.Windows.Forms.TextBox tbStep1;
+        private System.Windows.Forms.NumericUpDown ncStop4;
+        private System.Windows.Forms.NumericUpDown ncStart4;
+        private System.Windows.Forms.NumericUpDown ncStop3;
+        private System.Windows.Forms.NumericUpDown ncStart3;
+        private System.Windows.Forms.NumericUpDown ncStop2;
+        private System.Windows.Forms.NumericUpDown ncStart2;
+        private System.Windows.Forms.NumericUpDown ncStop1;
+        private System.Windows.Forms.NumericUpDown ncStart1;
+        private System.Windows.Forms.Label label2;
+        private System.Windows.Forms.Label label1;
+        private System.Windows.Forms.ComboBox cbBand;
+        private System.Windows.Forms.ComboBox cbMode;
+        private System.Windows.Forms.CheckBox chkboxTargetDeviceType;
+        private System.Windows.Forms.Button bnCheckPhoneConnected;
+        private System.Windows.Forms.GroupBox groupBoxPhoneStatus;
+        private System.Windows.Forms.Label label32;
+        private System.Windows.Forms.CheckBox cb_UDTMode;
+        private System.Windows.Forms.TextBox tb_UDTIp;
+        private System.Windows.Forms.Label label31;
+        private System.Windows.Forms.TextBox tb_HWID;
+        private System.Windows.Forms.CheckBox cb_Fusion;
+        private System.Windows.Forms.TextBox tbImei;
+        private System.Windows.Forms.Label labelPhoneStatus;
+        private System.Windows.Forms.CheckBox cbOnlineModeOnExit;
+        private System.Windows.Forms.GroupBox gbDataLogOption;
+        private System.Windows.Forms.TextBox tbLogFilePrefix;
+        private System.Windows.Forms.Label label30;
+        private System.Windows.Forms.Button bnBrowseLogFolder;
+        private System.Windows.Forms.Button bnOpenLogFolder;
+        private System.Windows.Forms.TextBox tbLogFileFolder;
+        private System.Windows.Forms.Label lbLogFileFolder;
+        private System.Windows.Forms.GroupBox gbChartOptions;
+        private System.Windows.Forms.CheckBox cbTransientCheck;
+        private System.Windows.Forms.Button bnSaveChart;
+        private System.Windows.Forms.Label label15;
+        private System.Windows.Forms.Label label14;
+        private System.Windows.Forms.TextBox tbYmin;
+        private System.Windows.Forms.TextBox tbYmax;
+        private System.Windows.Forms.GroupBox gbLimitTesting;
+        private System.Windows.Forms.TextBox tbLimitExcdRX3;
+        private System.Windows.Forms.TextBox tbDeltaLimitRX3;
+        private System.Windows.Forms.TextBox tbDeltaLimitRX2;
+        private System.Windows.Forms.TextBox tbLimitExcdRX2;
+        private System.Windows.Forms.TextBox tbLimitLineRX3;
+        private System.Windows.Forms.TextBox tbMaxFreqRX3;
+        private System.Windows.Forms.TextBox tbMaxFreqRX2;
+        private System.Windows.Forms.TextBox tbLimitLineRX2;
+        private System.Windows.Forms.TextBox tbMaxChanRX3;
+        private System.Windows.Forms.Label label22;
+        private System.Windows.Forms.TextBox tbMaxDeltaRX2;
+        private System.Windows.Forms.Label label28;
+        private System.Windows.Forms.TextBox tbMaxChanRX2;
+        private System.Windows.Forms.TextBox tbMaxDeltaRX3;
+        private System.Windows.Forms.Label label19;
+        private System.Windows.Forms.Label label18;
+        private System.Windows.Forms.Label label17;
+        private System.Windows.Forms.Label label16;
+        private System.Windows.Forms.TextBox tbLimitExcdRX1;
+        private System.Windows.Forms.TextBox tbDeltaLimitRX1;
+        private System.Windows.Forms.TextBox tbDeltaLimitRX0;
+        private System.Windows.Forms.TextBox tbLimitExcdRX0;
+        private System.Windows.Forms.Button bnBrowseDataFile;
+        private System.Windows.Forms.TextBox tbLimitLineRX1;
+        private System.Windows.Forms.TextBox tbMaxFreqRX1;
+        private System.Windows.Forms.Label labelDataFile2;
+        private System.Windows.Forms.Label labelDataFile1;
+        private System.Windows.Forms.TextBox tbMaxFreqRX0;
+        private System.Windows.Forms.TextBox tbLimitLineRX0;
+        private System.Windows.Forms.TextBox tbParentDataFile;
+        private System.Windows.Forms.TextBox tbMaxChanRX1;
+        private System.Windows.Forms.Label label11;
+        private System.Windows.Forms.TextBox tbMaxDeltaRX0;
+        private System.Windows.Forms.Label label10;
+        private System.Windows.Forms.TextBox tbMaxChanRX0;
+        private System.Windows.Forms.TextBox tbMaxDeltaRX1;
+        private System.Windows.Forms.RadioButton radioButtonDeltaLimit;
+        private System.Windows.Forms.RadioButton radioButtonLimitLine;
+        private System.Windows.Forms.RadioButton radioButtonOff;
+        private System.Windows.Forms.Label lbRunInfo;
+        private System.Windows.Forms.Button bnAbout;
+        private System.Windows.Forms.GroupBox gbCalibrationScan;
+        private System.Windows.Forms.Label label24;
+        private System.Windows.Forms.ComboBox cbTEControlType;
+        private System.Windows.Forms.GroupBox groupBox1;
+        private System.Windows.Forms.TextBox tbCalOffset;
+        private System.Windows.Forms.TextBox tbCalPower;
+        private System.Windows.Forms.Button bnEditPathLoss;
+        private System.Windows.Forms.Button bnSetSigGen;
+        private System.Windows.Forms.Label label13;
+        private System.Windows.Forms.Label lbCalPower;
+        private System.Windows.Forms.CheckBox chkboxCalScan;
+        private System.Windows.Forms.Label label20;
+        private System.Windows.Forms.Label label21;
+        private System.Windows.Forms.Label lbTestStatus;
+        private System.Windows.Forms.NumericUpDown ncStartDelay;
+        private System.Windows.Forms.GroupBox gbMisc;
     }
 }

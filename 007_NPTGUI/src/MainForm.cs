@@ -5,10 +5,7 @@ using System.Text;
 using System.Collections.Generic;
 
 
-using CSLogHelper;
 
-using NPT.Utils;
-using NPT.Configuration;
 
 namespace NPTGUI
 {
@@ -100,7 +97,14 @@ namespace NPTGUI
             {
                 // Attaching to the parent process console (-1) lets Console.WriteLine reach the
                 // shell that launched this Windows Forms program.
-                AttachConsole(-1);
+                try
+                {
+                    AttachConsole(-1);
+                }
+                catch (TypeLoadException)
+                {
+                    // Mono has no kernel32; its console already is the shell's.
+                }
                 // In help mode the parser has already put the usage text in errorString; it is
                 // printed and the constructor returns without touching any control, and
                 // AutoCloseApp_CLI is set so the app closes itself.

@@ -42,7 +42,12 @@ namespace NPTGUI
                 CommandLineParameters commandLine = PopulateCommandLineObject(args);
                 Application.EnableVisualStyles();
                 Application.SetCompatibleTextRenderingDefault(false);
-                Application.Run(new MainForm(commandLine));               
+                MainForm mainForm = new MainForm(commandLine);
+                // Help, version and invalid arguments with /autocloseapp=true end the tool here.
+                if (mainForm.AutoCloseApp_CLI)
+                    Environment.ExitCode = mainForm.appExitErrorCode;
+                else
+                    Application.Run(mainForm);
             }
         }
 

@@ -1,4 +1,3 @@
-using HiveSubsys;
 using System;
 using System.Collections.Generic;
 using System.Reflection;

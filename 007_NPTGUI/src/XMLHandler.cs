@@ -7,8 +7,6 @@ using System.Xml.Serialization;
 using System.Windows.Forms.DataVisualization.Charting;
 using System.Drawing.Printing;
 using System.Data.SqlClient;
-using SplashLibrary;
-using System.Windows.Forms.DataVisualization.Charting.Utilities;
 using HIVECOMKERNELLib;
 
 
