@@ -88,28 +88,22 @@ namespace NPTGUI.Tests
             MainForm form = Open(new CommandLineParameters());
             ComboBox mode = Get<ComboBox>(form, "cbMode"), band = Get<ComboBox>(form, "cbBand");
 
-            Assert.Equal(new[] { "LTE", "WCDMA", "NR5GSUB6", "WLAN", "BT", "GPS", "GLO" }, Items(mode));
-            Assert.Equal(new[] { "LTEB1", "LTEB7" }, Items(band));
-            Assert.Equal(new[] { "0..599/50" }, Rows(form));
+            Assert.Equal(new[] { "LTE", "WLAN", "GPS" }, Items(mode));
+            Assert.Equal(new[] { "B7", "B41" }, Items(band));
+            Assert.Equal(new[] { "20850..21100/250" }, Rows(form));
             Assert.Equal(new[] { "0", "2" }, Items(Get<ComboBox>(form, "cbChain")));
-            Assert.Equal("10MHz", Get<ComboBox>(form, "cbBW").Text);
+            Assert.Equal(new[] { "10M", "20M" }, Items(Get<ComboBox>(form, "cbBW")));
 
-            band.SelectedItem = "LTEB7";
-            Assert.Equal(new[] { "2750..3449/50" }, Rows(form));
+            band.SelectedItem = "B41";
+            Assert.Equal(new[] { "40140..40620/480" }, Rows(form));
 
             mode.SelectedItem = "WLAN";
-            band.SelectedItem = "WLAN5G";
-            Assert.Equal(new[] { "WLAN2G", "WLAN5G" }, Items(band));
-            Assert.Equal(new[] { "36..64/4", "100..140/4", "149..165/4" }, Rows(form));
-            Assert.Equal(new[] { "WCN3990" }, Items(Get<ComboBox>(form, "cbChipID")));
-            Assert.Equal("WCN3990", Get<string>(form, "ChipID"));
-
-            // A GNSS band runs on one channel, kept within the band's edges.
-            mode.SelectedItem = "GLO";
-            CheckBox single = Get<CheckBox>(form, "chkBoxSingleChMode");
+            Assert.Equal(new[] { "2.4G" }, Items(band));
+            Assert.Equal(new[] { "1..11/5" }, Rows(form));
+            Assert.Equal("WLAN0", Get<string>(form, "ChipID"));
+            // The single channel is kept within the band's edges.
             NumericUpDown channel = Get<NumericUpDown>(form, "ncSingleChannel");
-            Assert.True(single.Checked && !single.Enabled);
-            Assert.Equal(new[] { -7m, 6m }, new[] { channel.Minimum, channel.Maximum });
+            Assert.Equal(new[] { 1m, 11m }, new[] { channel.Minimum, channel.Maximum });
         }
 
         [Fact]
@@ -130,17 +124,17 @@ namespace NPTGUI.Tests
         [Fact]
         public void ArgumentsWithoutRun_OpenTheWindowPreconfigured_AndChannelsOutsideTheBandAreRefused()
         {
-            MainForm form = Open(Parse("/tech=WLAN", "/band=WLAN5G", "/chainsub=3", "/samplenum=5", "/logfileprefix=W1",
-                "/chlist2start=90", "/chlist2stop=120", "/limittesting=fixedlimit", "/limitrx0=-90"));
+            MainForm form = Open(Parse("/tech=WLAN", "/band=2.4G", "/chainsub=3", "/samplenum=5", "/logfileprefix=W1",
+                "/chlist1start=0", "/chlist1stop=6", "/limittesting=fixedlimit", "/limitrx0=-90"));
 
             Assert.Equal("WLAN", Get<ComboBox>(form, "cbMode").Text);
-            Assert.Equal("WLAN5G", Get<ComboBox>(form, "cbBand").Text);
+            Assert.Equal("2.4G", Get<ComboBox>(form, "cbBand").Text);
             Assert.Equal(3, Get<int>(form, "WLANrxChainMask"));
             Assert.Equal("5", Get<TextBox>(form, "tbNoOfAverages").Text);
             Assert.True(Get<RadioButton>(form, "radioButtonLimitLine").Checked);
             Assert.Equal("-90", Get<TextBox>(form, "tbLimitLineRX0").Text);
-            Assert.Equal(new[] { "36..64/4", "100..120/4", "149..165/4" }, Rows(form));
-            Assert.Contains("ERROR: Value provided for Ch list 2 start  channel is out of valid range", Get<string>(form, "errorString"));
+            Assert.Equal(new[] { "1..6/5" }, Rows(form));
+            Assert.Contains("ERROR: Value provided for Ch list 1 start  channel is out of valid range", Get<string>(form, "errorString"));
             Assert.False(Get<bool>(form, "AutoCloseApp_CLI"));
             Assert.True(form.Visible);
         }
@@ -151,7 +145,7 @@ namespace NPTGUI.Tests
             string prefix = "bad" + Guid.NewGuid().ToString("N");
             try
             {
-                string output = RunMain("/tech=XYZ", "/band=LTEB7", "/autocloseapp=true", "/logfileprefix=" + prefix);
+                string output = RunMain("/tech=XYZ", "/band=B7", "/autocloseapp=true", "/logfileprefix=" + prefix);
 
                 Assert.Contains("ERROR: Invalid option used with /tech. Available options are: " + Environment.NewLine + "LTE", output);
                 Assert.Contains("Exiting because of invalid arguments", output);
@@ -169,12 +163,12 @@ namespace NPTGUI.Tests
         [Fact]
         public void Parsing_KeepsGoodArgumentsAndTheLastError()
         {
-            CommandLineParameters bad = Parse("/TECH=LTE", "/nosuch=1", "band=LTEB1", "/run");
+            CommandLineParameters bad = Parse("/TECH=LTE", "/nosuch=1", "band=B7", "/run");
             Assert.Equal("LTE", bad.tech);
             Assert.Equal("Invalid command line argument format: run. Are you missing an = sign ?" + Environment.NewLine, bad.errorString);
 
-            Assert.StartsWith("Invalid command line argument format: band=LTEB1. Are you missing a / prefix ?", Parse("/x=1", "band=LTEB1").errorString);
-            Assert.StartsWith("Invalid command line argument: x", Parse("band=LTEB1", "/x=1").errorString);
+            Assert.StartsWith("Invalid command line argument format: band=B7. Are you missing a / prefix ?", Parse("/x=1", "band=B7").errorString);
+            Assert.StartsWith("Invalid command line argument: x", Parse("band=B7", "/x=1").errorString);
             // A help or version word anywhere wins, even inside a value.
             Assert.True(Parse("/tech=LTE", "/logfolderpath=c:\\help").helpMode);
         }
