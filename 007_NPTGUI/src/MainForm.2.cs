@@ -35,7 +35,7 @@ namespace NPTGUI
             // The timestamp is built to second resolution, so two logs written in the same second
             // with the same prefix collide. File.Copy throws rather than overwriting an existing
             // file.
-            String currTime = DateTime.Now.ToString("yyMMddhmmss");
+            String currTime = DateTime.Now.ToString("yyMMddHHmmss");
 
             // The stored prefix has no folder and no extension; other code can add either when
             // naming related files.
@@ -212,19 +212,19 @@ namespace NPTGUI
                 }
 
                 //Transient check for C0                   
-                if (cbTransientCheck.Enabled)
+                if (cbTransientCheck.Checked)
                 {
-                    // A chain is flagged when its peak raw reading sits more than 3 above the mean
-                    // of its raw buffer; WLAN modes skip this test and fall through to the 6 above
-                    // mean test. For example, a peak of -80 with a mean of -84 gives 4, which
-                    // marks a non-WLAN point but not a WLAN point.
-                    if ((array.Max() - array.Average()) > 3 && !(cbMode.SelectedItem.ToString().ToLower().Contains("wlan")))
-                    {
-                        marker_c0 = MARKER_SIZE_3DB_TRANSIENT;
-                    }
-                    else if ((array.Max() - array.Average()) > 6)
+                    // A chain is flagged when its peak raw reading sits more than 6 above the mean
+                    // of its raw buffer, or, outside WLAN modes, more than 3. For example, a peak
+                    // of -80 with a mean of -84 gives 4, which marks a non-WLAN point but not a
+                    // WLAN point.
+                    if ((array.Max() - array.Average()) > 6)
                     {
                         marker_c0 = MARKER_SIZE_6DB_TRANSIENT;
+                    }
+                    else if ((array.Max() - array.Average()) > 3 && !(cbMode.SelectedItem.ToString().ToLower().Contains("wlan")))
+                    {
+                        marker_c0 = MARKER_SIZE_3DB_TRANSIENT;
                     }
                 }
                 
@@ -247,17 +247,17 @@ namespace NPTGUI
                     }
 
                     //Transient check for C1                  
-                    if (cbTransientCheck.Enabled)
+                    if (cbTransientCheck.Checked)
                     {
                         // Same threshold rule as C0: non-WLAN modes are marked above 3, and WLAN
                         // modes only above 6.
-                        if ((arrayC1.Max() - arrayC1.Average()) > 3 && !(cbMode.SelectedItem.ToString().ToLower().Contains("wlan")))
-                        {
-                            marker_c1 = MARKER_SIZE_3DB_TRANSIENT;
-                        }
-                        else if ((arrayC1.Max() - arrayC1.Average()) > 6)
+                        if ((arrayC1.Max() - arrayC1.Average()) > 6)
                         {
                             marker_c1 = MARKER_SIZE_6DB_TRANSIENT;
+                        }
+                        else if ((arrayC1.Max() - arrayC1.Average()) > 3 && !(cbMode.SelectedItem.ToString().ToLower().Contains("wlan")))
+                        {
+                            marker_c1 = MARKER_SIZE_3DB_TRANSIENT;
                         }
                     }
                 }
@@ -289,17 +289,17 @@ namespace NPTGUI
                         }
 
                         //Transient check for C2                  
-                        if (cbTransientCheck.Enabled)
+                        if (cbTransientCheck.Checked)
                         {
                             // C2 and C3 are reached only in LTE or SUB6 modes, so this check has
                             // no WLAN exclusion.
-                            if ((arrayC2.Max() - arrayC2.Average()) > 3)
-                            {
-                                marker_c2 = MARKER_SIZE_3DB_TRANSIENT;
-                            }
-                            else if ((arrayC2.Max() - arrayC2.Average()) > 6)
+                            if ((arrayC2.Max() - arrayC2.Average()) > 6)
                             {
                                 marker_c2 = MARKER_SIZE_6DB_TRANSIENT;
+                            }
+                            else if ((arrayC2.Max() - arrayC2.Average()) > 3)
+                            {
+                                marker_c2 = MARKER_SIZE_3DB_TRANSIENT;
                             }
                         }
 
@@ -316,15 +316,15 @@ namespace NPTGUI
                         }
 
                         //Transient check for C3
-                        if (cbTransientCheck.Enabled)
+                        if (cbTransientCheck.Checked)
                         {
-                            if ((arrayC3.Max() - arrayC3.Average()) > 3)
-                            {
-                                marker_c3 = MARKER_SIZE_3DB_TRANSIENT;
-                            }
-                            else if ((arrayC3.Max() - arrayC3.Average()) > 6)
+                            if ((arrayC3.Max() - arrayC3.Average()) > 6)
                             {
                                 marker_c3 = MARKER_SIZE_6DB_TRANSIENT;
+                            }
+                            else if ((arrayC3.Max() - arrayC3.Average()) > 3)
+                            {
+                                marker_c3 = MARKER_SIZE_3DB_TRANSIENT;
                             }
                         }
                     }
@@ -452,10 +452,9 @@ namespace NPTGUI
                 }
             }
 
-            // && binds tighter than ||. So C1 is plotted when the mode is LTE or SUB6 with extra
-            // chains, or when diversity is on, or when the mode is WLAN with chain mask 3.
-            if ((cbMode.SelectedItem.ToString().Contains("LTE") || cbMode.SelectedItem.ToString().Contains("SUB6")) && cb_LTEC2C3.Checked
-               || cbDiversity.Checked || ((cbMode.SelectedItem.ToString().Contains("WLAN")) && WLANrxChainMask.ToString() == "3"))
+            // C1 is plotted when diversity is on, or when the mode is WLAN with chain mask 3, as
+            // InitializeChart adds its series.
+            if (cbDiversity.Checked || ((cbMode.SelectedItem.ToString().Contains("WLAN")) && WLANrxChainMask.ToString() == "3"))
             {
                 chart1.Series[seriesNameC1].Points.AddXY(channelC1 + Environment.NewLine + freqC1, rssiC1);
                 if (markerSizeIndexC1 == MARKER_SIZE_3DB_TRANSIENT)

@@ -104,21 +104,19 @@ namespace NPTGUI
 
                 // -180 is the starting floor for the running maximum delta, so any real delta that
                 // comes in replaces it.
-                MaxDeltaRX0 = MaxDeltaRX1 = -180;
-                tbMaxDeltaRX0.Text = tbMaxDeltaRX1.Text = "";
-                tbMaxChanRX0.Text = tbMaxChanRX1.Text  = "";
-                tbMaxFreqRX0.Text = tbMaxFreqRX1.Text = "";
+                MaxDeltaRX0 = MaxDeltaRX1 = MaxDeltaRX2 = MaxDeltaRX3 = -180;
+                tbMaxDeltaRX0.Text = tbMaxDeltaRX1.Text = tbMaxDeltaRX2.Text = tbMaxDeltaRX3.Text = "";
+                tbMaxChanRX0.Text = tbMaxChanRX1.Text = tbMaxChanRX2.Text = tbMaxChanRX3.Text = "";
+                tbMaxFreqRX0.Text = tbMaxFreqRX1.Text = tbMaxFreqRX2.Text = tbMaxFreqRX3.Text = "";
                 // In delta-limit mode the exceeded fields start at "No" and a run can only change
                 // them to a failure. In other modes they stay blank.
                 if (radioButtonDeltaLimit.Checked)
                 {
-                    tbLimitExcdRX0.Text = "No";
-                    tbLimitExcdRX1.Text = "No";
+                    tbLimitExcdRX0.Text = tbLimitExcdRX1.Text = tbLimitExcdRX2.Text = tbLimitExcdRX3.Text = "No";
                 }
                 else
                 {
-                    tbLimitExcdRX0.Text = "";
-                    tbLimitExcdRX1.Text = "";
+                    tbLimitExcdRX0.Text = tbLimitExcdRX1.Text = tbLimitExcdRX2.Text = tbLimitExcdRX3.Text = "";
                 }
                 
 
@@ -357,10 +355,8 @@ namespace NPTGUI
                     }
                 }
 
-                // This check looks for "GLONASS", while the GNSS branch above looks for "GLO". A
-                // mode string that contains only "GLO" falls through to the WWAN case here.
                 if ((modestring.Contains("WLAN")) || (modestring.Contains("BT")) || (modestring.Contains("FM"))
-                    || (modestring.Contains("GPS")) || (modestring.Contains("BDS")) || (modestring.Contains("GLONASS")) || (modestring.Contains("GAL")))
+                    || (modestring.Contains("GPS")) || (modestring.Contains("BDS")) || (modestring.Contains("GLO")) || (modestring.Contains("GAL")))
                 {
                     IsSelectedModeWWAN = false;
                     IsSelectedModeWWAN5G = false;

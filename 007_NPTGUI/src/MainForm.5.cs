@@ -68,9 +68,11 @@ namespace NPTGUI
                 }
 
                 // The upper bound is inclusive. With chainIndex 3, each result produces four rows,
-                // for rxid 0, 1, 2 and 3.
+                // for rxid 0, 1, 2 and 3, or three when chain 1 was not captured (no diversity).
                 for (var rxid = 0; rxid <= chainIndex; rxid++) 
                 {
+                    if (rxid == 1 && r.rawrssiC1list.Count == 0)
+                        continue;
 
                     // The header and the row prefix are rebuilt on every pass because the optional
                     // columns below are appended to both strings in the same order. Any new column
@@ -403,7 +405,7 @@ namespace NPTGUI
                 chkbxFTMDaemon.Enabled = true;
                                 
             }
-            else if (modeStr.Contains("GPS") || modeStr.Contains("GLONASS") || modeStr.Contains("BDS") || modeStr.Contains("GALILEO"))
+            else if (modeStr.Contains("GPS") || modeStr.Contains("GLO") || modeStr.Contains("BDS") || modeStr.Contains("GAL"))
             {
                 gbWWAN_ChainCtrl.Enabled = false;
                 gbWLANCtrls.Enabled = false;
@@ -476,6 +478,7 @@ namespace NPTGUI
                     if (ti.ConnectivityIDs.Count > 0)
                     {
                         cbChipID.Enabled = true;
+                        cbWLANPhyId.Enabled = lbPhyId.Enabled = cbMeasMode.Enabled = true;
                         foreach (string cids in ti.ConnectivityIDs)
                         {
                             // Connectivity ids use the same "<enum> <name>" form and are kept in

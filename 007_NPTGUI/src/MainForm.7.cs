@@ -1,7 +1,10 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
 using System.Drawing;
+using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 
@@ -181,8 +184,44 @@ namespace NPTGUI
             return abortFlag ? (char)1 : (char)0;
         }
 
+        /// <summary>
+        /// Reads a result file of this tool (LogDataToCSV's layout) as the parent of a delta-limit
+        /// run: its mode and band, and one result per row, which PlotValues finds by frequency.
+        /// Every chain takes the row's channel and frequency; a chain with no RXn column reads 9999.
+        /// </summary>
         private void LoadParentDataFile(string path)
         {
+            ParentDataResList.Clear();
+            ParentDataColumnIndex.Clear();
+            ParentMode = ParentBand = "";
+            try
+            {
+                string[] lines = File.ReadAllLines(path);
+                string[] header = lines[0].Split(',');
+                for (int i = 0; i < header.Length; i++)
+                {
+                    ParentDataColumnIndex[i] = header[i];
+                }
+                foreach (string line in lines.Skip(1))
+                {
+                    string[] cells = line.Split(',');
+                    Func<string, double> value = name => header.Contains(name) ? Convert.ToDouble(cells[Array.IndexOf(header, name)]) : 9999;
+                    Result parent = new Result();
+                    parent.channelC0 = parent.channelC1 = parent.channelC2 = parent.channelC3 = (int)value("Channel");
+                    parent.freqC0 = parent.freqC1 = parent.freqC2 = parent.freqC3 = value("Freq");
+                    parent.rssiC0 = value("RX0");
+                    parent.rssiC1 = value("RX1");
+                    parent.rssiC2 = value("RX2");
+                    parent.rssiC3 = value("RX3");
+                    ParentDataResList.Add(parent);
+                    ParentMode = cells[Array.IndexOf(header, "Mode")];
+                    ParentBand = cells[Array.IndexOf(header, "Band")];
+                }
+            }
+            catch (Exception e)
+            {
+                ShowMessageWrapper("ERROR: Parent Data File could not be read: " + e.Message);
+            }
         }
 
         private void MainForm_Load(object sender, EventArgs e)
@@ -245,14 +284,71 @@ namespace NPTGUI
         private void tbStartRB_TextChanged(object sender, EventArgs e) { }
         private void tb_UDTIp_TextChanged(object sender, EventArgs e) { }
 
-        private void bnAbout_Click(object sender, EventArgs e) { }
-        private void bnBrowseDataFile_Click(object sender, EventArgs e) { }
-        private void bnBrowseLogFolder_Click(object sender, EventArgs e) { }
-        private void bnCheckPhoneConnected_Click(object sender, EventArgs e) { }
+        private void bnAbout_Click(object sender, EventArgs e)
+        {
+            NPTDllVersion = FileVersionInfo.GetVersionInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, nptDllName)).FileVersion;
+            MessageBox.Show("QDART Noise Profiling Tool Version " + Assembly.GetExecutingAssembly().GetName().Version
+                + Environment.NewLine + nptDllName + " Version " + NPTDllVersion, "About");
+        }
+
+        private void bnBrowseDataFile_Click(object sender, EventArgs e)
+        {
+            using (OpenFileDialog dialog = new OpenFileDialog { Filter = "Data files (*.csv)|*.csv" })
+            {
+                if (dialog.ShowDialog(this) == DialogResult.OK)
+                {
+                    tbParentDataFile.Text = dialog.FileName;
+                    LoadParentDataFile(dialog.FileName);
+                }
+            }
+        }
+
+        private void bnBrowseLogFolder_Click(object sender, EventArgs e)
+        {
+            using (FolderBrowserDialog dialog = new FolderBrowserDialog { SelectedPath = tbLogFileFolder.Text })
+            {
+                if (dialog.ShowDialog(this) == DialogResult.OK)
+                {
+                    tbLogFileFolder.Text = dialog.SelectedPath;
+                }
+            }
+        }
+
+        private void bnOpenLogFolder_Click(object sender, EventArgs e)
+        {
+            if (Directory.Exists(tbLogFileFolder.Text))
+            {
+                Process.Start(tbLogFileFolder.Text);
+            }
+        }
+
+        private void bnCheckPhoneConnected_Click(object sender, EventArgs e)
+        {
+            labelPhoneStatus.Text = CheckPhoneConnection() ? "Phone connected" : "Phone not connected";
+        }
+
+        private void bnSaveChart_Click(object sender, EventArgs e)
+        {
+            using (SaveFileDialog dialog = new SaveFileDialog { Filter = "PNG image (*.png)|*.png", InitialDirectory = tbLogFileFolder.Text })
+            {
+                if (dialog.ShowDialog(this) == DialogResult.OK)
+                {
+                    chart1.SaveImage(dialog.FileName, ChartImageFormat.Png);
+                }
+            }
+        }
+
+        // The WLAN settings the database gives and a run sends to the DLL.
+        private void bnWLANmore_Click(object sender, EventArgs e)
+        {
+            MessageBox.Show("RF Gain: " + rfgain + Environment.NewLine + "ADC bits: " + adcbits + Environment.NewLine
+                + "ADC clip voltage: " + ADCClipVoltage + Environment.NewLine + "EEPROM file: " + eepFName + Environment.NewLine
+                + "2G/5G Rx gain index: " + WLAN2GRxGainIndex + "/" + WLAN5GRxGainIndex + Environment.NewLine
+                + "2G/5G xLNA state: " + WLAN2GxLNAState + "/" + WLAN5GxLNAState, "WLAN settings");
+        }
+
+        // The signal generator's equipment and path loss are set in QDART's own tools.
         private void bnEditPathLoss_Click(object sender, EventArgs e) { }
-        private void bnOpenLogFolder_Click(object sender, EventArgs e) { }
-        private void bnSaveChart_Click(object sender, EventArgs e) { }
         private void bnSetSigGen_Click(object sender, EventArgs e) { }
-        private void bnWLANmore_Click(object sender, EventArgs e) { }
     }
 }

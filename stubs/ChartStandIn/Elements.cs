@@ -121,6 +121,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
         }
 
         public double XValue { get; set; }
+        public string AxisLabel { get; set; } = "";
         public double[] YValues { get; set; }
         public bool IsEmpty { get; set; }
     }
@@ -142,7 +143,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
         // A text x value is a label: the point then stands by its number in the series.
         public int AddXY(object xValue, object yValue)
         {
-            Add(new DataPoint(xValue is string ? Count + 1 : Convert.ToDouble(xValue), new[] { Convert.ToDouble(yValue) }));
+            Add(new DataPoint(xValue is string ? Count + 1 : Convert.ToDouble(xValue), new[] { Convert.ToDouble(yValue) }) { AxisLabel = xValue as string ?? "" });
             return Count - 1;
         }
     }

@@ -1,8 +1,19 @@
 // Stand-in for SubSysNPT_NET.dll, the native measurement library of the noise profiling tool
 // (007): the entry points the tool imports, keeping what it is given. The phone behind it is
-// not rebuilt: it is always connected and takes FTM mode.
+// not rebuilt: it is always connected, takes FTM mode and measures a receiver noise floor near
+// -100 dBm, one reading a millisecond. Frequencies follow the channel: WLAN channels in MHz
+// (2407 + 5n up to channel 14, else 5000 + 5n), other channels on a 100 kHz raster.
+#include <algorithm>
+#include <chrono>
+#include <cmath>
+#include <cstdio>
+#include <cstdlib>
 #include <map>
+#include <numeric>
+#include <random>
 #include <string>
+#include <thread>
+#include <vector>
 
 typedef char (*checkAbortCallBack)();
 typedef void (*rssiCallBack)(int, double, double, const double*, int, double, double, const double*,
@@ -49,8 +60,80 @@ int GetULChannel(int rfModeEnum, int dlChannel)
     return dlChannel;
 }
 
+static int intParam(const char* name, int fallback)
+{
+    std::map<std::string, std::string>::iterator it = params.find(name);
+    return it == params.end() || it->second.empty() ? fallback : std::atoi(it->second.c_str());
+}
+
+// "SSS(start,stop,step),SSS(...)" or a single channel number.
+static std::vector<int> victimChannels()
+{
+    std::vector<int> channels;
+    const std::string& list = params["victimChannels"];
+    if (list.find("SSS") == std::string::npos)
+    {
+        if (!list.empty())
+            channels.push_back(std::atoi(list.c_str()));
+        return channels;
+    }
+    for (size_t at = list.find("SSS("); at != std::string::npos; at = list.find("SSS(", at + 4))
+    {
+        int start = 0, stop = 0, step = 1;
+        std::sscanf(list.c_str() + at, "SSS(%d,%d,%d)", &start, &stop, &step);
+        for (int channel = start; channel <= stop; channel += std::max(step, 1))
+            channels.push_back(channel);
+    }
+    return channels;
+}
+
+// One chain's readings at a channel and the value the tool shows for them (mean, 95th
+// percentile or max, as measAveragingType asks).
+static double measure(std::vector<double>& readings, std::mt19937& noise)
+{
+    std::normal_distribution<double> floor(-100.0, 1.0);
+    for (double& reading : readings)
+        reading = floor(noise);
+    std::vector<double> sorted(readings);
+    std::sort(sorted.begin(), sorted.end());
+    switch (intParam("measAveragingType", 0))
+    {
+    case 1:
+        return sorted[std::max((int)std::ceil(0.95 * sorted.size()), 1) - 1];
+    case 2:
+        return sorted.back();
+    default:
+        return std::accumulate(sorted.begin(), sorted.end(), 0.0) / sorted.size();
+    }
+}
+
+// Walks the victim channels, handing each channel's four chains to the result callback, until
+// done or the tool asks to stop.
 void NPTGUI_RUN()
 {
+    std::vector<int> channels = victimChannels();
+    if (channels.empty())
+    {
+        errorMsgCB("No victim channels set");
+        return;
+    }
+    int count = std::max(intParam("NumMeas", 20), 1);
+    bool wlan = params["rf_mode"].find("WLAN") != std::string::npos;
+    std::mt19937 noise(std::random_device{}());
+    std::vector<std::vector<double> > raw(4, std::vector<double>(count));
+    double rssi[4];
+    std::this_thread::sleep_for(std::chrono::milliseconds(intParam("startDelay", 0)));
+    for (int channel : channels)
+    {
+        if (checkAbortCB())
+            break;
+        double freq = wlan ? (channel <= 14 ? 2407 + 5 * channel : 5000 + 5 * channel) : channel / 10.0;
+        for (int chain = 0; chain < 4; chain++)
+            rssi[chain] = measure(raw[chain], noise);
+        std::this_thread::sleep_for(std::chrono::milliseconds(count));
+        rssiCB(channel, freq, rssi[0], raw[0].data(), channel, freq, rssi[1], raw[1].data(),
+               channel, freq, rssi[2], raw[2].data(), channel, freq, rssi[3], raw[3].data(), count);
+    }
 }
 
 void Shutdown()
