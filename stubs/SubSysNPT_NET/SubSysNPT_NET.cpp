@@ -40,9 +40,10 @@ void SetRssiCallback(rssiCallBack cb, checkAbortCallBack cb2, errorMessageCallBa
     errorMsgCB = cb3;
 }
 
+// A null value (a setting the database leaves out) is kept as empty.
 void SetNptGuiParam(const char* name, const char* value)
 {
-    params[name] = value;
+    params[name] = value ? value : "";
 }
 
 int CheckPhoneConnection()
