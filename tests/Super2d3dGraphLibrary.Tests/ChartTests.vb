@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 Public Class ChartTests
-    Private Shared ReadOnly Green As Color = Color.FromArgb(0, 150, 0)
+    Friend Shared ReadOnly Green As Color = Color.FromArgb(0, 150, 0)
 
     ''' <summary>A chart of one series in plain green, solid colours, no captions, drawn once.</summary>
     Private Shared Function Draw(ByVal style As STYLE2D3D, ByVal serie As ArrayList, Optional ByVal series As Integer = 1) As Super2d3dGraph
@@ -25,7 +25,7 @@ Public Class ChartTests
         Return chart
     End Function
 
-    Private Shared Function GreenPixels(ByVal chart As Super2d3dGraph) As Integer
+    Friend Shared Function GreenPixels(ByVal chart As Super2d3dGraph) As Integer
         Dim n As Integer
         Dim bmp As Bitmap = chart.Image
         For x As Integer = 0 To bmp.Width - 1 Step 2

@@ -2,19 +2,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 Public Class XyzTests
-    Private Shared ReadOnly Green As Color = Color.FromArgb(0, 150, 0)
-
-    Private Shared Function GreenPixels(ByVal bmp As Bitmap) As Integer
-        Dim n As Integer
-        For x As Integer = 0 To bmp.Width - 1 Step 2
-            For y As Integer = 0 To bmp.Height - 1 Step 2
-                Dim c As Color = bmp.GetPixel(x, y)
-                If c.G > 110 And c.R < 60 And c.B < 60 Then n += 1
-            Next
-        Next
-        Return n
-    End Function
-
     Private Shared Function NewChart(ByVal style As STYLE2D3D) As Super2d3dGraph
         Dim chart As New Super2d3dGraph
         chart.AutoRefresh = False
@@ -23,7 +10,7 @@ Public Class XyzTests
         chart.ShowValues = False
         chart.ShowDataTable = False
         chart.WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_TRANSPARENT
-        chart.SurfaceBrushStyle = New SolidBrush(Green)
+        chart.SurfaceBrushStyle = New SolidBrush(ChartTests.Green)
         Return chart
     End Function
 
@@ -48,7 +35,7 @@ Public Class XyzTests
         chart.DataSourceMode = DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS
         chart.RefreshChart()
         Assert.Equal(New Double() {2, 14, 20}, CType(chart.Series(1)(1), Double()))
-        Assert.True(GreenPixels(chart.Image) > 300)
+        Assert.True(ChartTests.GreenPixels(chart) > 300)
     End Sub
 
     <Fact>
@@ -62,9 +49,9 @@ Public Class XyzTests
         Next
         Dim chart As Super2d3dGraph = NewChart(STYLE2D3D.STYLE3D_XYZ_MESH)
         sf.ApplyTo(chart)
-        chart.SetAllSeriesLineStyle(New Pen(Green, 3))
+        chart.SetAllSeriesLineStyle(New Pen(ChartTests.Green, 3))
         chart.RefreshChart()
-        Assert.True(GreenPixels(chart.Image) > 100)
+        Assert.True(ChartTests.GreenPixels(chart) > 100)
     End Sub
 
     <Fact>
