@@ -42,20 +42,36 @@ namespace NPTGUI
         [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
             EntryPoint = "SetNptGuiParam", SetLastError = true)]
         static extern void SetNptGuiParam(string ParamName, string Value);
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "CheckPhoneConnection", SetLastError = true)]
+        static extern bool CheckPhoneConnection();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "SetFTMMode", SetLastError = true)]
+        static extern byte SetFTMMode();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "NPTGUI_RUN", SetLastError = true)]
+        static extern void NPTGUI_RUN();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "Shutdown", SetLastError = true)]
+        static extern void Shutdown();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "SetOnlineMode", SetLastError = true)]
+        static extern void SetOnlineMode();
+
+        [System.Runtime.InteropServices.DllImport("SubSysNPT_NET.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl,
+            EntryPoint = "GetULChannel", SetLastError = true)]
+        static extern int GetULChannel(int rfModeEnum, int dlChannel);
+
+        [System.Runtime.InteropServices.DllImport("kernel32.dll")]
+        static extern bool AttachConsole(int dwProcessId);
+
+        internal const string nptDllName = "SubSysNPT_NET.dll";
         
-        bool IsSelectedModeWWAN;
-        bool IsSelectedModeWWAN5G;
-
-        List<Result> ResList;
-        List<Result> ParentDataResList;
-
-        private string ChipID;
-        private string eepFName, GNSSConstellationType,GNSSCollectMode, GNSSTestEquipmentAutomationType, GLOHWChannel, GNSSkiloSamples, GNSSIntegrations, GNSSAutoSwitchExtLNA, GNSSOTFSADisabled, GNSSGenerateFFTBinFiles, GNSSCal_ConfigName;
-        private string WLAN2GRxGainIndex, WLAN5GRxGainIndex, WLAN2GxLNAState, WLAN5GxLNAState, FTMTxMeasure;
-        private string LTERx2Rx3bitmap, adcbits, ADCClipVoltage, rfgain;
-        private string ParentMode;
-        private string ParentBand;
-        private string measAveragingType;
         private string victim_preRef, victim_daemonCheck;
         bool DebugLoggingEnabled = false;
 
@@ -88,21 +104,19 @@ namespace NPTGUI
 
                 // -180 is the starting floor for the running maximum delta, so any real delta that
                 // comes in replaces it.
-                MaxDeltaRX0 = MaxDeltaRX1 = -180;
-                tbMaxDeltaRX0.Text = tbMaxDeltaRX1.Text = "";
-                tbMaxChanRX0.Text = tbMaxChanRX1.Text  = "";
-                tbMaxFreqRX0.Text = tbMaxFreqRX1.Text = "";
+                MaxDeltaRX0 = MaxDeltaRX1 = MaxDeltaRX2 = MaxDeltaRX3 = -180;
+                tbMaxDeltaRX0.Text = tbMaxDeltaRX1.Text = tbMaxDeltaRX2.Text = tbMaxDeltaRX3.Text = "";
+                tbMaxChanRX0.Text = tbMaxChanRX1.Text = tbMaxChanRX2.Text = tbMaxChanRX3.Text = "";
+                tbMaxFreqRX0.Text = tbMaxFreqRX1.Text = tbMaxFreqRX2.Text = tbMaxFreqRX3.Text = "";
                 // In delta-limit mode the exceeded fields start at "No" and a run can only change
                 // them to a failure. In other modes they stay blank.
                 if (radioButtonDeltaLimit.Checked)
                 {
-                    tbLimitExcdRX0.Text = "No";
-                    tbLimitExcdRX1.Text = "No";
+                    tbLimitExcdRX0.Text = tbLimitExcdRX1.Text = tbLimitExcdRX2.Text = tbLimitExcdRX3.Text = "No";
                 }
                 else
                 {
-                    tbLimitExcdRX0.Text = "";
-                    tbLimitExcdRX1.Text = "";
+                    tbLimitExcdRX0.Text = tbLimitExcdRX1.Text = tbLimitExcdRX2.Text = tbLimitExcdRX3.Text = "";
                 }
                 
 
@@ -341,10 +355,8 @@ namespace NPTGUI
                     }
                 }
 
-                // This check looks for "GLONASS", while the GNSS branch above looks for "GLO". A
-                // mode string that contains only "GLO" falls through to the WWAN case here.
                 if ((modestring.Contains("WLAN")) || (modestring.Contains("BT")) || (modestring.Contains("FM"))
-                    || (modestring.Contains("GPS")) || (modestring.Contains("BDS")) || (modestring.Contains("GLONASS")) || (modestring.Contains("GAL")))
+                    || (modestring.Contains("GPS")) || (modestring.Contains("BDS")) || (modestring.Contains("GLO")) || (modestring.Contains("GAL")))
                 {
                     IsSelectedModeWWAN = false;
                     IsSelectedModeWWAN5G = false;

@@ -26,6 +26,17 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public Axis AxisX { get; } = new Axis();
         public Axis AxisY { get; } = new Axis();
         public Color BackColor { get; set; }
+        public ChartDashStyle BorderDashStyle { get; set; }
+        // Kept for the caller; zooming with the mouse is not rebuilt.
+        public Cursor CursorX { get; } = new Cursor();
+        public Cursor CursorY { get; } = new Cursor();
+    }
+
+    public class Cursor
+    {
+        public bool IsUserEnabled { get; set; }
+        public bool IsUserSelectionEnabled { get; set; }
+        public Color LineColor { get; set; }
     }
 
     public class Axis
@@ -36,11 +47,25 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public double Maximum { get; set; } = double.NaN;
         public Grid MajorGrid { get; } = new Grid();
         public LabelStyle LabelStyle { get; } = new LabelStyle();
+        public IntervalAutoMode IntervalAutoMode { get; set; }
+        public AxisScaleView ScaleView { get; } = new AxisScaleView();
+        public AxisScrollBar ScrollBar { get; } = new AxisScrollBar();
+    }
+
+    public class AxisScaleView
+    {
+        public bool Zoomable { get; set; }
+    }
+
+    public class AxisScrollBar
+    {
+        public bool IsPositionedInside { get; set; }
     }
 
     public class Grid
     {
         public Color LineColor { get; set; } = Color.Black;
+        public ChartDashStyle LineDashStyle { get; set; }
     }
 
     public class LabelStyle
@@ -59,10 +84,35 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public ChartDashStyle BorderDashStyle { get; set; }
         public MarkerStyle MarkerStyle { get; set; }
         public int MarkerSize { get; set; } = 5;
+        public int BorderWidth { get; set; } = 1;
+        public string ToolTip { get; set; } = "";
+        public string ChartArea { get; set; } = "";
+        public string Legend { get; set; } = "";
+        public bool IsXValueIndexed { get; set; }
+        public DataPointCustomProperties EmptyPointStyle { get; } = new DataPointCustomProperties();
         public DataPointCollection Points { get; } = new DataPointCollection();
     }
 
-    public class DataPoint
+    public class SeriesCollection : ChartNamedElementCollection<Series>
+    {
+        public Series Add(string name)
+        {
+            Series series = new Series { Name = name };
+            Add(series);
+            return series;
+        }
+    }
+
+    // What a single point may set for itself; a marker style other than None marks the point.
+    public class DataPointCustomProperties
+    {
+        public Color Color { get; set; }
+        public Color MarkerColor { get; set; }
+        public MarkerStyle MarkerStyle { get; set; }
+        public int MarkerSize { get; set; } = 5;
+    }
+
+    public class DataPoint : DataPointCustomProperties
     {
         public DataPoint(double xValue, double[] yValues)
         {
@@ -71,6 +121,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
         }
 
         public double XValue { get; set; }
+        public string AxisLabel { get; set; } = "";
         public double[] YValues { get; set; }
         public bool IsEmpty { get; set; }
     }
@@ -88,10 +139,29 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 Add(new DataPoint(Convert.ToDouble(x), y));
             }
         }
+
+        // A text x value is a label: the point then stands by its number in the series.
+        public int AddXY(object xValue, object yValue)
+        {
+            Add(new DataPoint(xValue is string ? Count + 1 : Convert.ToDouble(xValue), new[] { Convert.ToDouble(yValue) }) { AxisLabel = xValue as string ?? "" });
+            return Count - 1;
+        }
     }
 
     public class Legend : ChartNamedElement
     {
+        public Collection<LegendItem> CustomItems { get; } = new Collection<LegendItem>();
+    }
+
+    // An entry of its own in a legend, shown as its marker and name.
+    public class LegendItem : DataPointCustomProperties
+    {
+        public string Name { get; set; } = "";
+    }
+
+    public class BorderSkin
+    {
+        public Color BackColor { get; set; }
     }
 
     public class Title : ChartNamedElement

@@ -22,7 +22,7 @@ namespace TestPlanPluginTests
             Assert.DoesNotContain(TreeOptions.getCases(), c => c.AggTech == "GPS" || (c.AggTech == "WLAN" && c.VicTech == "WLAN" && !c.SelfDesense));
 
             TestCase wlanVictim = TreeOptions.getCases().Single(c => c.AggBandID == "LTE_B7 B7" && c.AggBandwidth == "10M" && c.VicTech == "WLAN");
-            Assert.Equal(new[] { "B7", "2.4G", "1 WLAN0", "20850,21100", "1,6,11" },
+            Assert.Equal(new[] { "B7", "2.4G", "1 WLAN0", "SSS(20850,21100,250)", "SSS(1,11,5)" },
                          new[] { wlanVictim.AggBand, wlanVictim.VicBand, wlanVictim.ID, wlanVictim.AggChans, wlanVictim.VicChans });
 
             // Victim-only cases: LTE may transmit (self desense), WLAN and GPS only receive.
