@@ -24,11 +24,7 @@ namespace NPTGUI.Tests
 
         public NPTGUITests()
         {
-            // The tool adds ..\Databases\ to its base folder, which ends with a separator in a
-            // program's own domain but not in the test runner's (Mono keeps the setup as given).
-            var setup = (AppDomainSetup)typeof(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.Instance | BindingFlags.NonPublic)
-                .GetValue(AppDomain.CurrentDomain);
-            setup.ApplicationBase = dir;
+            Host.SetBaseDirectory();
             Environment.CurrentDirectory = dir;
             // Mono writes the tool's files in C:\Talvavan\QDART\Temp\ (kept as written) once
             // that folder is there as C:/Talvavan/QDART/Temp under the current folder.
