@@ -70,7 +70,7 @@ namespace NPTGUI
         [System.Runtime.InteropServices.DllImport("kernel32.dll")]
         static extern bool AttachConsole(int dwProcessId);
 
-        internal const string nptDllName = "SubSysNPT_NET.dll";
+        internal const string nptDllName = Program.nptDllName;
         
         private string victim_preRef, victim_daemonCheck;
         bool DebugLoggingEnabled = false;

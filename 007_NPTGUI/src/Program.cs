@@ -11,7 +11,7 @@ namespace NPTGUI
     {
 
         #region Interop calls
-        private const string nptDllName = "SubSysNPT_NET.dll";
+        internal const string nptDllName = "SubSysNPT_NET.dll";
         #endregion
 
         /// <summary>
