@@ -43,15 +43,17 @@ namespace NPTGUI
             radioButtonOff.Checked = true;
         }
 
+        // The five channel rows' controls, row by row.
+        CheckBox[] chkboxChList => new[] { chkboxChList1, chkboxChList2, chkboxChList3, chkboxChList4, chkboxChList5 };
+        NumericUpDown[] ncStart => new[] { ncStart1, ncStart2, ncStart3, ncStart4, ncStart5 };
+        NumericUpDown[] ncStop => new[] { ncStop1, ncStop2, ncStop3, ncStop4, ncStop5 };
+
         /// <summary>
         /// Fills channel row idx (0 to 4) from "SSS(start,stop,step)": the row is ticked and its
         /// start and stop may move only within start..stop. Ranges past the fifth are left out.
         /// </summary>
         private void setSSS(string sss, int idx)
         {
-            CheckBox[] chkboxChList = { chkboxChList1, chkboxChList2, chkboxChList3, chkboxChList4, chkboxChList5 };
-            NumericUpDown[] ncStart = { ncStart1, ncStart2, ncStart3, ncStart4, ncStart5 };
-            NumericUpDown[] ncStop = { ncStop1, ncStop2, ncStop3, ncStop4, ncStop5 };
             TextBox[] tbStep = { tbStep1, tbStep2, tbStep3, tbStep4, tbStep5 };
             if (idx >= chkboxChList.Length)
             {
@@ -78,9 +80,6 @@ namespace NPTGUI
         /// </summary>
         private void ValidateBandEdgeChannels()
         {
-            NumericUpDown[] ncStart = { ncStart1, ncStart2, ncStart3, ncStart4, ncStart5 };
-            NumericUpDown[] ncStop = { ncStop1, ncStop2, ncStop3, ncStop4, ncStop5 };
-            CheckBox[] chkboxChList = { chkboxChList1, chkboxChList2, chkboxChList3, chkboxChList4, chkboxChList5 };
             int[] rows = Enumerable.Range(0, chkboxChList.Length).Where(i => chkboxChList[i].Checked).ToArray();
             if (rows.Length == 0)
             {
