@@ -15,6 +15,38 @@ using TestPlanPlugin.Properties;
 
 namespace TestPlanPlugin
 {
+    public enum DevicePowerTypeEnum
+    {
+        PowerSupply,
+        Battery
+    }
+    public enum MeasAveragingTypeEnum
+    {
+        Mean,
+        Percentile_95th,
+        Max
+    }
+    public enum FTMAPI
+    {
+        Legacy,
+        RFFTM
+    }
+    public enum FilterProperty
+    {
+        VicTech,
+        VicBand,
+        AggBand,
+        Chan,
+        Bandwidth,
+        AggBandwidth,
+        AggTech,
+        ActiveSlot,
+        AggActiveSlot,
+        ID,
+        AggID,
+        PollType,
+        SelfDesense
+    };
     //Delegate to control open and run testplan tree
     public delegate void RunTreeDelegateType();
     public delegate void OpenTreeDelegateType(string filename);
