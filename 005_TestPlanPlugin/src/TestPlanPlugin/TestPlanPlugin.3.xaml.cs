@@ -775,7 +775,6 @@ namespace TestPlanPlugin
             groupBoxTestPlanProperties.Content = tabControl1;
 
             // Contents, bindings and the selection lists' options
-            this.Resources.Add("SelectionBoxStyle", new Style(typeof(ComboBox)));
             this.Resources.Add("CheckBoxDataTemplate", CreateCheckBoxTemplate(null, null, "MultiTechCheckBoxStyle"));
             grdMultiTechProperties.ColumnDefinitions.Add(new ColumnDefinition { Width = GridLength.Auto });
             for (int row = 0; row < 8; row++)
