@@ -15,6 +15,38 @@ using TestPlanPlugin.Properties;
 
 namespace TestPlanPlugin
 {
+    public enum DevicePowerTypeEnum
+    {
+        PowerSupply,
+        Battery
+    }
+    public enum MeasAveragingTypeEnum
+    {
+        Mean,
+        Percentile_95th,
+        Max
+    }
+    public enum FTMAPI
+    {
+        Legacy,
+        RFFTM
+    }
+    public enum FilterProperty
+    {
+        VicTech,
+        VicBand,
+        AggBand,
+        Chan,
+        Bandwidth,
+        AggBandwidth,
+        AggTech,
+        ActiveSlot,
+        AggActiveSlot,
+        ID,
+        AggID,
+        PollType,
+        SelfDesense
+    };
     //Delegate to control open and run testplan tree
     public delegate void RunTreeDelegateType();
     public delegate void OpenTreeDelegateType(string filename);
@@ -743,7 +775,6 @@ namespace TestPlanPlugin
             groupBoxTestPlanProperties.Content = tabControl1;
 
             // Contents, bindings and the selection lists' options
-            this.Resources.Add("SelectionBoxStyle", new Style(typeof(ComboBox)));
             this.Resources.Add("CheckBoxDataTemplate", CreateCheckBoxTemplate(null, null, "MultiTechCheckBoxStyle"));
             grdMultiTechProperties.ColumnDefinitions.Add(new ColumnDefinition { Width = GridLength.Auto });
             for (int row = 0; row < 8; row++)
