@@ -55,9 +55,9 @@ namespace ThreeDChartsPlugin.Tests
             return dir;
         }
 
-        T Field<T>(string name)
+        T Field<T>(string name, Chart3DPlugin of = null)
         {
-            return (T)typeof(Chart3DPlugin).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(chart);
+            return (T)typeof(Chart3DPlugin).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(of ?? chart);
         }
 
         void Click(string handler)
@@ -212,10 +212,8 @@ namespace ThreeDChartsPlugin.Tests
 
             using (Chart3DPlugin next = new Chart3DPlugin())
             {
-                FieldInfo box = typeof(Chart3DPlugin).GetField("cbEnableAutoPlot", BindingFlags.NonPublic | BindingFlags.Instance);
-                Assert.False(((CheckBox)box.GetValue(next)).Checked);
-                box = typeof(Chart3DPlugin).GetField("cbOpenFolderAfterSave", BindingFlags.NonPublic | BindingFlags.Instance);
-                Assert.True(((CheckBox)box.GetValue(next)).Checked);
+                Assert.False(Field<CheckBox>("cbEnableAutoPlot", next).Checked);
+                Assert.True(Field<CheckBox>("cbOpenFolderAfterSave", next).Checked);
             }
             // With auto plot off, FinalizeDataLogging plots nothing.
             chart.AutoGenerateChart(log, null, null, true, true);
