@@ -93,7 +93,8 @@ namespace ImageQuantization
             node.R += (argb >> 16) & 255; node.G += (argb >> 8) & 255; node.B += argb & 255; node.Count++;
         }
 
-        // Folds the children of the deepest inner node into it, so it becomes one leaf.
+        // Folds the children of the deepest inner node into it, so it becomes one leaf. A node
+        // leaves its level's list only here, so the deepest listed node has only leaves below it.
         private void Reduce()
         {
             int level = _maxColorBits - 1;
@@ -101,30 +102,13 @@ namespace ImageQuantization
             List<Node> list = _reducible[level];
             Node node = level == 0 && list.Count == 0 ? _root : list[list.Count - 1];
             if (list.Count > 0) list.RemoveAt(list.Count - 1);
-            if (node.Leaf) return;
-            int removed = 0;
             for (int i = 0; i < 8; i++)
             {
                 Node c = node.Children[i];
                 if (c == null) continue;
-                if (!c.Leaf) Fold(c);
-                node.R += c.R; node.G += c.G; node.B += c.B; node.Count += c.Count;
-                if (c.Leaf) removed++;
-                node.Children[i] = null;
-            }
-            node.Leaf = true;
-            _leaves += 1 - removed;
-        }
-
-        private void Fold(Node node)
-        {
-            for (int i = 0; i < 8; i++)
-            {
-                Node c = node.Children[i];
-                if (c == null) continue;
-                if (!c.Leaf) Fold(c); else _leaves--;
                 node.R += c.R; node.G += c.G; node.B += c.B; node.Count += c.Count;
                 node.Children[i] = null;
+                _leaves--;
             }
             node.Leaf = true;
             _leaves++;
@@ -145,12 +129,8 @@ namespace ImageQuantization
         private int Find(int argb)
         {
             Node node = _root;
-            for (int level = 0; !node.Leaf; level++)
-            {
-                Node next = node.Children[Branch(argb, level)];
-                if (next == null) foreach (Node c in node.Children) if (c != null) { next = c; break; }
-                node = next;
-            }
+            // Every pixel was added, so its path runs down to a leaf.
+            for (int level = 0; !node.Leaf; level++) node = node.Children[Branch(argb, level)];
             return node.Index;
         }
     }
