@@ -130,25 +130,27 @@ Partial Public Class Super2d3dGraph
         ' box, which the three back walls cover, until m_DrawGridXYZ_Box.
         If m_ZoomEnabled Then
             Dim outline As New GraphicsPath(FillMode.Winding)
-            For Each w As Integer() In {New Integer() {bx, -1, -1}, New Integer() {-1, by, -1}, New Integer() {-1, -1, bz}}
-                Dim face As New List(Of PointF)
-                For Each uv As Integer() In {New Integer() {0, 0}, New Integer() {1, 0}, New Integer() {1, 1}, New Integer() {0, 1}}
-                    Dim c As New Queue(Of Integer)(uv)
-                    face.Add(m_XYZ_Corner(r, If(w(0) < 0, c.Dequeue(), w(0)), If(w(1) < 0, c.Dequeue(), w(1)), If(w(2) < 0, c.Dequeue(), w(2))))
-                Next
-                outline.AddPolygon(face.ToArray())
+            Dim sides() As Integer = {bx, by, bz}
+            For axis As Integer = 0 To 2
+                outline.AddPolygon({m_XYZ_WallPoint(r, axis, sides(axis), 0, 0), m_XYZ_WallPoint(r, axis, sides(axis), 1, 0), m_XYZ_WallPoint(r, axis, sides(axis), 1, 1), m_XYZ_WallPoint(r, axis, sides(axis), 0, 1)})
             Next
             _g.g.SetClip(outline)
         End If
     End Sub
 
+    ''' <summary>
+    ''' The point of the side s of the box across the given axis that lies u along the first of the
+    ''' other two axes and v along the second.
+    ''' </summary>
+    Private Function m_XYZ_WallPoint(ByVal r As Rectangle, ByVal axis As Integer, ByVal s As Integer, ByVal u As Single, ByVal v As Single) As PointF
+        Dim c(2) As Single
+        c(axis) = s : c(If(axis = 0, 1, 0)) = u : c(If(axis = 2, 1, 2)) = v
+        Return m_XYZ_Corner(r, c(0), c(1), c(2))
+    End Function
+
     ''' <summary>The side s of the box across the given axis, filled and divided along the other two.</summary>
     Private Sub m_XYZ_Wall(ByVal r As Rectangle, ByVal axis As Integer, ByVal s As Integer, ByVal blnDividersU As Boolean, ByVal blnDividersV As Boolean)
-        Dim pt = Function(u As Single, v As Single) As PointF
-                     Dim c(2) As Single
-                     c(axis) = s : c(If(axis = 0, 1, 0)) = u : c(If(axis = 2, 1, 2)) = v
-                     Return m_XYZ_Corner(r, c(0), c(1), c(2))
-                 End Function
+        Dim pt = Function(u As Single, v As Single) m_XYZ_WallPoint(r, axis, s, u, v)
         Dim au As Integer = If(axis = 0, 1, 0), av As Integer = If(axis = 2, 1, 2)
         m_FillWall(pt(0, 1), pt(1, 1), pt(1, 0), pt(0, 0), m_XYZ_Dividers(au))
         Dim pen As New Pen(m_YAxisColor)
