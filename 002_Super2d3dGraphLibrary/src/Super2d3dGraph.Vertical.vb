@@ -84,13 +84,12 @@ Partial Public Class Super2d3dGraph
 
     ''' <summary>
     ''' The value range the Y axis shows for the current style: stacked styles show their totals,
-    ''' the proportional stack shows percentages.
+    ''' the proportional stack (STYLE2D_ACUM) shows percentages.
     ''' </summary>
-    Private Sub m_VerticalScale(ByRef dblMin As Double, ByRef dblRange As Double, ByRef blnPercent As Boolean)
-        blnPercent = False
+    Private Sub m_VerticalScale(ByRef dblMin As Double, ByRef dblRange As Double)
         Select Case m_lngStyle
             Case STYLE2D3D.STYLE2D_ACUM
-                dblMin = 0 : dblRange = 100 : blnPercent = True
+                dblMin = 0 : dblRange = 100
             Case STYLE2D3D.STYLE2D_ACUM_FIXED, STYLE2D3D.STYLE3D_STACKED_BAR, STYLE2D3D.STYLE3D_STACKED_COLUMN
                 dblMin = 0 : dblRange = m_dblSeriesMaxYAcum
             Case STYLE2D3D.STYLE3D_ACUM_BAR, STYLE2D3D.STYLE3D_CYLINDER, STYLE2D3D.STYLE2D_STACKED_AREA, STYLE2D3D.STYLE2D_SPLINE_AREA, _
@@ -104,10 +103,9 @@ Partial Public Class Super2d3dGraph
 
     Private Function m_YAxisLabel(ByVal i As Integer) As String
         Dim dblMin, dblRange As Double
-        Dim blnPercent As Boolean
-        m_VerticalScale(dblMin, dblRange, blnPercent)
+        m_VerticalScale(dblMin, dblRange)
         Dim dblValue As Double = dblMin + i * dblRange / Math.Max(m_lngNumDividersY, 1)
-        If blnPercent Then Return dblValue.ToString("0") & "%"
+        If m_lngStyle = STYLE2D3D.STYLE2D_ACUM Then Return dblValue.ToString("0") & "%"
         Return dblValue.ToString(m_YAxisNumericFormat)
     End Function
 
@@ -419,8 +417,7 @@ Partial Public Class Super2d3dGraph
     Private Sub m_DrawGrid3d_End(ByVal r As Rectangle)
         If m_WallsStyle = STYLEWALLS.STYLEWALLS_NOWALLS Then Exit Sub
         Dim dblMin, dblRange As Double
-        Dim blnPercent As Boolean
-        m_VerticalScale(dblMin, dblRange, blnPercent)
+        m_VerticalScale(dblMin, dblRange)
         Dim dblMiddle As Double = If(dblMin < 0, -dblMin, 0)
         Dim sx As Single = m_sngSlantX, sy As Single = m_sngSlantY
         Dim y As Single = CSng(r.Bottom - dblMiddle / dblRange * (r.Height - sy))
@@ -572,8 +569,7 @@ Partial Public Class Super2d3dGraph
         Dim sngWidth As Single = CSng((r.Width - m_sngSlantX) / Math.Max(m_lngNumX - 1, 1))
         Dim stepX As Single = m_sngSlantX / (n + 1), stepY As Single = m_sngSlantY / (n + 1)
         Dim dblMin, dblRange As Double
-        Dim blnPercent As Boolean
-        m_VerticalScale(dblMin, dblRange, blnPercent)
+        m_VerticalScale(dblMin, dblRange)
         Dim h As Single = r.Height - m_sngSlantY
         m_DrawGrid3d_Start(r, sngWidth, False)
         Dim c1, c2, c3, c4 As Color
@@ -634,8 +630,7 @@ Partial Public Class Super2d3dGraph
     Private Sub m_DrawCalculationLine(ByVal r As Rectangle, ByVal blnSpline As Boolean)
         If m_arrCalculation Is Nothing Then Exit Sub
         Dim dblMin, dblRange As Double
-        Dim blnPercent As Boolean
-        m_VerticalScale(dblMin, dblRange, blnPercent)
+        m_VerticalScale(dblMin, dblRange)
         Dim points As New List(Of PointF)
         Dim intKind As Integer = m_XAxisKind()
         For i As Integer = 0 To UBound(m_arrCalculation)
