@@ -17,6 +17,10 @@ Partial Public Class ChartTests
         Return n
     End Function
 
+    Private Shared Function IsGreen(ByVal c As Color) As Boolean
+        Return c.G > 110 And c.R < 60 And c.B < 60
+    End Function
+
     Private Shared Function IsBlue(ByVal c As Color) As Boolean
         Return c.B > 180 And c.R < 60 And c.G < 60
     End Function
@@ -103,7 +107,7 @@ Partial Public Class ChartTests
         Dim bars As New List(Of Integer)
         For i As Integer = 0 To 4
             gif.SelectActiveFrame(FrameDimension.Time, i)
-            bars.Add(CountPixels(gif, Function(c) c.G > 110 And c.R < 60 And c.B < 60))
+            bars.Add(CountPixels(gif, AddressOf IsGreen))
         Next
         Assert.True(bars(0) < bars(2) And bars(2) < bars(4), String.Join(",", bars))
     End Sub

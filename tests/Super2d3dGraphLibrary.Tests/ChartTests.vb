@@ -26,15 +26,7 @@ Public Class ChartTests
     End Function
 
     Friend Shared Function GreenPixels(ByVal chart As Super2d3dGraph) As Integer
-        Dim n As Integer
-        Dim bmp As Bitmap = chart.Image
-        For x As Integer = 0 To bmp.Width - 1 Step 2
-            For y As Integer = 0 To bmp.Height - 1 Step 2
-                Dim c As Color = bmp.GetPixel(x, y)
-                If c.G > 110 And c.R < 60 And c.B < 60 Then n += 1
-            Next
-        Next
-        Return n
+        Return CountPixels(chart.Image, AddressOf IsGreen)
     End Function
 
     Private Shared Function Values(ParamArray items() As Object) As ArrayList
