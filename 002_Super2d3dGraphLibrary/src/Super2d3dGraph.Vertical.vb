@@ -244,11 +244,11 @@ Partial Public Class Super2d3dGraph
                 _g.FillPolygon(New LinearGradientBrush(bounds, m_WallsBackColorSecondary, m_WallsBackColorPrincipal, LinearGradientMode.Vertical), {p0, p1, p2, p3})
             Case Else
                 Dim intRows As Integer = CInt(Math.Max(m_lngNumDividersY, 1))
-                If m_WallsBackStyle <> STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_CHESS Then intColumns = 1
+                intColumns = If(m_WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_CHESS, Math.Max(intColumns, 1), 1)
                 For i As Integer = 0 To intRows - 1
-                    For j As Integer = 0 To Math.Max(intColumns, 1) - 1
+                    For j As Integer = 0 To intColumns - 1
                         Dim t0 As Single = CSng(i / intRows), t1 As Single = CSng((i + 1) / intRows)
-                        Dim u0 As Single = CSng(j / Math.Max(intColumns, 1)), u1 As Single = CSng((j + 1) / Math.Max(intColumns, 1))
+                        Dim u0 As Single = CSng(j / intColumns), u1 As Single = CSng((j + 1) / intColumns)
                         Dim c As Color = If((i + j) Mod 2 = 0, m_WallsBackColorPrincipal, m_WallsBackColorSecondary)
                         _g.FillPolygon(New SolidBrush(c), {m_WallPoint(p0, p1, p2, p3, u0, t1), m_WallPoint(p0, p1, p2, p3, u1, t1), m_WallPoint(p0, p1, p2, p3, u1, t0), m_WallPoint(p0, p1, p2, p3, u0, t0)})
                     Next
