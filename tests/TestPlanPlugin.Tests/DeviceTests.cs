@@ -81,12 +81,14 @@ namespace TestPlanPluginTests
             Assert.True(adb.IsADBInstalled());
             Assert.Equal(new[] { "NPT0001" }, adb.GetDeviceList());
             Assert.Equal("SDM855", adb.GetProductModel("NPT0001").Trim());
+            adb.pushFile("NPT0001", file, "//sdcard/NPT/testcases/A_OnDevice.xml");
             adb.pushFile("NPT0001", file, "//sdcard/NPT/testcases/Plan_OnDevice.xml");
             Directory.CreateDirectory(Path.Combine(testCases, "old"));
             Assert.Equal("<source />", File.ReadAllText(Path.Combine(testCases, "Plan_OnDevice.xml")));
-            Assert.Equal(new[] { "Plan_OnDevice.xml" }, adb.GetFileList("NPT0001", "/sdcard/NPT/testcases/"));
-            adb.deleteFile("NPT0001", "/sdcard/NPT/testcases/Plan_OnDevice.xml");
-            Assert.Empty(adb.GetFileList("NPT0001", "/sdcard/NPT/testcases/"));
+            // The file manager lists the phone's test cases in the folder it names.
+            Assert.Equal(new[] { "A_OnDevice.xml", "Plan_OnDevice.xml" }, adb.GetFileList("NPT0001", OnDeviceFileManagerWindow.DeviceTestCaseFolder));
+            adb.deleteFile("NPT0001", "/sdcard/NPT/testcases/A_OnDevice.xml");
+            Assert.Equal(new[] { "Plan_OnDevice.xml" }, adb.GetFileList("NPT0001", OnDeviceFileManagerWindow.DeviceTestCaseFolder));
         }
     }
 }

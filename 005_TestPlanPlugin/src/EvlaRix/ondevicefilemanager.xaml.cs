@@ -64,6 +64,10 @@ namespace EvlaRix
         public string OnDeviceXMLFolder = "C:\\Talvavan\\QDART\\OnDeviceNPTTestCaseFiles";
         public string OnDeviceOutputXMLFolder = "C:\\Talvavan\\QDART\\Logs\\On-DeviceNPT";
         public string AndroidNPTTestCaseFolder = "//sdcard/nptfiles/";
+        /// <summary>
+        /// The phone's test-case folder, listed by GetFileList.
+        /// </summary>
+        internal const string DeviceTestCaseFolder = "/sdcard/NPT/testcases/";
 
         bool isBusy;
         public bool IsBusy
@@ -371,7 +375,7 @@ namespace EvlaRix
                 // An empty serial skips the device queries.
                 if (devSNO != "")
                 {
-                    string[] XMLList = adb.GetFileList(devSNO, "ls /sdcard/NPT/testcases/");
+                    string[] XMLList = adb.GetFileList(devSNO, DeviceTestCaseFolder);
                     xmlList_Ondevice.Clear();
                     foreach (string item in XMLList)
                     {
@@ -426,7 +430,7 @@ namespace EvlaRix
                     string[] XMLList_Ondevice;
                     // The listing is fetched before the clear, so an exception from adb leaves the
                     // previous list in place.
-                    XMLList_Ondevice = adb.GetFileList(((cbDevicesitemXML)cbDevices.SelectionBoxItem).Sno, "ls /sdcard/NPT/testcases/");
+                    XMLList_Ondevice = adb.GetFileList(((cbDevicesitemXML)cbDevices.SelectionBoxItem).Sno, DeviceTestCaseFolder);
                     xmlList_Ondevice.Clear();
                     foreach (string item in XMLList_Ondevice)
                     {
