@@ -12,23 +12,8 @@ namespace TestPlanPluginTests
     {
         static TreeTests() { Host.SetBaseDirectory(); }
 
-        // The SUITE library in the tree writer stand-in's plain form: the tests it offers, each
-        // main test with its aggressor and victim parameter blocks. WLAN vs GPS is offered only
-        // under the older name without underscores.
-        static string SuiteLibrary()
-        {
-            const string blocks = "<Parameter Name='Aggressor'><Parameter Name='Aggressor1 RF Mode'/></Parameter>" +
-                                  "<Parameter Name='Victim'><Parameter Name='Victim1 RF Mode'/></Parameter>";
-            var tests = new[] { "NPT_GetUUTID", "RFCal_QDART_InitializeDataLogging", "RFCal_QDART_FinalizeDataLogging", "NPT_InitPowerSupply",
-                                "NPT_CheckPhoneCommAndPhoneMode", "NPT_ResetMultiAggInfo", "NPT_ResetPhone", "NPT_WLANAgg" };
-            var mainTests = new[] { "NPT_LTE_vs_WLAN", "NPT_LTE_vs_LTE", "NPT_LTE_vs_GPS", "NPT_WLANvsGPS" };
-            return "<SUITE>" + string.Concat(tests.Select(t => "<Test TestName='" + t + "'/>")) +
-                   string.Concat(mainTests.Select(t => "<Test TestName='" + t + "'>" + blocks + "</Test>")) + "</SUITE>";
-        }
-
         static string GenerateTree()
         {
-            File.WriteAllText(AppDomain.CurrentDomain.BaseDirectory + "SubSysNPT_NET.dll", SuiteLibrary());
             TreeOptions.initializeOptionsFromXML();
             var plan = new TestPlan();
             Func<Func<TestCase, bool>, TestCase> pick = match => TreeOptions.getCases().First(match).Clone();
@@ -76,8 +61,8 @@ namespace TestPlanPluginTests
                          new[] { "WLAN ID", "Aggressor1 LTE Tx Power", "Aggressor1 LTE Tx Bandwidth", "Self Desense" }.Select(n => Parameter(lteVsWlan, n)));
             Assert.Equal("3.8", Parameter(cases[0].Element("Test").ElementsAfterSelf().First(), "Voltage Level"));
 
-            // Battery power resets the phone; the test missing under its new name is taken under the old one.
-            Assert.Equal("NPT_WLANvsGPS", (string)cases[1].Elements("Test").ElementAt(2).Attribute("TestName"));
+            // Battery power resets the phone.
+            Assert.Equal("NPT_WLAN_vs_GPS", (string)cases[1].Elements("Test").ElementAt(2).Attribute("TestName"));
             Assert.Equal("1", Parameter(cases[1].Elements("Test").ElementAt(1), "Phone Reset Method"));
             Assert.Equal("NPT_ResetPhone", (string)cases[1].Elements("Test").Reverse().Skip(1).First().Attribute("TestName"));
 
