@@ -90,16 +90,45 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public string Legend { get; set; } = "";
         public bool IsXValueIndexed { get; set; }
         public DataPointCustomProperties EmptyPointStyle { get; } = new DataPointCustomProperties();
-        public DataPointCollection Points { get; } = new DataPointCollection();
+        public DataPointCollection Points { get; }
+
+        public Series()
+        {
+            Points = new DataPointCollection(this);
+        }
+
+        // The chart that holds the series, once added to it.
+        internal Chart Chart { get; set; }
     }
 
+    // Adding or clearing series repaints their chart, as the chart control does.
     public class SeriesCollection : ChartNamedElementCollection<Series>
     {
+        readonly Chart chart;
+
+        internal SeriesCollection(Chart chart)
+        {
+            this.chart = chart;
+        }
+
         public Series Add(string name)
         {
             Series series = new Series { Name = name };
             Add(series);
             return series;
+        }
+
+        protected override void InsertItem(int index, Series item)
+        {
+            item.Chart = chart;
+            base.InsertItem(index, item);
+            chart.Invalidate();
+        }
+
+        protected override void ClearItems()
+        {
+            base.ClearItems();
+            chart.Invalidate();
         }
     }
 
@@ -126,8 +155,28 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public bool IsEmpty { get; set; }
     }
 
+    // Adding or clearing points repaints the chart that holds their series.
     public class DataPointCollection : Collection<DataPoint>
     {
+        readonly Series series;
+
+        internal DataPointCollection(Series series)
+        {
+            this.series = series;
+        }
+
+        protected override void InsertItem(int index, DataPoint item)
+        {
+            base.InsertItem(index, item);
+            series.Chart?.Invalidate();
+        }
+
+        protected override void ClearItems()
+        {
+            base.ClearItems();
+            series.Chart?.Invalidate();
+        }
+
         // Replaces the points with one per x value, its y values taken from each list in turn.
         public void DataBindXY(IEnumerable xValue, params IEnumerable[] yValues)
         {
