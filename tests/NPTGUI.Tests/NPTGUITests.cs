@@ -123,10 +123,14 @@ namespace NPTGUI.Tests
             Assert.Equal(new[] { "B7", "B41" }, Items(band));
             Assert.Equal(new[] { "20850..21100/250" }, Rows(form));
             Assert.Equal(new[] { "0", "2" }, Items(Get<ComboBox>(form, "cbChain")));
-            Assert.Equal(new[] { "10M", "20M" }, Items(Get<ComboBox>(form, "cbBW")));
+            Assert.Equal(new[] { "10MHz", "20MHz" }, Items(Get<ComboBox>(form, "cbBW")));
+            // Each LTE band opens with 10 MHz to receive and transmit.
+            Func<object[]> bandwidths = () => new[] { Get<ComboBox>(form, "cbBW").SelectedItem, Get<ComboBox>(form, "cbTxBW").SelectedItem };
+            Assert.Equal(new[] { "10MHz", "10MHz" }, bandwidths());
 
             band.SelectedItem = "B41";
             Assert.Equal(new[] { "40140..40620/480" }, Rows(form));
+            Assert.Equal(new[] { "10MHz", "10MHz" }, bandwidths());
 
             mode.SelectedItem = "WLAN";
             Assert.Equal(new[] { "2.4G" }, Items(band));
@@ -135,6 +139,10 @@ namespace NPTGUI.Tests
             // The single channel is kept within the band's edges.
             NumericUpDown channel = Get<NumericUpDown>(form, "ncSingleChannel");
             Assert.Equal(new[] { 1m, 11m }, new[] { channel.Minimum, channel.Maximum });
+
+            // A GNSS band runs as a single channel.
+            mode.SelectedItem = "GPS";
+            Assert.True(Get<CheckBox>(form, "chkBoxSingleChMode").Checked);
         }
 
         [Fact]

@@ -15,29 +15,29 @@ namespace TestPlanPluginTests
         {
             TreeOptions.initializeOptionsFromXML();
 
-            // LTE (2 bands, 3 bandwidths) and WLAN (1 ID) as aggressors against their compatible
+            // LTE (2 bands, 4 bandwidths) and WLAN (1 ID) as aggressors against their compatible
             // victims, then one victim-only set per victim tech.
-            Assert.Equal(24, TreeOptions.getCases().Count);
-            Assert.Equal(19, TreeOptions.getCases().Count(c => !c.SelfDesense));
+            Assert.Equal(35, TreeOptions.getCases().Count);
+            Assert.Equal(29, TreeOptions.getCases().Count(c => !c.SelfDesense));
             Assert.DoesNotContain(TreeOptions.getCases(), c => c.AggTech == "GPS" || (c.AggTech == "WLAN" && c.VicTech == "WLAN" && !c.SelfDesense));
 
-            TestCase wlanVictim = TreeOptions.getCases().Single(c => c.AggBandID == "LTE_B7 B7" && c.AggBandwidth == "10M" && c.VicTech == "WLAN");
+            TestCase wlanVictim = TreeOptions.getCases().Single(c => c.AggBandID == "LTE_B7 B7" && c.AggBandwidth == "10MHz" && c.VicTech == "WLAN");
             Assert.Equal(new[] { "B7", "2.4G", "1 WLAN0", "SSS(20850,21100,250)", "SSS(1,11,5)" },
                          new[] { wlanVictim.AggBand, wlanVictim.VicBand, wlanVictim.ID, wlanVictim.AggChans, wlanVictim.VicChans });
 
             // Victim-only cases: LTE may transmit (self desense), WLAN and GPS only receive.
-            Assert.Equal(3, TreeOptions.getSelfDesenseOnlyCases().Count);
+            Assert.Equal(4, TreeOptions.getSelfDesenseOnlyCases().Count);
             Assert.All(TreeOptions.getSelfDesenseOnlyCases(), c => Assert.Equal(new object[] { "LTE", true, "-1" }, new object[] { c.VicTech, c.SelfDesense, c.AggBandID }));
             Assert.Equal(new[] { "WLAN", "GPS" }, TreeOptions.getRxOnlyCases().Select(c => c.VicTech));
 
-            // Carrier aggregation: LTE against LTE only, 3 aggressor x 3 victim expansions.
-            Assert.Equal(9, TreeOptions.getLTECAOnlyCases().Count);
+            // Carrier aggregation: LTE against LTE only, 4 aggressor x 4 victim expansions.
+            Assert.Equal(16, TreeOptions.getLTECAOnlyCases().Count);
             Assert.All(TreeOptions.getLTECAOnlyCases(), c => Assert.Equal("LTE LTE", c.AggTech + " " + c.VicTech));
             Assert.Equal(TreeOptions.getLTECAOnlyCases(), TreeOptions.getMultiTechCAOnlyCases());
             Assert.Equal(new[] { "B7", "B41" }, TreeOptions.getCABands());
             Assert.Equal("LTE_B41 B41", TreeOptions.getCABandIDfromBand("B41"));
 
-            Assert.Equal(new[] { "3 10M", "5 20M", "5 20M" }, TreeOptions.getAgg2Cases().Select(c => c.BandwidthID));
+            Assert.Equal(new[] { "3 10MHz", "5 20MHz", "3 10MHz", "5 20MHz" }, TreeOptions.getAgg2Cases().Select(c => c.BandwidthID));
             Assert.Equal("1 WLAN0", TreeOptions.getAgg3Cases().Single().ID);
             Assert.True(TreeOptions.IsTxAllowedForVictim("LTE"));
             Assert.False(TreeOptions.IsTxAllowedForVictim("GPS"));

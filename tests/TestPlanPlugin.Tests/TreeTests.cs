@@ -33,7 +33,7 @@ namespace TestPlanPluginTests
             var plan = new TestPlan();
             Func<Func<TestCase, bool>, TestCase> pick = match => TreeOptions.getCases().First(match).Clone();
 
-            TestCase lteVsWlan = pick(c => c.AggBandID == "LTE_B7 B7" && c.AggBandwidth == "10M" && c.VicTech == "WLAN");
+            TestCase lteVsWlan = pick(c => c.AggBandID == "LTE_B7 B7" && c.AggBandwidth == "10MHz" && c.VicTech == "WLAN");
             lteVsWlan.Voltage = "3.8";
             TestCase wlanVsGps = pick(c => c.AggTech == "WLAN" && c.VicTech == "GPS");
             wlanVsGps.DevicePowerType = DevicePowerTypeEnum.Battery;
@@ -63,7 +63,7 @@ namespace TestPlanPluginTests
         {
             XElement main = XDocument.Load(GenerateTree()).Root.Element("Folder").Elements().Single();
             Assert.Equal("NPTTree", (string)main.Attribute("TestName"));
-            Assert.Equal(new[] { "NPT_GetUUTID", "LTE_B7__vs__WLAN_2.4G", "WLAN_2.4G__vs__GPS_L1", "WLAN2.4G_LTE_B41__vs__GPS_L1", "B7__Standalone" },
+            Assert.Equal(new[] { "NPT_GetUUTID", "LTE_B7__vs__WLAN_2.4G", "WLAN_2.4G__vs__GPS_GPS_L1", "WLAN2.4G_LTE_B41__vs__GPS_GPS_L1", "B7__Standalone" },
                          main.Elements().Select(e => (string)e.Attribute("TestName")));
 
             XElement[] cases = main.Elements("Folder").ToArray();
@@ -72,7 +72,7 @@ namespace TestPlanPluginTests
             XElement lteVsWlan = cases[0].Elements("Test").ElementAt(3);
             Assert.Equal("NPT_B7_vs_2.4G", (string)lteVsWlan.Attribute("RealName"));
             Assert.Equal("LTE_B7 B7", (string)lteVsWlan.Element("Parameter").Element("Parameter").Attribute("Value"));
-            Assert.Equal(new[] { "1 WLAN0", "23", "3 10M", "0" },
+            Assert.Equal(new[] { "1 WLAN0", "23", "3 10MHz", "0" },
                          new[] { "WLAN ID", "Aggressor1 LTE Tx Power", "Aggressor1 LTE Tx Bandwidth", "Self Desense" }.Select(n => Parameter(lteVsWlan, n)));
             Assert.Equal("3.8", Parameter(cases[0].Element("Test").ElementsAfterSelf().First(), "Voltage Level"));
 
@@ -100,7 +100,7 @@ namespace TestPlanPluginTests
 
             Assert.Equal(new[] { "NPTTree", "NPT" }, new[] { (string)source.Element("FileName"), (string)source.Element("TestType") });
             // The second aggressor's loops are left out; the copy of its test in the case folder stays.
-            Assert.Equal(new[] { "LTE_B7__vs__WLAN_2.4G", "WLAN_2.4G__vs__GPS_L1", "WLAN2.4G_LTE_B41__vs__GPS_L1", "B7__Standalone" },
+            Assert.Equal(new[] { "LTE_B7__vs__WLAN_2.4G", "WLAN_2.4G__vs__GPS_GPS_L1", "WLAN2.4G_LTE_B41__vs__GPS_GPS_L1", "B7__Standalone" },
                          source.Elements("TestCase").Select(t => (string)t.Element("Name")));
 
             XElement lteVsWlan = source.Element("TestCase");
