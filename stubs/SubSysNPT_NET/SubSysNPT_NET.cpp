@@ -3,17 +3,29 @@
 // not rebuilt: it is always connected, takes FTM mode and measures a receiver noise floor near
 // -100 dBm, one reading a millisecond. Frequencies follow the channel: WLAN channels in MHz
 // (2407 + 5n up to channel 14, else 5000 + 5n), other channels on a 100 kHz raster.
+// A run sent the GNSS settings leaves its reference scan in C:\Talvavan\QDART\Temp\ (under
+// Linux the folder C:/Talvavan/QDART/Temp of the current folder, where Mono's MONO_IOMAP finds
+// it): the scan, the channel's readings as 1 kHz spectrum bins over the floor the run reported,
+// as a wide-band IQ data file of 003's GNSS_Plot; a summary of the readings; and the picture of
+// the scan that GNSS_Plot.exe, which the build puts beside this library, draws. The constellation
+// is read off rf_mode (L5, GLO, BDS, GAL, else GPS).
 #include <algorithm>
 #include <chrono>
 #include <cmath>
 #include <cstdio>
 #include <cstdlib>
+#include <dlfcn.h>
+#include <fstream>
 #include <map>
 #include <numeric>
 #include <random>
+#include <spawn.h>
 #include <string>
+#include <sys/wait.h>
 #include <thread>
 #include <vector>
+
+extern char** environ;
 
 typedef char (*checkAbortCallBack)();
 typedef void (*rssiCallBack)(int, double, double, const double*, int, double, double, const double*,
@@ -88,16 +100,12 @@ static std::vector<int> victimChannels()
     return channels;
 }
 
-// One chain's readings at a channel and the value the tool shows for them (mean, 95th
-// percentile or max, as measAveragingType asks).
-static double measure(std::vector<double>& readings, std::mt19937& noise)
+// The value of readings that an averaging type asks for: 0 mean, 1 95th percentile, 2 max.
+static double sumUp(const std::vector<double>& readings, int averagingType)
 {
-    std::normal_distribution<double> floor(-100.0, 1.0);
-    for (double& reading : readings)
-        reading = floor(noise);
     std::vector<double> sorted(readings);
     std::sort(sorted.begin(), sorted.end());
-    switch (intParam("measAveragingType", 0))
+    switch (averagingType)
     {
     case 1:
         return sorted[std::max((int)std::ceil(0.95 * sorted.size()), 1) - 1];
@@ -106,6 +114,69 @@ static double measure(std::vector<double>& readings, std::mt19937& noise)
     default:
         return std::accumulate(sorted.begin(), sorted.end(), 0.0) / sorted.size();
     }
+}
+
+// One chain's readings at a channel and the value the tool shows for them (mean, 95th
+// percentile or max, as measAveragingType asks).
+static double measure(std::vector<double>& readings, std::mt19937& noise)
+{
+    std::normal_distribution<double> floor(-100.0, 1.0);
+    for (double& reading : readings)
+        reading = floor(noise);
+    return sumUp(readings, intParam("measAveragingType", 0));
+}
+
+// The folder of this library, where the build puts 003's GNSS_Plot.exe.
+static std::string libraryFolder()
+{
+    Dl_info info;
+    dladdr((void*)&libraryFolder, &info);
+    std::string path = info.dli_fname;
+    return path.substr(0, path.rfind('/') + 1);
+}
+
+// Writes the reference scan of a GNSS run's channel, its summary and its picture, drawn by
+// GNSS_Plot (which closes itself after saving when GPS_AutoClosePlots is 1; else the run waits
+// until its window is closed).
+static void writeReferenceScan(int channel, double freq, const std::vector<double>& readings, double reported)
+{
+    const std::string& mode = params["rf_mode"];
+    std::string scan, summary;
+    if (mode.find("L5") != std::string::npos)
+    {
+        scan = "WB_IQ_GPSL5_GALE5A__0";
+        summary = "GPSL5_GALE5A_0";
+    }
+    else
+    {
+        std::string constellation = "GPS";
+        for (const char* name : { "GLO", "BDS", "GAL" })
+            if (mode.find(name) != std::string::npos)
+                constellation = name;
+        scan = summary = constellation + "_" + std::to_string(constellation == "GLO" ? channel : 0);
+    }
+    const std::string folder = "C:/Talvavan/QDART/Temp/", dataFile = folder + scan + "_RefScan.txt", picture = folder + scan + "_RefScan";
+
+    std::ofstream data(dataFile);
+    data.setf(std::ios::fixed);
+    data.precision(2);
+    data << "Gen8\n9999 9999\n";
+    for (size_t i = 0; i < readings.size(); i++)
+        data << (int)i - (int)readings.size() / 2 << ' ' << readings[i] << ' ' << reported << '\n';
+    data.close();
+
+    std::ofstream text(folder + "Summary_WB_IQ_" + summary + "_RefScan.txt");
+    text.setf(std::ios::fixed);
+    text.precision(2);
+    text << "Reference scan " << scan << "\nChannel " << channel << "\nFrequency " << freq << " MHz\nReadings " << readings.size()
+         << "\nMean " << sumUp(readings, 0) << " dBm\n95th percentile " << sumUp(readings, 1) << " dBm\nMax " << sumUp(readings, 2) << " dBm\n";
+    text.close();
+
+    std::string plot = libraryFolder() + "GNSS_Plot.exe";
+    const char* argv[] = { "mono", plot.c_str(), "-W", params["GPS_AutoClosePlots"] == "1" ? "-H" : "-V", dataFile.c_str(), picture.c_str(), nullptr };
+    pid_t pid;
+    if (posix_spawnp(&pid, "mono", nullptr, nullptr, (char* const*)argv, environ) == 0)
+        waitpid(pid, nullptr, 0);
 }
 
 // Walks the victim channels, handing each channel's four chains to the result callback, until
@@ -121,6 +192,8 @@ void NPTGUI_RUN()
     int count = std::max(intParam("NumMeas", 20), 1);
     bool wlan = params["rf_mode"].find("WLAN") != std::string::npos;
     std::mt19937 noise(std::random_device{}());
+    // The GNSS settings hold for the run they were sent for.
+    bool gnss = params.erase("GNSS_Common") > 0;
     std::vector<std::vector<double> > raw(4, std::vector<double>(count));
     double rssi[4];
     std::this_thread::sleep_for(std::chrono::milliseconds(intParam("startDelay", 0)));
@@ -134,6 +207,8 @@ void NPTGUI_RUN()
         std::this_thread::sleep_for(std::chrono::milliseconds(count));
         rssiCB(channel, freq, rssi[0], raw[0].data(), channel, freq, rssi[1], raw[1].data(),
                channel, freq, rssi[2], raw[2].data(), channel, freq, rssi[3], raw[3].data(), count);
+        if (gnss)
+            writeReferenceScan(channel, freq, raw[0], rssi[0]);
     }
 }
 

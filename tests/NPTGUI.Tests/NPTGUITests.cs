@@ -236,7 +236,7 @@ namespace NPTGUI.Tests
         }
 
         [Fact]
-        public void CommandLineRun_WritesResultsRawReadingsAndChart_OneRowPerChannel_AndExitsWith0()
+        public void CommandLineRun_WritesResultsRawReadingsAndChart_OneRowPerChannel_AndExitsWith0_AGnssRunKeepsItsReferenceScan()
         {
             RunMain("/tech=LTE", "/band=B7", "/samplenum=20", "/logfileprefix=run", "/logfolderpath=" + logs, "/run=true", "/autocloseapp=true");
 
@@ -264,6 +264,21 @@ namespace NPTGUI.Tests
                 Assert.Equal(new[] { readings[18], readings[19] }, new[] { Math.Round(summary[1], 2), Math.Round(summary[2], 2) });
             }
             Assert.Equal(Column(raw, "RxAGC_Mean").Where((v, i) => i % 2 == 0).Select(v => Math.Round(v, 2)), Column(results, "RX0"));
+
+            // A GNSS run keeps, in place of its results, the reference scan that the measuring
+            // library leaves of its channel's readings, the picture of it and its summary.
+            RunMain("/tech=GPS", "/logfileprefix=gps", "/logfolderpath=" + logs, "/run=true", "/autocloseapp=true");
+
+            string[] gnss = Directory.GetFiles(logs, "gps_*").Select(Path.GetFileName).OrderBy(f => f, StringComparer.Ordinal).ToArray();
+            Assert.Matches(@"^gps__GPS_L1_CH1_\d{12}\.png$", gnss[0]);
+            string gps = Path.GetFileNameWithoutExtension(gnss[0]);
+            Assert.Equal(new[] { ".png", ".txt", "_Summary.txt", "_raw.csv" }.Select(end => gps + end), gnss);
+            string[] scan = File.ReadAllLines(Path.Combine(logs, gps + ".txt"));
+            string[] rx0 = Csv(Path.Combine(logs, gps + "_raw.csv"))[1];
+            Assert.Equal(new[] { "Gen8", "9999 9999" }, scan.Take(2));
+            Assert.Equal(rx0.Skip(6).Take(20).Select(double.Parse), scan.Skip(2).Select(line => double.Parse(line.Split(' ')[1])));
+            Assert.Equal(rx0.Skip(26).Select(v => Math.Round(double.Parse(v), 2)),
+                File.ReadAllLines(Path.Combine(logs, gps + "_Summary.txt")).Skip(4).Select(line => double.Parse(Regex.Match(line, @"(\S+) dBm$").Groups[1].Value)));
         }
 
         [Fact]
