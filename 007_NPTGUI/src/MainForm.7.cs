@@ -315,10 +315,13 @@ namespace NPTGUI
 
         private void bnOpenLogFolder_Click(object sender, EventArgs e)
         {
-            if (Directory.Exists(tbLogFileFolder.Text))
+            try
             {
-                Process.Start(tbLogFileFolder.Text);
+                if (Directory.Exists(tbLogFileFolder.Text))
+                    Process.Start(tbLogFileFolder.Text);
             }
+            catch (Exception ex)
+            { ShowMessageWrapper(ex.Message); }
         }
 
         private void bnCheckPhoneConnected_Click(object sender, EventArgs e)
