@@ -89,22 +89,26 @@ Partial Public Class Super2d3dGraph
         End Select
 
 
+        ' Points added one by one into one series are joined as rows of one Z each.
+        Dim arrSeries() As ArrayList = m_arrSeries
+        If UBound(arrSeries) = 0 Then arrSeries = m_XYZ_Rows(arrSeries(0))
+
         Dim nCount2 As Integer = 0
         Dim nQuad As Integer = -1
         ' One slot per point of every series. Quads come only from the second point onward of each
         ' adjacent pair, so this holds as long as no series has more than m_lngNumX points.
-        Dim nQuadMax As Integer = (UBound(m_arrSeries) + 1) * m_lngNumX - 1
+        Dim nQuadMax As Integer = (UBound(arrSeries) + 1) * m_lngNumX - 1
         Dim arrQuads(nQuadMax) As quad
 
 
         Dim vc0, vc1 As ValueCaption
 
         Dim j As Integer
-        For i = 0 To UBound(m_arrSeries) - 1
+        For i = 0 To UBound(arrSeries) - 1
 
             nCount2 = 0
-            enumSeries0 = m_arrSeries(i).GetEnumerator
-            enumSeries1 = m_arrSeries(i + 1).GetEnumerator
+            enumSeries0 = arrSeries(i).GetEnumerator
+            enumSeries1 = arrSeries(i + 1).GetEnumerator
             hsbLast0 = hsbLast1 = Single.MinValue
             ' And, not AndAlso, so both enumerators advance every pass; the loop stops at the end
             ' of the shorter series and ignores the extra points of the longer one.
@@ -177,10 +181,10 @@ Partial Public Class Super2d3dGraph
                                 clr = clru.Color
 
                             Else
-                                If hsb11 < m_SurfaceBrushMinBrightness Then
-                                    hsb11 = m_SurfaceBrushMinBrightness
+                                If hsb11 < m_SurfaceBrushMinBrightness / 100 Then
+                                    hsb11 = m_SurfaceBrushMinBrightness / 100
                                 Else
-                                    If hsb11 > m_SurfaceBrushMaxBrightness Then hsb11 = m_SurfaceBrushMaxBrightness
+                                    If hsb11 > m_SurfaceBrushMaxBrightness / 100 Then hsb11 = m_SurfaceBrushMaxBrightness / 100
                                 End If
 
                                 ' colorLight --> colorDark
@@ -217,7 +221,7 @@ Partial Public Class Super2d3dGraph
                         ' The last pair also captions the points of series i + 1, which have no
                         ' following pair. These captions are added whatever the show-values and
                         ' hot-spot flags are.
-                        If i = UBound(m_arrSeries) - 1 Then
+                        If i = UBound(arrSeries) - 1 Then
                             vc0 = New ValueCaption(i + 1, nCount2, oXYZ1.X, oXYZ1.Y - 15, valx1.ToString(m_strValuesFormat) & ":" & valy1.ToString(m_strValuesFormat) & ":" & valz1.ToString(m_strValuesFormat), 0, oXYZ1.X, oXYZ1.Y, 0, 0)
                             m_vcc.AddCaption(vc0)
                         End If
@@ -225,7 +229,7 @@ Partial Public Class Super2d3dGraph
                         vc1 = New ValueCaption(i, nCount2, oXYZ0.X, oXYZ0.Y - 15, valx0.ToString(m_strValuesFormat) & ":" & valy0.ToString(m_strValuesFormat) & ":" & valz0.ToString(m_strValuesFormat), 0, oXYZ0.X, oXYZ0.Y, 0, 0)
                         m_vcc.AddCaption(vc1)
 
-                        If i = UBound(m_arrSeries) - 1 Then
+                        If i = UBound(arrSeries) - 1 Then
                             vc1 = New ValueCaption(i + 1, nCount2, oXYZ1.X, oXYZ1.Y - 15, valx1.ToString(m_strValuesFormat) & ":" & valy1.ToString(m_strValuesFormat) & ":" & valz1.ToString(m_strValuesFormat), 0, oXYZ1.X, oXYZ1.Y, 0, 0)
                             m_vcc.AddCaption(vc1)
                         End If
@@ -267,6 +271,20 @@ Partial Public Class Super2d3dGraph
         m_DrawGridXYZ_Box(r, True)
 
     End Sub
+
+    ''' <summary>
+    ''' Lays the (x, y, z) points of one series into one series per Z, by ascending Z and X, as the
+    ''' surface joins neighbouring series; a series holding anything else is kept as it is.
+    ''' </summary>
+    Private Function m_XYZ_Rows(ByVal serie As ArrayList) As ArrayList()
+        Dim rows As New List(Of ArrayList)
+        If serie.Cast(Of Object).Any(Function(o) Not IsArray(o) OrElse UBound(o) < 2) Then Return {serie}
+        For Each p As Object In serie.Cast(Of Object).OrderBy(Function(o) CDbl(o(2))).ThenBy(Function(o) CDbl(o(0)))
+            If rows.Count = 0 OrElse CDbl(rows(rows.Count - 1)(0)(2)) <> CDbl(p(2)) Then rows.Add(New ArrayList)
+            rows(rows.Count - 1).Add(p)
+        Next
+        Return rows.ToArray()
+    End Function
 
     Private Sub m_DrawXYZSurfaceTriangle(ByVal r As System.Drawing.Rectangle)
         If m_lngNumX = 0 Then Exit Sub

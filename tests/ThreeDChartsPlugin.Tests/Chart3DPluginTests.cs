@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Diagnostics;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -241,13 +242,18 @@ namespace ThreeDChartsPlugin.Tests
             File.WriteAllText(small, "<SuiteLog SerialNumber=\"S\"><Test Name=\"T\">"
                 + "<Run><Param Name=\"X\" Value=\"1\" /><Param Name=\"Y\" Value=\"-90.5\" /><Param Name=\"Z\" Value=\"5\" /></Run>"
                 + "<Run><Param Name=\"X\" Value=\"2\" /><Param Name=\"Y\" Value=\"-91\" /><Param Name=\"Z\" Value=\"6\" /></Run>"
+                + "<Run><Param Name=\"X\" Value=\"2\" /><Param Name=\"Y\" Value=\"-93\" /><Param Name=\"Z\" Value=\"5\" /></Run>"
+                + "<Run><Param Name=\"X\" Value=\"1\" /><Param Name=\"Y\" Value=\"-92\" /><Param Name=\"Z\" Value=\"6\" /></Run>"
                 + "</Test></SuiteLog>");
 
             ChartPointCollection points = chart.GetChartData(small, "T", "X", "Y", "Z");
-            Assert.Equal(new[] { "1 -90.5 5", "2 -91 6" }, points.Select(p => p.X + " " + p.Y + " " + p.Z));
+            Assert.Equal(new[] { "1 -90.5 5", "2 -91 6", "2 -93 5", "1 -92 6" }, points.Select(p => p.X + " " + p.Y + " " + p.Z));
             chart.PlotChartPoints(points);
             Assert.Equal("Y", Graph("graph").YAxisTitle);
-            Assert.NotNull(Graph("graph").Image);
+            // The points of the 2 by 2 grid, given in no order, make a green surface.
+            Bitmap image = Graph("graph").Image;
+            int green = Enumerable.Range(0, image.Width * image.Height).Select(i => image.GetPixel(i % image.Width, i / image.Width)).Count(c => c.G > c.R + 40 && c.G > c.B + 40);
+            Assert.True(green > 1000, green + " green pixels");
         }
 
         [Fact]
