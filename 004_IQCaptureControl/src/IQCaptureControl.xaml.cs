@@ -268,7 +268,7 @@ namespace IQCaptureControl
         /// </summary>
         private void GetIQFiles(string LogFilePath = null)
         {
-            string logFileListPath = "c:\\QUALCOMM\\QDART\\Temp\\LogFileList.txt";
+            string logFileListPath = "c:\\TALVAVAN\\QDART\\Temp\\LogFileList.txt";
 
             if (File.Exists(logFileListPath))
             {
