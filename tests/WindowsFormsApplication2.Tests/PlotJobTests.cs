@@ -32,7 +32,7 @@ namespace WindowsFormsApplication2.Tests
             return Process.Start(start);
         }
 
-        // Runs a job to its end and returns the colours of the picture it saved.
+        // Runs a job to its end and returns the colours inside the plot area of the picture it saved.
         int[] Plot(string type, string data, string pictureName)
         {
             using (Process process = Start(type, data))
@@ -49,8 +49,24 @@ namespace WindowsFormsApplication2.Tests
                 int[] pixels = new int[picture.Width * picture.Height];
                 Marshal.Copy(bits.Scan0, pixels, 0, pixels.Length);
                 picture.UnlockBits(bits);
-                return pixels;
+                return InPlotArea(pixels, picture.Width);
             }
+        }
+
+        // The plot area is the block around the area's grey background out to the white margin
+        // that parts it from the legend, whose swatches carry the series colours too.
+        static int[] InPlotArea(int[] pixels, int width)
+        {
+            int grey = Color.FromArgb(125, 128, 128).ToArgb();
+            int[] greys = Enumerable.Range(0, pixels.Length).Where(i => pixels[i] == grey).ToArray();
+            int left = greys.Min(i => i % width), right = greys.Max(i => i % width), top = greys.Min() / width, bottom = greys.Max() / width;
+            Func<int, int, int, int, bool> white = (x0, x1, y0, y1) =>
+                Enumerable.Range(y0, y1 - y0 + 1).Any(y => Enumerable.Range(x0, x1 - x0 + 1).Any(x => pixels[y * width + x] == Color.White.ToArgb()));
+            while (!white(left - 1, left - 1, top, bottom)) left--;
+            while (!white(right + 1, right + 1, top, bottom)) right++;
+            while (!white(left, right, top - 1, top - 1)) top--;
+            while (!white(left, right, bottom + 1, bottom + 1)) bottom++;
+            return pixels.Where((p, i) => i % width >= left && i % width <= right && i / width >= top && i / width <= bottom).ToArray();
         }
 
         static bool Shows(int[] pixels, int red, int green, int blue)
