@@ -10,7 +10,7 @@ using Xunit;
 namespace WindowsFormsApplication2.Tests
 {
     // Runs the built program as a user would: TYPE -H DATAFILE OUTFILE, then looks at the picture.
-    public class PlotJobTests
+    public class PlotJobTests : IDisposable
     {
         const string Basic = "My Plot Title\nX Label\nY Label\nSeries A;Points B;Hist C\n{0}\n***\n1 10\n2 10\n3 15\n*** 1\n1 12\n2 13\n******Hist\n0 3\n1 4\n";
         const string Wbiq = "Gen8\n9999 9999\n100 -50 -90\n200 -50 -90\n300 -55 -90\n8888 8888\n150 -60\n170 -60\n8888 8888\n7777 7777\n150 -45 1\n6666 6666\n120 -30\n5555 5555\n130 -35\n4444 4444\n170 -70\n180 -70\n4444 4444\n2222 2222\n175 -66\n3333 3333\n100 -100\n100 -20\n110 -100\n110 -20\n";
@@ -18,6 +18,11 @@ namespace WindowsFormsApplication2.Tests
         const string Folded = "Gen8\nffff\n0 -50 -60\n500 -50 -60\n999 -52 -60\n";
 
         readonly string scratch = Path.Combine(Path.GetTempPath(), "gnss-plot-" + Guid.NewGuid().ToString("N"));
+
+        public void Dispose()
+        {
+            Directory.Delete(scratch, true);
+        }
 
         Process Start(string type, string data, string dataFile = "data.txt")
         {
