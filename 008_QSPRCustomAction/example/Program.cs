@@ -1,6 +1,6 @@
 // Does the installer's part for the custom action: /name=value arguments become the
 // install context's parameters (Mono's InstallContext does not parse them); Install and Commit run on a state that is saved beside
-// this program, and /u runs Uninstall with that saved state.
+// this program, a failed Install is rolled back with the state it left, and /u runs Uninstall with that saved state.
 using System;
 using System.Collections;
 using System.Configuration.Install;
@@ -27,7 +27,17 @@ namespace QSPRCustomAction.Example
                 return 0;
             }
             var state = new Hashtable();
-            installer.Install(state);
+            try
+            {
+                installer.Install(state);
+            }
+            catch (Exception e)
+            {
+                Console.WriteLine("Install failed: " + e.Message);
+                installer.Rollback(state);
+                Console.WriteLine("Rolled back");
+                return 1;
+            }
             installer.Commit(state);
             using (var stream = File.Create(stateFile))
                 formatter.Serialize(stream, state);

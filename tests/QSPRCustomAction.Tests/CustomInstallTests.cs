@@ -62,14 +62,19 @@ namespace QSPRCustomAction.Tests
         }
 
         [Fact]
-        public void InstallStopsWithoutDotNetClientKey()
+        public void InstallStopsWithoutDotNetClientKeyAndRollsBackWithTheStateItLeft()
         {
             SetClientKey(false);
-            CustomInstall installer = NewInstaller(scratch + Path.DirectorySeparatorChar);
+            string dst = scratch + Path.DirectorySeparatorChar;
+            CustomInstall installer = NewInstaller(dst);
+            var state = new Hashtable();
 
-            Exception e = Assert.Throws<Exception>(() => installer.Install(new Hashtable()));
+            // As the example does the installer host's part: a failed install is rolled back with its state.
+            Exception e = Assert.Throws<Exception>(() => installer.Install(state));
+            installer.Rollback(state);
 
             Assert.Contains("Client Profile is REQUIRED", e.Message);
+            Assert.Equal(dst, state["dst"]);
             Assert.DoesNotContain("Update QSPR config files done", File.ReadAllText(@"C:\Log\QSPR_Ext_Installer.log"));
         }
     }
