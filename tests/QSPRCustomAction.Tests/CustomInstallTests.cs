@@ -1,22 +1,30 @@
 using System;
 using System.Collections;
 using System.Configuration.Install;
+using System.Diagnostics;
 using System.IO;
 using Microsoft.Win32;
 using Xunit;
 
 namespace QSPRCustomAction.Tests
 {
-    public class CustomInstallTests
+    public class CustomInstallTests : IDisposable
     {
         const string ClientKey = @"SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Client";
         readonly string scratch = Path.Combine(Path.GetTempPath(), "qspr-install-" + Guid.NewGuid().ToString("N"));
 
         static CustomInstallTests()
         {
-            // Mono keeps the registry in files; the tests use a store of their own.
+            // Mono keeps the registry in files; the tests use a store of their own, removed when they end.
             string store = Path.Combine(Path.GetTempPath(), "qspr-registry-" + Guid.NewGuid().ToString("N"));
             Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", store);
+            AppDomain.CurrentDomain.DomainUnload += (sender, e) => Directory.Delete(store, true);
+        }
+
+        public void Dispose()
+        {
+            // Directory.Delete can't remove the literal C:\Log name while paths are mapped.
+            Process.Start("rm", "-rf " + scratch).WaitForExit();
         }
 
         CustomInstall NewInstaller(string dst)
