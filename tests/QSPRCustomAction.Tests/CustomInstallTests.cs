@@ -1,22 +1,30 @@
 using System;
 using System.Collections;
 using System.Configuration.Install;
+using System.Diagnostics;
 using System.IO;
 using Microsoft.Win32;
 using Xunit;
 
 namespace QSPRCustomAction.Tests
 {
-    public class CustomInstallTests
+    public class CustomInstallTests : IDisposable
     {
         const string ClientKey = @"SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Client";
         readonly string scratch = Path.Combine(Path.GetTempPath(), "qspr-install-" + Guid.NewGuid().ToString("N"));
 
         static CustomInstallTests()
         {
-            // Mono keeps the registry in files; the tests use a store of their own.
+            // Mono keeps the registry in files; the tests use a store of their own, removed when they end.
             string store = Path.Combine(Path.GetTempPath(), "qspr-registry-" + Guid.NewGuid().ToString("N"));
             Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", store);
+            AppDomain.CurrentDomain.DomainUnload += (sender, e) => Directory.Delete(store, true);
+        }
+
+        public void Dispose()
+        {
+            // Directory.Delete can't remove the literal C:\Log name while paths are mapped.
+            Process.Start("rm", "-rf " + scratch).WaitForExit();
         }
 
         CustomInstall NewInstaller(string dst)
@@ -62,14 +70,19 @@ namespace QSPRCustomAction.Tests
         }
 
         [Fact]
-        public void InstallStopsWithoutDotNetClientKey()
+        public void InstallStopsWithoutDotNetClientKeyAndRollsBackWithTheStateItLeft()
         {
             SetClientKey(false);
-            CustomInstall installer = NewInstaller(scratch + Path.DirectorySeparatorChar);
+            string dst = scratch + Path.DirectorySeparatorChar;
+            CustomInstall installer = NewInstaller(dst);
+            var state = new Hashtable();
 
-            Exception e = Assert.Throws<Exception>(() => installer.Install(new Hashtable()));
+            // As the example does the installer host's part: a failed install is rolled back with its state.
+            Exception e = Assert.Throws<Exception>(() => installer.Install(state));
+            installer.Rollback(state);
 
             Assert.Contains("Client Profile is REQUIRED", e.Message);
+            Assert.Equal(dst, state["dst"]);
             Assert.DoesNotContain("Update QSPR config files done", File.ReadAllText(@"C:\Log\QSPR_Ext_Installer.log"));
         }
     }
