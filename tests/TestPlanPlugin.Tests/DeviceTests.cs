@@ -8,9 +8,15 @@ using Xunit;
 
 namespace TestPlanPluginTests
 {
-    public class DeviceTests
+    public class DeviceTests : IDisposable
     {
         readonly string scratch = Path.Combine(Path.GetTempPath(), "npt-devices-" + Guid.NewGuid().ToString("N"));
+
+        public void Dispose()
+        {
+            if (Directory.Exists(scratch))
+                Directory.Delete(scratch, true);
+        }
 
         [Theory]
         [InlineData("SUITE_NPT_V99.1.2.3.exe", true, "99.1.2.3")]

@@ -8,11 +8,19 @@ using Xunit;
 
 namespace TestPlanPluginTests
 {
-    public class TreeTests
+    public class TreeTests : IDisposable
     {
         static TreeTests() { Host.SetBaseDirectory(); }
 
-        static string GenerateTree()
+        readonly string folder = Path.Combine(Path.GetTempPath(), "npt-trees-" + Guid.NewGuid().ToString("N"));
+
+        public void Dispose()
+        {
+            if (Directory.Exists(folder))
+                Directory.Delete(folder, true);
+        }
+
+        string GenerateTree()
         {
             TreeOptions.initializeOptionsFromXML();
             var plan = new TestPlan();
@@ -31,7 +39,6 @@ namespace TestPlanPluginTests
             TestCase selfDesense = TreeOptions.getSelfDesenseOnlyCases().First().Clone();
             plan.TestCases.AddRange(new[] { lteVsWlan, wlanVsGps, withSecondAggressor, selfDesense });
 
-            string folder = Path.Combine(Path.GetTempPath(), "npt-trees-" + Guid.NewGuid().ToString("N"));
             bool result;
             new TestTreeGenerator(plan, folder, "NPTTree.xtt", false, out result);
             Assert.True(result);
