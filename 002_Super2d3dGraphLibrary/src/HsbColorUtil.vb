@@ -19,7 +19,7 @@ Public Class HsbColorUtil
             Dim s As Double = Math.Min(Math.Max(Saturation, 0), 1)
             Dim q As Double = If(l < 0.5, l * (1 + s), l + s - l * s)
             Dim p As Double = 2 * l - q
-            Dim h As Double = ((Hue Mod 360) + 360) Mod 360 / 360
+            Dim h As Double = (((Hue Mod 360) + 360) Mod 360) / 360
             Return Color.FromArgb(m_Channel(p, q, h + 1 / 3), m_Channel(p, q, h), m_Channel(p, q, h - 1 / 3))
         End Get
     End Property

@@ -36,6 +36,12 @@ Public Class XyzTests
         chart.RefreshChart()
         Assert.Equal(New Double() {2, 14, 20}, CType(chart.Series(1)(1), Double()))
         Assert.True(ChartTests.GreenPixels(chart) > 300)
+        ' A hue gradient from green to green keeps the surface green.
+        chart.SurfaceGradientType = SURFACE_GRADIENT_TYPE.TWO_COLORS_HUE_GRADIENT
+        chart.SurfaceGradientHueStart = New HsbColorUtil(120, 0.5, 1)
+        chart.SurfaceGradientHueEnd = New HsbColorUtil(120, 0.5, 1)
+        chart.RefreshChart()
+        Assert.True(ChartTests.GreenPixels(chart) > 300)
     End Sub
 
     <Fact>
