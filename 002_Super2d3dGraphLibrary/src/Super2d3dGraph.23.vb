@@ -209,6 +209,7 @@ Partial Public Class Super2d3dGraph
                 End If
             End If
         End If
+        m_DrawHorizontalPlot(r)
         'the graph bars 
         sfAxisX.LineAlignment = StringAlignment.Center
         sfAxisX.FormatFlags = StringFormatFlags.NoWrap
@@ -514,6 +515,7 @@ Partial Public Class Super2d3dGraph
                 End If
             End If
         End If
+        m_DrawHorizontalPlot(r)
         'the graph bars
         sfAxisX.LineAlignment = StringAlignment.Center
         sfAxisX.FormatFlags = StringFormatFlags.NoWrap

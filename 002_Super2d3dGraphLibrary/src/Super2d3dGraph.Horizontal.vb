@@ -30,6 +30,15 @@ Partial Public Class Super2d3dGraph
 
         If m_blnShowValues Then m_vcc.Render(True, r, m_ItemsSelected, Me)
         m_vcc.HighlightSelection(Me)
+        _g.g.ResetClip()
+    End Sub
+
+    ''' <summary>
+    ''' Called by the horizontal drawers between their grid and axis values and their bars: zoomed,
+    ''' the cut of the bars and their values at the plot, which m_RefreshGraphHorizontal ends.
+    ''' </summary>
+    Private Sub m_DrawHorizontalPlot(ByVal r As Rectangle)
+        If m_ZoomEnabled Then _g.g.SetClip(r)
     End Sub
 
     Private Function m_LayoutAxesHorizontal(ByVal r As Rectangle) As Rectangle

@@ -22,7 +22,12 @@ Partial Public Class Super2d3dGraph
             End If
             m_rectChart = r
             m_DrawGridBackgroundImage(r)
-            If Not m_blnIs3dVertical() Then m_DrawGrid2d(r)
+            If Not m_blnIs3dVertical() Then
+                m_DrawGrid2d(r)
+                ' Zoomed, the series and their values reach past the narrowed scales: they are cut at
+                ' the plot.
+                If m_ZoomEnabled Then _g.g.SetClip(r)
+            End If
         Else
             m_rectChart = r
         End If
@@ -70,6 +75,7 @@ Partial Public Class Super2d3dGraph
             Me.m_vcc.Render(Not (m_lngStyle = STYLE2D3D.STYLE2D_LINE) And Not (m_lngStyle = STYLE2D3D.STYLE2D_POINT) And Not (m_lngStyle = STYLE2D3D.STYLE2D_SPLINE) And Not (m_lngStyle = STYLE2D3D.STYLE3D_LINE) And Not (m_lngStyle = STYLE2D3D.STYLE3D_SPLINE), r, Me.m_ItemsSelected, Me)
         End If
         Me.m_vcc.HighlightSelection(Me)
+        _g.g.ResetClip()
     End Sub
 
     Private Function m_blnIs3dVertical() As Boolean

@@ -93,10 +93,14 @@ Public Class XyzTests
         Assert.True(Project(chart, 0, 0, 20).X > Project(chart, 0, 0, 10).X)
     End Sub
 
-    <Fact>
-    Public Sub ZoomNarrowsTheDrawnScaleAndRestoreReturns()
-        Dim chart As Super2d3dGraph = NewChart(STYLE2D3D.STYLE2D_BAR)
+    <Theory>
+    <InlineData(STYLE2D3D.STYLE2D_BAR)>
+    <InlineData(STYLE2D3D.STYLE2D_HORIZONTAL_BAR)>
+    Public Sub ZoomNarrowsTheDrawnScaleAndRestoreReturns(ByVal style As STYLE2D3D)
+        Dim chart As Super2d3dGraph = NewChart(style)
         chart.Series = New ArrayList() {New ArrayList(New Object() {0.0, 40.0, 20.0})}
+        chart.ShowSolidColors = True
+        chart.SeriesColor = New Color() {ChartTests.Green}
         chart.ZoomEnabled = True
         chart.ZoomMode = ZOOM_MODE.YAXIS_ONLY
         chart.RefreshChart()
@@ -111,6 +115,9 @@ Public Class XyzTests
         chart.RefreshChart()
         Assert.InRange(drawn(0), 9.5!, 10.5!)
         Assert.InRange(drawn(1), 29.5!, 30.5!)
+        ' The bars cut by the narrowed scale stay inside the plot.
+        Graphics.FromImage(chart.Image).FillRectangle(Brushes.White, Rectangle.Inflate(chart.ChartInnerRectangle, 2, 2))
+        Assert.Equal(0, ChartTests.GreenPixels(chart))
         ' Outside drawing the full scale stays.
         Assert.Equal(40.0!, chart.YAxisScaleMaximum)
         chart.ZoomRestore()
