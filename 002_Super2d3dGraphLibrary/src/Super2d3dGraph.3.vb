@@ -216,6 +216,8 @@ Partial Public Class Super2d3dGraph
             m_ZoomEnabled = Value
             If Value Then
                 Call Me.ValidateParameters()
+                ' A chart that already holds data zooms on its shown scales from now on.
+                If IsArray(m_arrSeries) Then ValidateZoomScaleParameters()
                 ' Removing first keeps the handler attached only once when ZoomEnabled is set
                 ' to True repeatedly. Delegates to the same method on the same object compare
                 ' equal.

@@ -101,18 +101,19 @@ Public Class XyzTests
         chart.Series = New ArrayList() {New ArrayList(New Object() {0.0, 40.0, 20.0})}
         chart.ShowSolidColors = True
         chart.SeriesColor = New Color() {ChartTests.Green}
+        chart.RefreshChart()
+        ' Turned on after the first draw, as the menu and the example do.
         chart.ZoomEnabled = True
         chart.ZoomMode = ZOOM_MODE.YAXIS_ONLY
-        chart.RefreshChart()
+        Dim drawn As Single() = Nothing
+        AddHandler chart.BeginPaint, Sub(g As CustomGraphics) drawn = {chart.YAxisScaleMinimum, chart.YAxisScaleMaximum}
         chart.ZoomFactor = 2
         Dim t As Date = Now.AddSeconds(5)
         While Math.Abs(chart.ZoomFactor - 2) > 0.05 And Now < t
             Application.DoEvents()
             Threading.Thread.Sleep(5)
         End While
-        Dim drawn As Single() = Nothing
-        AddHandler chart.BeginPaint, Sub(g As CustomGraphics) drawn = {chart.YAxisScaleMinimum, chart.YAxisScaleMaximum}
-        chart.RefreshChart()
+        ' The zoom timer's frames draw the narrowed scale.
         Assert.InRange(drawn(0), 9.5!, 10.5!)
         Assert.InRange(drawn(1), 29.5!, 30.5!)
         ' The bars cut by the narrowed scale stay inside the plot.
