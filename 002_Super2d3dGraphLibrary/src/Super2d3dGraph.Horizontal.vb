@@ -19,7 +19,6 @@ Partial Public Class Super2d3dGraph
             r = m_LayoutAxesHorizontal(r)
         End If
         m_rectChart = r
-        m_DrawGridBackgroundImage(r)
 
         If m_lngStyle = STYLE2D3D.STYLE2D_TORNADO Then
             m_DrawTornadoGraph(r)
@@ -34,10 +33,12 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     ''' <summary>
-    ''' Called by the horizontal drawers between their grid and axis values and their bars: zoomed,
-    ''' the cut of the bars and their values at the plot, which m_RefreshGraphHorizontal ends.
+    ''' Called by the horizontal drawers between their grid and axis values and their bars: the grid
+    ''' background image over the walls and, zoomed, the cut of the bars and their values at the
+    ''' plot, which m_RefreshGraphHorizontal ends.
     ''' </summary>
     Private Sub m_DrawHorizontalPlot(ByVal r As Rectangle)
+        m_DrawGridBackgroundImage(r)
         If m_ZoomEnabled Then _g.g.SetClip(r)
     End Sub
 

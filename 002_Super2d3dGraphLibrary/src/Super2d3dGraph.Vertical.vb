@@ -21,7 +21,6 @@ Partial Public Class Super2d3dGraph
                 r = m_LayoutAxesVertical(r)
             End If
             m_rectChart = r
-            m_DrawGridBackgroundImage(r)
             If Not m_blnIs3dVertical() Then
                 m_DrawGrid2d(r)
                 ' Zoomed, the series and their values reach past the narrowed scales: they are cut at
@@ -345,6 +344,7 @@ Partial Public Class Super2d3dGraph
         Dim blnCentered As Boolean = Not (m_lngStyle = STYLE2D3D.STYLE2D_XY_LINE_DATETIME)
         If Not m_blnCompositeMode Then
             m_FillWall(New PointF(r.Left, r.Top), New PointF(r.Right, r.Top), New PointF(r.Right, r.Bottom), New PointF(r.Left, r.Bottom), CInt(m_lngNumX))
+            m_DrawGridBackgroundImage(r)
             Dim penDivider As New Pen(m_YAxisColor)
             penDivider.DashStyle = DashStyle.Dot
             Dim intDividers As Integer = CInt(Math.Max(m_lngNumDividersY, 1))
@@ -390,6 +390,7 @@ Partial Public Class Super2d3dGraph
                 m_FillWall(frontTL, backTL, backBL, frontBL, 1)
                 _g.FillPolygon(New SolidBrush(m_WallsBackColorSecondary), {backBL, backBR, frontBR, frontBL})
             End If
+            m_DrawGridBackgroundImage(r)
             _g.DrawPolygon(pen, {backTL, backTR, backBR, backBL})
             _g.DrawPolygon(pen, {frontTL, backTL, backBL, frontBL})
             _g.DrawPolygon(pen, {backBL, backBR, frontBR, frontBL})
@@ -403,6 +404,8 @@ Partial Public Class Super2d3dGraph
                     _g.DrawLine(penDivider, backBL.X, y, r.Right, y)
                 Next
             End If
+        ElseIf Not m_blnCompositeMode Then
+            m_DrawGridBackgroundImage(r)
         End If
         _g.DrawLine(pen, frontTL, frontBL)
         _g.DrawLine(New Pen(m_XAxisColor), frontBL, frontBR)

@@ -60,6 +60,21 @@ Public Class ChartTests
         Assert.True(GreenPixels(chart) > 100, style.ToString() & " drew " & GreenPixels(chart) & " green pixels")
     End Sub
 
+    <Theory>
+    <InlineData(STYLE2D3D.STYLE2D_BAR)>
+    <InlineData(STYLE2D3D.STYLE2D_HORIZONTAL_BAR)>
+    <InlineData(STYLE2D3D.STYLE3D_COLUMN)>
+    Public Sub GridBackgroundImageShowsOverTheWalls(ByVal style As STYLE2D3D)
+        Dim chart As Super2d3dGraph = Draw(style, Values(10.0, 30.0, 20.0, 40.0))
+        chart.WallStyle = STYLEWALLS.STYLEWALLS_VISIBLE
+        chart.WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_SOLID
+        Dim image As New Bitmap(8, 8)
+        Graphics.FromImage(image).Clear(Color.Blue)
+        chart.GridBackgroundImage = image
+        chart.RefreshChart()
+        Assert.True(CountPixels(chart.Image, AddressOf IsBlue) > 1000)
+    End Sub
+
     <Fact>
     Public Sub ArrayStylesDrawInTheSeriesColour()
         Dim sf As New SeriesFactory
