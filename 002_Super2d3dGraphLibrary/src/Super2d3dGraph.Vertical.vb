@@ -376,9 +376,11 @@ Partial Public Class Super2d3dGraph
     ''' <summary>
     ''' Walls, dividers and axis values of the 3D vertical charts. The front face of the box is r
     ''' less the slant on the right and top; the back wall is the front face moved SlantX right and
-    ''' SlantY up. Item labels sit under slots sngWidth wide, centred in them when blnCentered.
+    ''' SlantY up. Item labels sit under slots sngWidth wide: in their middle under bars, columns and
+    ''' cylinders, on their edges under the points of lines and areas. blnAccumulated is True from
+    ''' the drawers of running totals, whose scale m_VerticalScale takes from the style.
     ''' </summary>
-    Private Sub m_DrawGrid3d_Start(ByVal r As Rectangle, ByVal sngWidth As Single, ByVal blnCentered As Boolean)
+    Private Sub m_DrawGrid3d_Start(ByVal r As Rectangle, ByVal sngWidth As Single, ByVal blnAccumulated As Boolean)
         Dim sx As Single = m_sngSlantX, sy As Single = m_sngSlantY
         Dim backTL As New PointF(r.Left + sx, r.Top), backTR As New PointF(r.Right, r.Top)
         Dim backBR As New PointF(r.Right, r.Bottom - sy), backBL As New PointF(r.Left + sx, r.Bottom - sy)
@@ -415,6 +417,7 @@ Partial Public Class Super2d3dGraph
             m_DrawYAxisValues(r.Right, r.Bottom - sy, r.Top)
         End If
         ' The labels follow the slots of the front series.
+        Dim blnCentered As Boolean = Array.IndexOf({STYLE2D3D.STYLE3D_LINE, STYLE2D3D.STYLE3D_STACKED_AREA, STYLE2D3D.STYLE3D_SPLINE, STYLE2D3D.STYLE3D_SPLINE_AREA, STYLE2D3D.STYLE3D_SPLINE_STACKED_AREA}, m_lngStyle) < 0
         Dim sngSlots As Single = If(blnCentered, m_lngNumX, Math.Max(m_lngNumX - 1, 1))
         m_DrawXAxisValues(r.Left, r.Left + sngWidth * sngSlots, r.Bottom, blnCentered)
     End Sub
@@ -580,7 +583,7 @@ Partial Public Class Super2d3dGraph
         Dim dblMin, dblRange As Double
         m_VerticalScale(dblMin, dblRange)
         Dim h As Single = r.Height - m_sngSlantY
-        m_DrawGrid3d_Start(r, sngWidth, False)
+        m_DrawGrid3d_Start(r, sngWidth, blnStacked)
         Dim c1, c2, c3, c4 As Color
         For s As Integer = n To 0 Step -1
             Dim data As ArrayList = If(blnStacked, m_arrSeriesAcum(s), m_arrSeries(s))

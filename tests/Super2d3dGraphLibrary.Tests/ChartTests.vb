@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 
 Public Class ChartTests
     Friend Shared ReadOnly Green As Color = Color.FromArgb(0, 150, 0)
@@ -73,6 +74,18 @@ Public Class ChartTests
         chart.GridBackgroundImage = image
         chart.RefreshChart()
         Assert.True(CountPixels(chart.Image, AddressOf IsBlue) > 1000)
+    End Sub
+
+    <Fact>
+    Public Sub ThreeDColumnLabelsStandUnderTheirColumns()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_COLUMN, Values(10.0, 30.0, 20.0, 40.0))
+        Dim svg As String = chart.CreateSVG(True)
+        ' Each item's label is centred on its column's caption.
+        Dim captions As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
+        For Each vc As ValueCaption In captions
+            Dim label As String = Regex.Match(svg, "<text x=""([\d.]+)""[^>]*>" & chart.ItemsLegend(vc.itemIndex) & "</text>").Groups(1).Value
+            Assert.InRange(CSng(Val(label)), vc.X_HotSpot - 2, vc.X_HotSpot + 2)
+        Next
     End Sub
 
     <Fact>
