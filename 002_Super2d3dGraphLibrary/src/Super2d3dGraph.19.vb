@@ -74,8 +74,7 @@ Partial Public Class Super2d3dGraph
             ' 1-pixel rect that anchors its caption.
             lngY0 = -1
 
-            ' The count is 1-based here. The color ramp gets lngCount - 1 and the caption gets
-            ' lngCount.
+            ' The count is 1-based here. The color ramp and the caption get lngCount - 1.
             lngCount = 1
 
             ' For each item in the list
@@ -119,7 +118,7 @@ Partial Public Class Super2d3dGraph
                                 singleY2 = r.Bottom - 25
                             End If
 
-                            vcc = New ValueCaption(lngValue, lngCount, rNextPos.Right, singleY2, CStr(objItem), rNextPos.Right, singleY)
+                            vcc = New ValueCaption(lngValue, lngCount - 1, rNextPos.Right, singleY2, CStr(objItem), rNextPos.Right, singleY)
                             m_vcc.AddCaption(vcc)
 
 

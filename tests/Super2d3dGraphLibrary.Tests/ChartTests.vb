@@ -1,5 +1,8 @@
+Imports System.Collections.Generic
+Imports System.Linq
 Imports System.Reflection
 Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
 
 Public Class ChartTests
     Friend Shared ReadOnly Green As Color = Color.FromArgb(0, 150, 0)
@@ -161,5 +164,19 @@ Public Class ChartTests
         Assert.Equal(New String() {"Jan", "Item 2", "Item 3"}, chart.ItemsLegend)
         Assert.Equal(2, chart.SeriesColor.Length)
         Assert.Equal(Color.Red, chart.SeriesColor(0))
+    End Sub
+
+    <Fact>
+    Public Sub ValueClickNamesTheClickedItem()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_LINE, Values(10.0, 30.0, 20.0, 40.0))
+        Dim clicked As New List(Of Integer)
+        AddHandler chart.ValueClick, Sub(g As CustomGraphics, serie As Integer, item As Integer) clicked.Add(item)
+        ' A click on each point from left to right names the items 1 to 4.
+        Dim captions As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
+        For Each vc As ValueCaption In captions.Cast(Of ValueCaption)().OrderBy(Function(c) c.X_HotSpot)
+            Dim e As New MouseEventArgs(MouseButtons.Left, 1, CInt(vc.X_HotSpot), CInt(vc.Y_HotSpot), 0)
+            GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chart, New Object() {e})
+        Next
+        Assert.Equal(New Integer() {1, 2, 3, 4}, clicked)
     End Sub
 End Class
