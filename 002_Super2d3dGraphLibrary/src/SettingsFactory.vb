@@ -738,7 +738,7 @@ Public Class SettingsFactory
             result = result & "  sf.AddHighLow(" & m_WriteNumber(_chart.Series(i - 1)(c - 1)(0)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ")"
           Case STYLE2D3D.STYLE2D_XY_DATETIME, STYLE2D3D.STYLE2D_XY_LINE_DATETIME
             result = result & "  sf.AddDateTimeValue(" & m_WriteDateTime(CDate(_chart.Series(i - 1)(c - 1)(0))) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ")"
-          Case STYLE2D3D.STYLE2D_XY, STYLE2D3D.STYLE2D_XY_SPLINE
+          Case STYLE2D3D.STYLE2D_XY, STYLE2D3D.STYLE2D_XY_LINE, STYLE2D3D.STYLE2D_XY_SPLINE
             result = result & "  sf.AddPoint(" & m_WriteNumber(_chart.Series(i - 1)(c - 1)(0)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ")"
           Case STYLE2D3D.STYLE2D_XY_SPLINE_DEV
             result = result & "  sf.AddPoint(" & m_WriteNumber(_chart.Series(i - 1)(c - 1)(0)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(1)) & ", " & m_WriteNumber(_chart.Series(i - 1)(c - 1)(2)) & ")"

@@ -150,11 +150,23 @@ Partial Public Class ChartTests
         Dim code As String = chart.Settings().GetCode(CODE_LANGUAGE.CSHARP)
         Assert.Contains("sf.AddDateTimeValue(new DateTime(", code)
         Assert.Contains(".Add", chart.Settings().GetCode(CODE_LANGUAGE.VBNET))
+        ' X/Y line points are written as points, and the code rebuilds them.
+        Dim sf As New SeriesFactory
+        sf.AddPoint(1.5, 2) : sf.AddPoint(3, -4)
+        Dim xy As New Super2d3dGraph
+        xy.AutoRefresh = False
+        xy.Style = STYLE2D3D.STYLE2D_XY_LINE
+        xy.Series = sf.Series
+        Dim xyCode As String = xy.Settings().GetCode(CODE_LANGUAGE.CSHARP)
         Dim source As String = "using System; using System.Drawing; using System.Collections; using Super2d3dGraphLibrary;" &
-            "class Generated { static void Run(Super2d3dGraph chart) {" & code & "} }"
+            "public class Generated { static void Run(Super2d3dGraph chart) {" & code & "} public static void RunXY(Super2d3dGraph chart) {" & xyCode & "} }"
         Dim options As New CompilerParameters(New String() {"System.dll", "System.Drawing.dll", "System.Windows.Forms.dll", GetType(Super2d3dGraph).Assembly.Location})
         Dim result As CompilerResults = CodeDomProvider.CreateProvider("CSharp").CompileAssemblyFromSource(options, source)
-        Assert.True(result.Errors.Count = 0, String.Join(vbLf, result.Errors.Cast(Of CompilerError)().Select(Function(e) e.ErrorText)) & vbLf & code)
+        Assert.True(result.Errors.Count = 0, String.Join(vbLf, result.Errors.Cast(Of CompilerError)().Select(Function(e) e.ErrorText)) & vbLf & code & xyCode)
+        Dim rebuilt As New Super2d3dGraph
+        result.CompiledAssembly.GetType("Generated").GetMethod("RunXY").Invoke(Nothing, New Object() {rebuilt})
+        Assert.Equal(STYLE2D3D.STYLE2D_XY_LINE, rebuilt.Style)
+        Assert.Equal(New Double() {3, -4}, rebuilt.Series(0)(1))
     End Sub
 
     <Fact>
