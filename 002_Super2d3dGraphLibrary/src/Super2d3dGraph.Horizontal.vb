@@ -19,7 +19,6 @@ Partial Public Class Super2d3dGraph
             r = m_LayoutAxesHorizontal(r)
         End If
         m_rectChart = r
-        m_DrawGridBackgroundImage(r)
 
         If m_lngStyle = STYLE2D3D.STYLE2D_TORNADO Then
             m_DrawTornadoGraph(r)
@@ -30,6 +29,17 @@ Partial Public Class Super2d3dGraph
 
         If m_blnShowValues Then m_vcc.Render(True, r, m_ItemsSelected, Me)
         m_vcc.HighlightSelection(Me)
+        _g.g.ResetClip()
+    End Sub
+
+    ''' <summary>
+    ''' Called by the horizontal drawers between their grid and axis values and their bars: the grid
+    ''' background image over the walls and, zoomed, the cut of the bars and their values at the
+    ''' plot, which m_RefreshGraphHorizontal ends.
+    ''' </summary>
+    Private Sub m_DrawHorizontalPlot(ByVal r As Rectangle)
+        m_DrawGridBackgroundImage(r)
+        If m_ZoomEnabled Then _g.g.SetClip(r)
     End Sub
 
     Private Function m_LayoutAxesHorizontal(ByVal r As Rectangle) As Rectangle

@@ -21,8 +21,12 @@ Partial Public Class Super2d3dGraph
                 r = m_LayoutAxesVertical(r)
             End If
             m_rectChart = r
-            m_DrawGridBackgroundImage(r)
-            If Not m_blnIs3dVertical() Then m_DrawGrid2d(r)
+            If Not m_blnIs3dVertical() Then
+                m_DrawGrid2d(r)
+                ' Zoomed, the series and their values reach past the narrowed scales: they are cut at
+                ' the plot.
+                If m_ZoomEnabled Then _g.g.SetClip(r)
+            End If
         Else
             m_rectChart = r
         End If
@@ -70,6 +74,7 @@ Partial Public Class Super2d3dGraph
             Me.m_vcc.Render(Not (m_lngStyle = STYLE2D3D.STYLE2D_LINE) And Not (m_lngStyle = STYLE2D3D.STYLE2D_POINT) And Not (m_lngStyle = STYLE2D3D.STYLE2D_SPLINE) And Not (m_lngStyle = STYLE2D3D.STYLE3D_LINE) And Not (m_lngStyle = STYLE2D3D.STYLE3D_SPLINE), r, Me.m_ItemsSelected, Me)
         End If
         Me.m_vcc.HighlightSelection(Me)
+        _g.g.ResetClip()
     End Sub
 
     Private Function m_blnIs3dVertical() As Boolean
@@ -339,6 +344,7 @@ Partial Public Class Super2d3dGraph
         Dim blnCentered As Boolean = Not (m_lngStyle = STYLE2D3D.STYLE2D_XY_LINE_DATETIME)
         If Not m_blnCompositeMode Then
             m_FillWall(New PointF(r.Left, r.Top), New PointF(r.Right, r.Top), New PointF(r.Right, r.Bottom), New PointF(r.Left, r.Bottom), CInt(m_lngNumX))
+            m_DrawGridBackgroundImage(r)
             Dim penDivider As New Pen(m_YAxisColor)
             penDivider.DashStyle = DashStyle.Dot
             Dim intDividers As Integer = CInt(Math.Max(m_lngNumDividersY, 1))
@@ -370,9 +376,11 @@ Partial Public Class Super2d3dGraph
     ''' <summary>
     ''' Walls, dividers and axis values of the 3D vertical charts. The front face of the box is r
     ''' less the slant on the right and top; the back wall is the front face moved SlantX right and
-    ''' SlantY up. Item labels sit under slots sngWidth wide, centred in them when blnCentered.
+    ''' SlantY up. Item labels sit under slots sngWidth wide: in their middle under bars, columns and
+    ''' cylinders, on their edges under the points of lines and areas. blnAccumulated is True from
+    ''' the drawers of running totals, whose scale m_VerticalScale takes from the style.
     ''' </summary>
-    Private Sub m_DrawGrid3d_Start(ByVal r As Rectangle, ByVal sngWidth As Single, ByVal blnCentered As Boolean)
+    Private Sub m_DrawGrid3d_Start(ByVal r As Rectangle, ByVal sngWidth As Single, ByVal blnAccumulated As Boolean)
         Dim sx As Single = m_sngSlantX, sy As Single = m_sngSlantY
         Dim backTL As New PointF(r.Left + sx, r.Top), backTR As New PointF(r.Right, r.Top)
         Dim backBR As New PointF(r.Right, r.Bottom - sy), backBL As New PointF(r.Left + sx, r.Bottom - sy)
@@ -384,6 +392,7 @@ Partial Public Class Super2d3dGraph
                 m_FillWall(frontTL, backTL, backBL, frontBL, 1)
                 _g.FillPolygon(New SolidBrush(m_WallsBackColorSecondary), {backBL, backBR, frontBR, frontBL})
             End If
+            m_DrawGridBackgroundImage(r)
             _g.DrawPolygon(pen, {backTL, backTR, backBR, backBL})
             _g.DrawPolygon(pen, {frontTL, backTL, backBL, frontBL})
             _g.DrawPolygon(pen, {backBL, backBR, frontBR, frontBL})
@@ -397,6 +406,8 @@ Partial Public Class Super2d3dGraph
                     _g.DrawLine(penDivider, backBL.X, y, r.Right, y)
                 Next
             End If
+        ElseIf Not m_blnCompositeMode Then
+            m_DrawGridBackgroundImage(r)
         End If
         _g.DrawLine(pen, frontTL, frontBL)
         _g.DrawLine(New Pen(m_XAxisColor), frontBL, frontBR)
@@ -406,6 +417,7 @@ Partial Public Class Super2d3dGraph
             m_DrawYAxisValues(r.Right, r.Bottom - sy, r.Top)
         End If
         ' The labels follow the slots of the front series.
+        Dim blnCentered As Boolean = Array.IndexOf({STYLE2D3D.STYLE3D_LINE, STYLE2D3D.STYLE3D_STACKED_AREA, STYLE2D3D.STYLE3D_SPLINE, STYLE2D3D.STYLE3D_SPLINE_AREA, STYLE2D3D.STYLE3D_SPLINE_STACKED_AREA}, m_lngStyle) < 0
         Dim sngSlots As Single = If(blnCentered, m_lngNumX, Math.Max(m_lngNumX - 1, 1))
         m_DrawXAxisValues(r.Left, r.Left + sngWidth * sngSlots, r.Bottom, blnCentered)
     End Sub
@@ -571,7 +583,7 @@ Partial Public Class Super2d3dGraph
         Dim dblMin, dblRange As Double
         m_VerticalScale(dblMin, dblRange)
         Dim h As Single = r.Height - m_sngSlantY
-        m_DrawGrid3d_Start(r, sngWidth, False)
+        m_DrawGrid3d_Start(r, sngWidth, blnStacked)
         Dim c1, c2, c3, c4 As Color
         For s As Integer = n To 0 Step -1
             Dim data As ArrayList = If(blnStacked, m_arrSeriesAcum(s), m_arrSeries(s))

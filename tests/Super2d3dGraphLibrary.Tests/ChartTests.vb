@@ -1,4 +1,8 @@
+Imports System.Collections.Generic
+Imports System.Linq
 Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
 
 Public Class ChartTests
     Friend Shared ReadOnly Green As Color = Color.FromArgb(0, 150, 0)
@@ -58,6 +62,33 @@ Public Class ChartTests
     Public Sub NumberStylesDrawInTheSeriesColour(ByVal style As STYLE2D3D)
         Dim chart As Super2d3dGraph = Draw(style, Values(10.0, 30.0, 20.0, 40.0))
         Assert.True(GreenPixels(chart) > 100, style.ToString() & " drew " & GreenPixels(chart) & " green pixels")
+    End Sub
+
+    <Theory>
+    <InlineData(STYLE2D3D.STYLE2D_BAR)>
+    <InlineData(STYLE2D3D.STYLE2D_HORIZONTAL_BAR)>
+    <InlineData(STYLE2D3D.STYLE3D_COLUMN)>
+    Public Sub GridBackgroundImageShowsOverTheWalls(ByVal style As STYLE2D3D)
+        Dim chart As Super2d3dGraph = Draw(style, Values(10.0, 30.0, 20.0, 40.0))
+        chart.WallStyle = STYLEWALLS.STYLEWALLS_VISIBLE
+        chart.WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_SOLID
+        Dim image As New Bitmap(8, 8)
+        Graphics.FromImage(image).Clear(Color.Blue)
+        chart.GridBackgroundImage = image
+        chart.RefreshChart()
+        Assert.True(CountPixels(chart.Image, AddressOf IsBlue) > 1000)
+    End Sub
+
+    <Fact>
+    Public Sub ThreeDColumnLabelsStandUnderTheirColumns()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_COLUMN, Values(10.0, 30.0, 20.0, 40.0))
+        Dim svg As String = chart.CreateSVG(True)
+        ' Each item's label is centred on its column's caption.
+        Dim captions As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
+        For Each vc As ValueCaption In captions
+            Dim label As String = Regex.Match(svg, "<text x=""([\d.]+)""[^>]*>" & chart.ItemsLegend(vc.itemIndex) & "</text>").Groups(1).Value
+            Assert.InRange(CSng(Val(label)), vc.X_HotSpot - 2, vc.X_HotSpot + 2)
+        Next
     End Sub
 
     <Fact>
@@ -133,5 +164,19 @@ Public Class ChartTests
         Assert.Equal(New String() {"Jan", "Item 2", "Item 3"}, chart.ItemsLegend)
         Assert.Equal(2, chart.SeriesColor.Length)
         Assert.Equal(Color.Red, chart.SeriesColor(0))
+    End Sub
+
+    <Fact>
+    Public Sub ValueClickNamesTheClickedItem()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_LINE, Values(10.0, 30.0, 20.0, 40.0))
+        Dim clicked As New List(Of Integer)
+        AddHandler chart.ValueClick, Sub(g As CustomGraphics, serie As Integer, item As Integer) clicked.Add(item)
+        ' A click on each point from left to right names the items 1 to 4.
+        Dim captions As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
+        For Each vc As ValueCaption In captions.Cast(Of ValueCaption)().OrderBy(Function(c) c.X_HotSpot)
+            Dim e As New MouseEventArgs(MouseButtons.Left, 1, CInt(vc.X_HotSpot), CInt(vc.Y_HotSpot), 0)
+            GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chart, New Object() {e})
+        Next
+        Assert.Equal(New Integer() {1, 2, 3, 4}, clicked)
     End Sub
 End Class

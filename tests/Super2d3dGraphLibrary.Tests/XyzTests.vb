@@ -36,6 +36,12 @@ Public Class XyzTests
         chart.RefreshChart()
         Assert.Equal(New Double() {2, 14, 20}, CType(chart.Series(1)(1), Double()))
         Assert.True(ChartTests.GreenPixels(chart) > 300)
+        ' A hue gradient from green to green keeps the surface green.
+        chart.SurfaceGradientType = SURFACE_GRADIENT_TYPE.TWO_COLORS_HUE_GRADIENT
+        chart.SurfaceGradientHueStart = New HsbColorUtil(120, 0.5, 1)
+        chart.SurfaceGradientHueEnd = New HsbColorUtil(120, 0.5, 1)
+        chart.RefreshChart()
+        Assert.True(ChartTests.GreenPixels(chart) > 300)
     End Sub
 
     <Fact>
@@ -87,24 +93,32 @@ Public Class XyzTests
         Assert.True(Project(chart, 0, 0, 20).X > Project(chart, 0, 0, 10).X)
     End Sub
 
-    <Fact>
-    Public Sub ZoomNarrowsTheDrawnScaleAndRestoreReturns()
-        Dim chart As Super2d3dGraph = NewChart(STYLE2D3D.STYLE2D_BAR)
+    <Theory>
+    <InlineData(STYLE2D3D.STYLE2D_BAR)>
+    <InlineData(STYLE2D3D.STYLE2D_HORIZONTAL_BAR)>
+    Public Sub ZoomNarrowsTheDrawnScaleAndRestoreReturns(ByVal style As STYLE2D3D)
+        Dim chart As Super2d3dGraph = NewChart(style)
         chart.Series = New ArrayList() {New ArrayList(New Object() {0.0, 40.0, 20.0})}
+        chart.ShowSolidColors = True
+        chart.SeriesColor = New Color() {ChartTests.Green}
+        chart.RefreshChart()
+        ' Turned on after the first draw, as the menu and the example do.
         chart.ZoomEnabled = True
         chart.ZoomMode = ZOOM_MODE.YAXIS_ONLY
-        chart.RefreshChart()
+        Dim drawn As Single() = Nothing
+        AddHandler chart.BeginPaint, Sub(g As CustomGraphics) drawn = {chart.YAxisScaleMinimum, chart.YAxisScaleMaximum}
         chart.ZoomFactor = 2
         Dim t As Date = Now.AddSeconds(5)
         While Math.Abs(chart.ZoomFactor - 2) > 0.05 And Now < t
             Application.DoEvents()
             Threading.Thread.Sleep(5)
         End While
-        Dim drawn As Single() = Nothing
-        AddHandler chart.BeginPaint, Sub(g As CustomGraphics) drawn = {chart.YAxisScaleMinimum, chart.YAxisScaleMaximum}
-        chart.RefreshChart()
+        ' The zoom timer's frames draw the narrowed scale.
         Assert.InRange(drawn(0), 9.5!, 10.5!)
         Assert.InRange(drawn(1), 29.5!, 30.5!)
+        ' The bars cut by the narrowed scale stay inside the plot.
+        Graphics.FromImage(chart.Image).FillRectangle(Brushes.White, Rectangle.Inflate(chart.ChartInnerRectangle, 2, 2))
+        Assert.Equal(0, ChartTests.GreenPixels(chart))
         ' Outside drawing the full scale stays.
         Assert.Equal(40.0!, chart.YAxisScaleMaximum)
         chart.ZoomRestore()
