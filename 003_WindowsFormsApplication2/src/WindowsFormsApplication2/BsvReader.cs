@@ -171,9 +171,7 @@ namespace WindowsFormsApplication2
 
         public virtual List<string> ReadNextLine()
         {
-            // The end check runs before the buffer check, so a line buffered by PeekLine is not
-            // returned once the stream itself is exhausted; null is returned instead.
-            if (!ReachedEndOfFile())
+            if ((lineFromPeek != "") || !ReachedEndOfFile())
             {
                 // An empty string means nothing is buffered, so a peeked blank line is
                 // indistinguishable from no peek and the next stream line is read instead.
@@ -200,7 +198,7 @@ namespace WindowsFormsApplication2
 
         public virtual string ReadLine()
         {
-            if (!ReachedEndOfFile())
+            if ((lineFromPeek != "") || !ReachedEndOfFile())
             {
                 if (lineFromPeek != "")
                 {
