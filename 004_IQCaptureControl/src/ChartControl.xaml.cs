@@ -52,8 +52,8 @@ namespace IQCaptureControl
             super2d3dGraphCurrent.ZoomEnabled = false;
             super2d3dGraphCurrent.ZoomMode = ZOOM_MODE.XAXIS_ONLY;
             // X-axis labels come from column 0. The index restarts at 0 for each file, so later
-            // files overwrite earlier labels. A file with more than 10000 data lines overflows
-            // this array.
+            // files overwrite earlier labels. The array grows when a file has more than 10000
+            // data lines.
             string[] itemsLegend = new string[10000];
             super2d3dGraphCurrent.SeriesLegend = new string[] {"Series0","Series1","Series2","Series3"};
             super2d3dGraphCurrent.LegendText = "";
@@ -91,21 +91,22 @@ namespace IQCaptureControl
                         Double val;
                         string line = file.ReadLine();
                         string[] argument = line.Split(',');
+                        if (i >= itemsLegend.Length)
+                            Array.Resize(ref itemsLegend, itemsLegend.Length * 2);
                         itemsLegend[i++] = argument[0];
                         // Column 1 is required on every data row. Double.Parse uses the current
                         // culture and throws on bad input.
                         argumentList.Add(Double.Parse(argument[1]));
-                        // A row with more than two fields must have at least five, because fields
-                        // 3 and 4 are read without a length check.
+                        // Fields 2, 3 and 4 are optional and read only when present.
                         if (argument.Length > 2)
                         {
                             // Blank or non-numeric fields are skipped, so this series can end up
                             // shorter than column 1 and lose index alignment with it.
                             if (Double.TryParse(argument[2], out val))
                                 argumentListMagInPhase.Add(Double.Parse(argument[2]));
-                            if (Double.TryParse(argument[3], out val))
+                            if (argument.Length > 3 && Double.TryParse(argument[3], out val))
                                 argumentListMagQuadrature.Add(Double.Parse(argument[3]));
-                            if (Double.TryParse(argument[4], out val))
+                            if (argument.Length > 4 && Double.TryParse(argument[4], out val))
                                 argumentListMagTotal.Add(Double.Parse(argument[4]));
                         }
                     }
