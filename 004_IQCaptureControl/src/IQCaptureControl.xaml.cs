@@ -56,7 +56,7 @@ namespace IQCaptureControl
                     }
                     else if (value < minSeq)
                     {
-                        int currChIndex = ChList.IndexOf(currentChSelection);
+                        int currChIndex = ChList == null ? 0 : ChList.IndexOf(currentChSelection);
 
                         if (currChIndex != 0)
                         {
@@ -113,10 +113,10 @@ namespace IQCaptureControl
                     // currentChSelection changed but the sequence range unchanged.
                     filePerRun = channels[currentChSelection];
                     var key = filePerRun.Keys.Last();
-                    // The range is taken from the first and last added keys, so it assumes the
-                    // files were enumerated in ascending sequence order.
-                    maxSeq = filePerRun.Keys.Last(); //endseq;
-                    minSeq = filePerRun.Keys.First();
+                    // The range is taken from the smallest and largest keys, whatever order the
+                    // files were enumerated in.
+                    maxSeq = filePerRun.Keys.Max(); //endseq;
+                    minSeq = filePerRun.Keys.Min();
                     if (currentSeq > maxSeq)
                     {
                         this.CurrentSeq = maxSeq;
@@ -282,6 +282,10 @@ namespace IQCaptureControl
                     
 
                     var temp1 = folderName.Split('_');
+                    if (temp1.Length < 2)
+                    {
+                        return;
+                    }
                     folderName = temp1[temp1.Length - 2] + "_" + temp1[temp1.Length - 1];
 
                     // Only continues when the derived folder name appears in the log path. It
