@@ -124,8 +124,16 @@ namespace ADBHelper
                                 Callback("\tTimeout waiting for response");
                             }
 
-                            // On timeout the process is left running and disposed without being
-                            // killed.
+                            // On timeout the process is killed and its stream handlers are
+                            // stopped before it is disposed.
+                            try
+                            {
+                                process.Kill();
+                            }
+                            catch (InvalidOperationException) { }
+                            catch (System.ComponentModel.Win32Exception) { }
+                            process.CancelOutputRead();
+                            process.CancelErrorRead();
                             return "Timeout " + error; ;
                         }
                     }
@@ -198,9 +206,8 @@ namespace ADBHelper
         public string[] GetFileList(string sno, string filepath)
         {
 
-            // filepath is passed unquoted, so a path with spaces or shell characters is split by
-            // the device shell.
-            string list = SendADBCommand("-s " + sno + " shell ls -m -p " + filepath);
+            // filepath is single-quoted, so the device shell does not split or expand it.
+            string list = SendADBCommand("-s " + sno + " shell ls -m -p '" + EscapeSingleQuoted(filepath) + "'");
 
             // ls -m gives a comma-separated list and -p adds a trailing slash to folders; an error
             // text with no commas comes back as a single entry.
@@ -223,7 +230,7 @@ namespace ADBHelper
         {
 
 
-            string list = SendADBCommand("-s " + sno + " shell ls -m -p " + filepath);
+            string list = SendADBCommand("-s " + sno + " shell ls -m -p '" + EscapeSingleQuoted(filepath) + "'");
 
             string[] items = list.Replace(Environment.NewLine, string.Empty).Split(',');
 
