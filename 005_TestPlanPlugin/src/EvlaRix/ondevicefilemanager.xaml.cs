@@ -749,6 +749,7 @@ namespace EvlaRix
             // Emptied after the download so that a later download needs a fresh scan to find new
             // files.
             itemsToCopy.Clear();
+            FileListStale = true;
             bworker_DownloadMissingOutputFiles.ReportProgress(100);
         }
 
@@ -770,7 +771,14 @@ namespace EvlaRix
             this.BnDownLoadOutputIsEnabled = true;
             this.BnRefreshOutputDeviceIsEnabled = true;
             this.BnRefreshOutputPCIsEnabled = true;
-            this.isBusy = false;
+            this.IsBusy = false;
+
+            if (e.Error != null)
+            {
+                LogMessage("\nERROR " + e.Error.Message);
+                GetFiles = false;
+                return;
+            }
 
             if (GetFiles)
             {
