@@ -46,7 +46,7 @@ namespace TestPlanPluginTests
         [Fact]
         public void TestCase_StripsBandLabelsAndCloneRebuildsThemWithThePlanValues()
         {
-            var source = new TestCase("LTE", "LTE_B7 B7", "WLAN", "B2", "1", "6", "2 5M", "3 10M", "", "", "1 WLAN0", "", "")
+            var source = new TestCase("LTE", "LTE_B7 B7", "WLAN", "B2", "1", "6", "2 5M", "3 10M", "", "", "1 WLAN0", "", "", scell2band: "LTE_B41 B41")
             {
                 IsChecked = true, NumRBs = "25", Voltage = "3.8", DevicePowerType = DevicePowerTypeEnum.Battery, FTMAPIType = FTMAPI.RFFTM
             };
@@ -56,7 +56,8 @@ namespace TestPlanPluginTests
                          new[] { source.AggBand, source.AggBandID, source.VicBand, source.Bandwidth, source.AggBandwidth });
 
             TestCase copy = source.Clone();
-            Assert.Equal(new[] { "B7", "5M", "10M", "25", "3.8" }, new[] { copy.AggBand, copy.Bandwidth, copy.AggBandwidth, copy.NumRBs, copy.Voltage });
+            Assert.Equal(new[] { "B7", "5M", "10M", "25", "3.8", "LTE_B41 B41", "B41" },
+                         new[] { copy.AggBand, copy.Bandwidth, copy.AggBandwidth, copy.NumRBs, copy.Voltage, copy.SCELL2BandID, copy.SCELL2Band });
             Assert.Equal(new object[] { DevicePowerTypeEnum.Battery, FTMAPI.RFFTM, false }, new object[] { copy.DevicePowerType, copy.FTMAPIType, copy.IsChecked });
             Assert.True(copy.Comparable(source));
         }

@@ -528,7 +528,7 @@ namespace TestPlanPlugin
             // defaults.
             objTestCase = new TestCase(this.AggTech, this.AggBandID, this.VicTech, this.VicBandID, this.AggChans,
                 this.VicChans, this.BandwidthID, this.AggBandwidthID, this.ActiveSlot, this.AggActiveSlot, this.ID,
-                this.AggID, this.PollType, this.SelfDesense, this.SCELL2Band, this.SCELL2Chans,
+                this.AggID, this.PollType, this.SelfDesense, this.SCELL2BandID, this.SCELL2Chans,
                 this.AggTech2, this.AggBandID2, this.AggChans2, this.BandwidthID2, this.ActiveSlot2, this.ID2, this.PollType2,
                 this.AggTech3, this.AggBandID3, this.AggChans3, this.BandwidthID3, this.ActiveSlot3, this.ID3, this.PollType3);
             
