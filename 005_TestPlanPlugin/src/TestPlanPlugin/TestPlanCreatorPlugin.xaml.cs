@@ -102,8 +102,10 @@ namespace TestPlanPlugin
         private void RemoveCarriers()
         {
             MultiTechProperties.RemoveAt(MultiTechProperties.Count() - 1);
-            // Only the column definition is removed here; the controls created for it stay in
-            // Children.
+            // The controls placed in the last column are removed together with its column definition.
+            int lastColumn = grdMultiTechProperties.ColumnDefinitions.Count - 1;
+            foreach (var child in grdMultiTechProperties.Children.Cast<UIElement>().Where(c => Grid.GetColumn(c) == lastColumn).ToList())
+                grdMultiTechProperties.Children.Remove(child);
             grdMultiTechProperties.ColumnDefinitions.RemoveAt(grdMultiTechProperties.ColumnDefinitions.Count - 1);
 		 }
 
@@ -297,6 +299,8 @@ namespace TestPlanPlugin
                 // remove all old columns
                 if (grdMultiTechProperties.ColumnDefinitions.Count > 1)
                 {
+                    foreach (var child in grdMultiTechProperties.Children.Cast<UIElement>().Where(c => Grid.GetColumn(c) >= 1).ToList())
+                        grdMultiTechProperties.Children.Remove(child);
                     grdMultiTechProperties.ColumnDefinitions.RemoveRange(1, grdMultiTechProperties.ColumnDefinitions.Count - 1);
                 }
                 // add 1st carrier
