@@ -27,7 +27,7 @@ namespace TestPlanPlugin
             if (SelectedVicTech != null && SelectedVicTech.Count > 0)
                 UnplannedCases = UnplannedCases.Where(x => SelectedVicTech.Contains(x.VicTech)).ToList();
 
-            if (SelectedBandwidths.Count > 0)
+            if (SelectedBandwidths != null && SelectedBandwidths.Count > 0)
                 UnplannedCases = UnplannedCases.Where(x => SelectedBandwidths.Contains(x.Bandwidth)).ToList();
 
             if (SelectedAggBandwidths != null && SelectedAggBandwidths.Count > 0)
