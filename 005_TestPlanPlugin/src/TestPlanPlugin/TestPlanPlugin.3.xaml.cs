@@ -879,7 +879,7 @@ namespace TestPlanPlugin
 
             // The binding-project check only warns here. The cast to QsprProject below is what
             // actually stops loading.
-            if (QsprData.GetProject().GetType() == typeof(BLQsprProject))
+            if (QsprData.GetProject() != null && QsprData.GetProject().GetType() == typeof(BLQsprProject))
             {
                 MessageBox.Show("Cannot execute test in binding project mode");
             }
