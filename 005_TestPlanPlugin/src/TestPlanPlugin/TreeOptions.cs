@@ -437,10 +437,10 @@ namespace TestPlanPlugin
                     string victimClassBandID = "";
                     string chans = band.Chans;
                     bool TxAllowed = false;
-                    // A null TxSupportedOnGUI throws here. Only an entry that trims to exactly
+                    // A null TxSupportedOnGUI counts as false. Only an entry that trims to exactly
                     // "TRUE", in any case, routes cases to the self-desense list. Everything else
                     // goes to the Rx-only list.
-                    if (techinfo.TxSupportedOnGUI.Count>0 && techinfo.TxSupportedOnGUI[0].ToUpper().Trim()=="TRUE")
+                    if (techinfo.TxSupportedOnGUI != null && techinfo.TxSupportedOnGUI.Count>0 && techinfo.TxSupportedOnGUI[0].ToUpper().Trim()=="TRUE")
                     {
                         TxAllowed = true;
                     }
@@ -483,7 +483,7 @@ namespace TestPlanPlugin
                             }                        
                         }
                     }
-                    else if (victimClassString.Equals("NFC"))
+                    else if (victimTechString.Equals("NFC"))
                     {
                         foreach (string pollType in techinfo.PollTypes)
                         {
@@ -492,6 +492,14 @@ namespace TestPlanPlugin
                                                              "", "", "", pollType, true, "", "", "", "", "", "", "", "",
                                                              "", "", "", "", "", "", "", "");
                             testCases.Add(testCase);
+                            if (TxAllowed)
+                            {
+                                testCases_SelfDesenseOnlyCases.Add(testCase);
+                            }
+                            else
+                            {
+                                testCases_RxOnlyCases.Add(testCase);
+                            }
                         }
                     }
                     else
