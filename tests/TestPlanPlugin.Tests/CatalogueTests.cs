@@ -69,7 +69,8 @@ namespace TestPlanPluginTests
             var plan = new ObservableCollection<TestCase>(TreeOptions.getCases().Take(5).Select(c => c.Clone()));
             plan[0].SCELL2Band = "B41";
             plan[1].MeasAveragingType = MeasAveragingTypeEnum.Max;
-            string first = Path.GetTempFileName(), second = Path.GetTempFileName();
+            // The second save goes to a path where no file is yet, as a first save does.
+            string first = Path.GetTempFileName(), second = first + ".xml";
 
             XMLHandler.SaveTestPlan(plan, first);
             ObservableCollection<TestCase> loaded = XMLHandler.LoadTestPlan(first);

@@ -1182,9 +1182,15 @@ namespace TestPlanPlugin
         private void buttonSaveTestPlan_Click(object sender, RoutedEventArgs e)
         {
             string fileName = selectSaveFile();
-            // fileName is null when the dialog is cancelled, and it is still passed to
-            // SaveTestPlan.
-            XMLHandler.SaveTestPlan(CurrentCases, fileName);
+            // fileName is null when the dialog is cancelled, and nothing is saved then.
+            try
+            {
+                if (fileName != null) XMLHandler.SaveTestPlan(CurrentCases, fileName);
+            }
+            catch (Exception ex)
+            {
+                PluginStatus = ex.Message;
+            }
         }
 
         private void buttonLoadTetsPlan_Click(object sender, RoutedEventArgs e)

@@ -187,9 +187,8 @@ namespace TestPlanPlugin
 
         public static void SaveTestPlan(ObservableCollection<TestCase> plan, string filepath)
         {
-            // The plan is written only when the file already exists. A new path is skipped
-            // silently, and File.Create truncates the existing file before writing.
-            if (File.Exists(filepath))
+            // The plan is written whether or not the file already exists, and File.Create
+            // truncates an existing file before writing.
             {
                 try
                 {
@@ -201,7 +200,7 @@ namespace TestPlanPlugin
                 }
                 catch
                 {
-                    return;
+                    throw;
                 }
             }
         }
