@@ -83,6 +83,12 @@ namespace NPTGUI
         {
             if (bnRunStop.Text == "Run")
             {
+                if (workerThread != null && workerThread.IsAlive)
+                {
+                    ShowMessageWrapper("The previous measurement is still stopping. Please wait and press Run again.");
+                    return;
+                }
+
                 if (!IsInitialized)
                 {
                     // Init runs once, on the first press of Run. Later runs reuse whatever Init
@@ -97,9 +103,7 @@ namespace NPTGUI
 
                 if (!ValidateTestInfo()) return;
 
-                // The settings groups stay disabled for the whole run. Nothing in this method
-                // enables them again when it returns early later on, for example on the GLO
-                // channel error.
+                // The settings groups stay disabled for the whole run.
                 EnableGroupBoxes(false);
 
                 // -180 is the starting floor for the running maximum delta, so any real delta that
@@ -265,8 +269,7 @@ namespace NPTGUI
                     
 
                     // For GLO, victimChannels is sent a second time with the same channel list. An
-                    // empty list stops the run at this point, after the groups have already been
-                    // disabled.
+                    // empty list stops the run at this point and enables the groups again.
                     if ((modestring.Contains("GLO")))
                     {
                         SetNptGuiParam("Glo_Hw_Chan", GLOHWChannel);
@@ -278,6 +281,7 @@ namespace NPTGUI
                         else
                         {
                             ShowMessageBoxWrapper("Unable to parse the single mode channel string for GLO", "");
+                            EnableGroupBoxes(true);
                             return;
                         }
 
@@ -765,9 +769,16 @@ namespace NPTGUI
 
             if (Directory.Exists(tbLogFileFolder.Text) == false)
             {
-                // CreateDirectory throws rather than returning null when it fails, and this method
-                // does not catch that exception.
-                DirectoryInfo di = Directory.CreateDirectory(tbLogFileFolder.Text);
+                // CreateDirectory throws rather than returning null when it fails, so that
+                // exception is caught here as well.
+                DirectoryInfo di = null;
+                try
+                {
+                    di = Directory.CreateDirectory(tbLogFileFolder.Text);
+                }
+                catch (Exception)
+                {
+                }
 
                 if (di == null)
                 {
@@ -776,8 +787,8 @@ namespace NPTGUI
                 }
             }
 
-            // Answering Yes returns true straight away. The Cal Power, Cal Offset, WLAN chain and
-            // IP checks below are skipped in that case.
+            // Answering Yes continues with the Cal Power, Cal Offset, WLAN chain and IP checks
+            // below.
             if ((chkboxCalScan.Checked) && (chkBoxEnableTx.Checked) && (commandLineMode == false))
             {
                 DialogResult res = MessageBox.Show("You are trying to enable Tx when 'Cal Mode' is turned ON. If the cal test setup is conducted, you might feed the sig gen with reverse power from DUT." + Environment.NewLine
@@ -785,7 +796,7 @@ namespace NPTGUI
 
                 if (res == DialogResult.Yes)
                 {
-                    return true;
+                    // Continue with the remaining checks.
                 }
                 else if (res == DialogResult.No)
                 {
