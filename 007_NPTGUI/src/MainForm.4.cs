@@ -228,7 +228,7 @@ namespace NPTGUI
         /// Counts the values from start to stop, both ends included, in steps of tbStep. For
         /// example, 1..11 step 5 gives 1, 6, 11, so the count is 3; start greater than stop gives
         /// 0. The step text must parse as an integer or Convert throws. A step of zero or less
-        /// never advances i, so the loop does not end.
+        /// gives 0.
         /// </summary>
         private int getSSScount(NumericUpDown ncSt, NumericUpDown ncEnd, TextBox tbStep)
         {
@@ -238,7 +238,7 @@ namespace NPTGUI
             int iStep = Convert.ToInt32(tbStep.Text);
             // Counting by loop rather than by formula also yields 0 when start is greater than
             // stop.
-            for (int i = iStart; i <= iEnd; i = i + iStep)
+            for (int i = iStart; iStep > 0 && i <= iEnd; i = i + iStep)
             {
                 iCount++;
             }
