@@ -88,7 +88,7 @@ namespace NPTGUI
 
                     if (cbBW.Enabled)
                     {
-                        string strBW = cbBW.SelectedItem.ToString();
+                        string strBW = Convert.ToString(cbBW.SelectedItem);
 
                         itemRow1 += ",Bandwidth";
                         data_rawdata += "," + strBW;
