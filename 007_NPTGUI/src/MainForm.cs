@@ -178,7 +178,11 @@ namespace NPTGUI
                 try
                 {
                     if (commandLineObj.tech != "")
+                    {
                         cbMode.SelectedIndex = cbMode.FindStringExact(commandLineObj.tech);
+                        if (cbMode.SelectedIndex == -1)
+                            throw new System.Exception();
+                    }
                     else
                     {
                         // A missing /tech is an error, but index 0 is still selected so the later
@@ -208,7 +212,11 @@ namespace NPTGUI
                     // The band is chosen after the technology, so the items searched here are the
                     // ones present for the selected technology.
                     if (commandLineObj.band != "")
+                    {
                         cbBand.SelectedIndex = cbBand.FindStringExact(commandLineObj.band);
+                        if (cbBand.SelectedIndex == -1)
+                            throw new System.Exception();
+                    }
                     else
                     {
                         // A missing /band is only an error when there is more than one band to
@@ -239,7 +247,11 @@ namespace NPTGUI
                     // Bandwidth arguments are applied only while the control is enabled for the
                     // current technology; otherwise the value is ignored without an error.
                     if (cbBW.Enabled && commandLineObj.rxBW != "")
+                    {
                         cbBW.SelectedIndex = cbBW.FindStringExact(commandLineObj.rxBW);
+                        if (cbBW.SelectedIndex == -1)
+                            throw new System.Exception();
+                    }
                 }
                 catch (Exception x)
                 {
@@ -253,7 +265,11 @@ namespace NPTGUI
                 try
                 {
                     if (cbTxBW.Enabled && commandLineObj.txBW != "")
+                    {
                         cbTxBW.SelectedIndex = cbTxBW.FindStringExact(commandLineObj.txBW);
+                        if (cbTxBW.SelectedIndex == -1)
+                            throw new System.Exception();
+                    }
                 }
                 catch (Exception x)
                 {
@@ -269,7 +285,11 @@ namespace NPTGUI
                     try
                     {
                         if (commandLineObj.chipID != "")
+                        {
                             cbChipID.SelectedIndex = cbChipID.FindStringExact(commandLineObj.chipID);
+                            if (cbChipID.SelectedIndex == -1)
+                                throw new System.Exception();
+                        }
                     }
                     catch (Exception x)
                     {
@@ -324,7 +344,11 @@ namespace NPTGUI
                     try
                     {
                         if (commandLineObj.sigGenControl != "")
+                        {
                             cbTEControlType.SelectedIndex = cbTEControlType.FindStringExact(commandLineObj.sigGenControl);
+                            if (cbTEControlType.SelectedIndex == -1)
+                                throw new System.Exception();
+                        }
                         else
                             cbTEControlType.SelectedIndex = 0;
                     }
@@ -454,6 +478,8 @@ namespace NPTGUI
                         {
                             cbMeasMode.SelectedIndex = 1;
                             cbMeasMode.SelectedIndex = cbMeasMode.FindStringExact(commandLineObj.WLANMeasMode);
+                            if (cbMeasMode.SelectedIndex == -1)
+                                throw new System.Exception();
                         }
 
                     }
@@ -717,10 +743,10 @@ namespace NPTGUI
                         if (commandLineObj.startDelay != "")
                         {
                             int tempValInt;
-                            // The start delay is checked as an integer and then converted to
-                            // decimal; a value outside the control's Minimum/Maximum throws, and
-                            // that exception is not caught here.
-                            if (int.TryParse(commandLineObj.startDelay, out tempValInt))
+                            // The start delay is checked as an integer within the control's
+                            // Minimum/Maximum and then converted to decimal; any other value is
+                            // reported as an error.
+                            if (int.TryParse(commandLineObj.startDelay, out tempValInt) && tempValInt >= ncStartDelay.Minimum && tempValInt <= ncStartDelay.Maximum)
                                 ncStartDelay.Value = Convert.ToDecimal(commandLineObj.startDelay);
                             else
                             {
@@ -737,7 +763,10 @@ namespace NPTGUI
 
                             if (int.TryParse(commandLineObj.beamID, out tempValInt))
                             {
-                                this.numeric_BmId.Value = tempValInt;
+                                if (tempValInt < numeric_BmId.Minimum || tempValInt > numeric_BmId.Maximum)
+                                    ConstructErrorString_numericvalue(ref errorString, "/beamid");
+                                else
+                                    this.numeric_BmId.Value = tempValInt;
                             }
 
                         }
@@ -787,7 +816,11 @@ namespace NPTGUI
                                 // For other technologies the chain is picked by exact item text,
                                 // with the first entry as the default.
                                 if (commandLineObj.chainsub != "")
+                                {
                                     cbChain.SelectedIndex = cbChain.FindStringExact(commandLineObj.chainsub);
+                                    if (cbChain.SelectedIndex == -1)
+                                        throw new System.Exception();
+                                }
                                 else
                                     cbChain.SelectedIndex = 0;
                             }

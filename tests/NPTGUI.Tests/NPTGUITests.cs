@@ -184,9 +184,10 @@ namespace NPTGUI.Tests
             string prefix = "bad" + Guid.NewGuid().ToString("N");
             try
             {
-                string output = RunMain("/tech=XYZ", "/band=B7", "/autocloseapp=true", "/logfileprefix=" + prefix);
+                string output = RunMain("/tech=XYZ", "/band=B7", "/startdelay=5001", "/autocloseapp=true", "/logfileprefix=" + prefix);
 
                 Assert.Contains("ERROR: Invalid option used with /tech. Available options are: " + Environment.NewLine + "LTE", output);
+                Assert.Contains("ERROR: Value provided with /startdelay is not a valid number", output);
                 Assert.Contains("Exiting because of invalid arguments", output);
                 // Mono keeps the log's Windows name (a file in the current folder) but maps it when
                 // reading, so the test sees that it was written.
