@@ -93,10 +93,9 @@ namespace NPTGUI
                 {
                     commandLine.helpMode = true;
 
-                    // Reads the file version of the native wrapper from the working directory;
-                    // this throws FileNotFoundException if the DLL is not beside the process's
-                    // current directory.
-                    FileVersionInfo localFileVersionInfo = FileVersionInfo.GetVersionInfo(nptDllName);
+                    // Reads the file version of the native wrapper from the application's base
+                    // directory; this throws FileNotFoundException if the DLL is not there.
+                    FileVersionInfo localFileVersionInfo = FileVersionInfo.GetVersionInfo(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, nptDllName));
                     // The tool version comes from the assembly version, not the file version, so
                     // the two can differ.
                     string localNptVersion = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString();

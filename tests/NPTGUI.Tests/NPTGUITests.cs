@@ -157,6 +157,8 @@ namespace NPTGUI.Tests
         [Fact]
         public void Version_PrintsTheDllFileVersion()
         {
+            // The DLL is found beside the tool from another current folder, here the database's.
+            Environment.CurrentDirectory = Path.Combine(dir, "..", "Databases");
             Assert.Contains("SubSysNPT_NET.dll [ Version 1.0.0.0]", RunMain("/version"));
         }
 
