@@ -84,7 +84,7 @@ namespace QSPRCustomAction
         public void RegisterXTTFileType(string dst)
         {
             // Delete the Older file types if they exists in the registry
-            Registry.ClassesRoot.DeleteSubKeyTree(".xtt");
+            Registry.ClassesRoot.DeleteSubKeyTree(".xtt", false);
             // Registry.ClassesRoot is a shared static key. Closing it before reusing it depends on
             // the framework reopening the predefined handle.
             Registry.ClassesRoot.Close();    
@@ -99,7 +99,7 @@ namespace QSPRCustomAction
             clsRoot.SetValue("", "QSPR XTT Test Tree");
             Registry.ClassesRoot.Close();
 
-            Registry.ClassesRoot.DeleteSubKeyTree("QSPR Test Tree");
+            Registry.ClassesRoot.DeleteSubKeyTree("QSPR Test Tree", false);
             Registry.ClassesRoot.Close();     
             
             RegistryKey RootKeyXTT = Registry.ClassesRoot.CreateSubKey("QSPR XTT Test Tree");
@@ -292,9 +292,9 @@ namespace QSPRCustomAction
                 pinfo.WindowStyle = ProcessWindowStyle.Minimized;
                 string sourceFilePath = Path.Combine(Path.Combine(dst, "bin"), string.Format("{0}.dll", dllNameWithoutExtension));
                 pinfo.Arguments = string.Format(@"/unregister ""{0}"" ", sourceFilePath);
-                // The process is not awaited, so "UnRegistered" is logged before regasm finishes,
+                // The process is awaited, so "UnRegistered" is logged after regasm finishes,
                 // whatever its outcome.
-                Process.Start(pinfo);
+                Process.Start(pinfo).WaitForExit();
                 WriteLogMsg("UnRegistered " + sourceFilePath);
             }
             catch (Exception e) {
