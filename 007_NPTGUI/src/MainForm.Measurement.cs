@@ -207,8 +207,7 @@ namespace NPTGUI
                 DataRes.rawrssiC3list = new List<double>();
                 foreach (Double val in array)
                 {
-                    Double temp = (Double)val;
-                    DataRes.rawrssiC0list.Add(temp);
+                    DataRes.rawrssiC0list.Add(val);
                 }
 
                 //Transient check for C0                   
@@ -242,8 +241,7 @@ namespace NPTGUI
 
                     foreach (Double val in arrayC1)
                     {
-                        Double temp = (Double)val;
-                        DataRes.rawrssiC1list.Add(temp);
+                        DataRes.rawrssiC1list.Add(val);
                     }
 
                     //Transient check for C1                  
@@ -284,8 +282,7 @@ namespace NPTGUI
                         Marshal.Copy(rawrssic2buffer, arrayC2, 0, rawbuffersize);
                         foreach (Double val in arrayC2)
                         {
-                            Double temp = (Double)val;
-                            DataRes.rawrssiC2list.Add(temp);
+                            DataRes.rawrssiC2list.Add(val);
                         }
 
                         //Transient check for C2                  
@@ -311,8 +308,7 @@ namespace NPTGUI
                         Marshal.Copy(rawrssic3buffer, arrayC3, 0, rawbuffersize);
                         foreach (Double val in arrayC3)
                         {
-                            Double temp = (Double)val;
-                            DataRes.rawrssiC3list.Add(temp);
+                            DataRes.rawrssiC3list.Add(val);
                         }
 
                         //Transient check for C3
@@ -431,7 +427,7 @@ namespace NPTGUI
                 {
                     if (rs.freqC0 == freqC0)
                     {
-                        DataRes = (Result)rs;
+                        DataRes = rs;
                         chart1.Series[seriesNameParentC0].Points.AddXY(channelC0 + Environment.NewLine + freqC0, DataRes.rssiC0);
                         // A delta is recorded only when it is above both the limit and the largest
                         // delta seen so far. The text boxes therefore show the worst exceedance
@@ -480,7 +476,7 @@ namespace NPTGUI
                     {
                         if (rs.freqC0 == freqC0)
                         {
-                            DataRes = (Result)rs;
+                            DataRes = rs;
                             // The C1 reference is located by the C0 frequency, because C1 is
                             // sampled at the same sweep point.
                             chart1.Series[seriesNameParentC1].Points.AddXY(channelC0 + Environment.NewLine + freqC0, DataRes.rssiC1);
@@ -530,7 +526,7 @@ namespace NPTGUI
                             // C0's.
                             if (rs.freqC2 == freqC2)
                             {
-                                DataRes = (Result)rs;
+                                DataRes = rs;
                                 chart1.Series[seriesNameParentC2].Points.AddXY(channelC2 + Environment.NewLine + freqC2, DataRes.rssiC2);
                                 if ((rssiC2 - DataRes.rssiC2) > MaxDeltaLimitRX2)
                                 {
@@ -571,7 +567,7 @@ namespace NPTGUI
                         {
                             if (rs.freqC3 == freqC3)
                             {
-                                DataRes = (Result)rs;
+                                DataRes = rs;
                                 chart1.Series[seriesNameParentC3].Points.AddXY(channelC3 + Environment.NewLine + freqC3, DataRes.rssiC3);
                                 if ((rssiC3 - DataRes.rssiC3) > MaxDeltaLimitRX3)
                                 {
