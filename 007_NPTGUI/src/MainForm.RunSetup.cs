@@ -125,11 +125,9 @@ namespace NPTGUI
                 
 
  
-                string ss = getRfModeString();
-                SetNptGuiParam("rf_mode", ss);
+                SetNptGuiParam("rf_mode", getRfModeString());
 
-                string chString = getChannelListString();
-                SetNptGuiParam("victimChannels", chString);
+                SetNptGuiParam("victimChannels", getChannelListString());
 
                 SetNptGuiParam("victimStartRB", tbStartRB.Text);
                 SetNptGuiParam("victimNumRBs", tbNumRB.Text);
@@ -290,10 +288,8 @@ namespace NPTGUI
                     SetNptGuiParam("GPS_CollectMode", GNSSCollectMode);
                     SetNptGuiParam("GPS_IQ_KSamples", GNSSkiloSamples);
                     SetNptGuiParam("GPS_IQ_IntNum", GNSSIntegrations);
-                    var CalPowerstr = tbCalPower.Text;
-                    SetNptGuiParam("GPS_SG_Level", CalPowerstr);
-                    var CalOffsetstr = tbCalOffset.Text;
-                    SetNptGuiParam("GPS_SG_Offset", CalOffsetstr);
+                    SetNptGuiParam("GPS_SG_Level", tbCalPower.Text);
+                    SetNptGuiParam("GPS_SG_Offset", tbCalOffset.Text);
                     // The test equipment setup types map as automated to 0, prompted to 1 and
                     // manual to 2. The OTFSA flag is "0" only in automated mode. "default" passes
                     // through the configured values, and any other text leaves both parameters
@@ -733,8 +729,7 @@ namespace NPTGUI
                  return false;
                 }
 
-                var s1count = getControlsChannelListCount();
-                if (s1count != ParentDataResList.Count)
+                if (getControlsChannelListCount() != ParentDataResList.Count)
                 {
                     ShowMessageWrapper("ERROR: Number of Parent data file points dont match the current selected channel list");
                     return false;

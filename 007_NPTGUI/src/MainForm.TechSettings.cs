@@ -711,12 +711,11 @@ namespace NPTGUI
                             // SelectedRFModeEnumValue at 0.
                             int.TryParse(defineString[0], out SelectedRFModeEnumValue);
 
-                            string chanStr = btc.Chans;
                             // Splitting on commas also splits inside "SSS(a,b,c)", so each range
                             // spans three parts. The range is rejoined from the part where it
                             // starts and the two parts after it. If there are more than five
                             // ranges, setSSS is given indexes beyond the five rows.
-                            string[] parts = chanStr.Split(',');
+                            string[] parts = btc.Chans.Split(',');
                             for (int i = 0; i < parts.Length; i++)
                             {
                                 if (parts[i].StartsWith("SSS"))
@@ -967,7 +966,6 @@ namespace NPTGUI
         {
             string modeStr = cbMode.SelectedItem.ToString();
             string bandStr = cbBand.SelectedItem.ToString();
-            string enumStr = null;
 
             foreach (TechInfo ti in TechInformation)
             {
@@ -984,8 +982,7 @@ namespace NPTGUI
                         }
                         if (bandStr == currentBandName)
                         {
-                            enumStr = defineString[0];
-                            return enumStr;
+                            return defineString[0];
                         }
                     }
                     break;
