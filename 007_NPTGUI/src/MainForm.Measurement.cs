@@ -55,7 +55,7 @@ namespace NPTGUI
             }
             try
             {
-                if (appExitErrorCode == 1)
+                if (appExitErrorCode == (int)AppExitErrorCodes.ERROR_COMMAND_FAIL)
                     File.Copy(folderName + "\\PhoneLog.txt", folderName + "\\PhoneLog_"
                    + logFilePrefix
                    + "_" + currTime + ".txt");
@@ -165,7 +165,7 @@ namespace NPTGUI
             string netString = Marshal.PtrToStringAnsi(msg);
             errorString = netString;
             ShowMessageBoxWrapper("Error Message: " + netString, "Error message from dll");
-            appExitErrorCode = 1; // assign error code for log file name
+            appExitErrorCode = (int)AppExitErrorCodes.ERROR_COMMAND_FAIL; // assign error code for log file name
         }
 
         // Callback from device with Sweep Data
@@ -628,7 +628,7 @@ namespace NPTGUI
                     // The catch below then writes the automation log and may close the app.
                     if (commandLineMode == true)
                     {
-                        appExitErrorCode = 3; //assign error code for logfile name
+                        appExitErrorCode = (int)AppExitErrorCodes.ERROR_DEVICE_CONNECTION_FAILED; //assign error code for logfile name
                         throw new Exception("No Phone/Device detected");
                     }
                     return;

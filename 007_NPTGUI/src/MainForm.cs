@@ -1102,7 +1102,7 @@ namespace NPTGUI
                             Console.WriteLine(errorString);
                             // Exit code 2 marks invalid command-line arguments; the error is also
                             // written to the automation log.
-                            appExitErrorCode = 2;
+                            appExitErrorCode = (int)AppExitErrorCodes.ERROR_INPUT_VALIDATION;
                             LogAutomationError();
                             // This reads /autocloseapp directly, so on the error path a value such
                             // as "TRUE" still closes the app, even if it was reported above.
