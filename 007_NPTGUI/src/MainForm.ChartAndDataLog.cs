@@ -435,7 +435,7 @@ namespace NPTGUI
             // true here means the header is still to be written. It is rebuilt for every result
             // but emitted only with the first one, so every row must produce the same columns in
             // the same order.
-            bool headerAdded = true;
+            bool writeHeader = true;
             string valueRow = "";
 
             string bwStr = "";
@@ -855,11 +855,11 @@ namespace NPTGUI
                 }
 
                 // The header is taken from the first result only; later rows reuse its layout.
-                if (headerAdded)
+                if (writeHeader)
                 {
                     sb.AppendLine(headerRow);
                     sb.AppendLine(valueRow);
-                    headerAdded = false;
+                    writeHeader = false;
                 }
                 else
                 {
