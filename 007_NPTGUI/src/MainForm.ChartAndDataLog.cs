@@ -259,11 +259,11 @@ namespace NPTGUI
                 {
 
                     // The BeginInvoke calls are queued in order and run after this handler
-                    // returns, so the CSV, raw CSV, file copy and re-enable run in that order,
+                    // returns, so the CSV, raw CSV, file move and re-enable run in that order,
                     // after Shutdown below.
                     this.BeginInvoke((MethodInvoker)delegate () { LogDataToCSV(); });   //save the log file
                     this.BeginInvoke((MethodInvoker)delegate () { LogRawDataToCSV(); });   //save the log file
-                    this.BeginInvoke((MethodInvoker)delegate () { copyCustomFiles_WLAN(); });     //copies custom files for WLAN fft
+                    this.BeginInvoke((MethodInvoker)delegate () { moveCustomFiles_WLAN(); });     //moves custom files for WLAN fft
                     this.BeginInvoke((MethodInvoker)delegate () { EnableGroupBoxes(true); });  //re-enables gui controls
 
                     Shutdown();
@@ -311,7 +311,7 @@ namespace NPTGUI
         /// name is prefixed with the run's base file name, e.g. "run1_NPT_WLANFFT_a.bin". File.Move
         /// throws if the target already exists.
         /// </summary>
-        private void CopyFilesToOutputFolder(string[] filenames, string targetFolder)
+        private void MoveFilesToOutputFolder(string[] filenames, string targetFolder)
         {
             if (filenames.Length > 0)
             {
@@ -327,17 +327,17 @@ namespace NPTGUI
         /// The catch swallows every error, including a missing temp folder and a failed move, so a
         /// WLAN run still finishes without its FFT files.
         /// </summary>
-        private void copyCustomFiles_WLAN()
+        private void moveCustomFiles_WLAN()
         {
             try
             {
                 string modeSetting = cbMode.SelectedItem.ToString();
 
-                //copy WLAN FFT files
+                //move WLAN FFT files
                 if (modeSetting.Contains("WLAN"))
                 {
                     string[] files = Directory.GetFiles("C:\\Talvavan\\QDART\\Temp", "NPT_WLANFFT_*");
-                    CopyFilesToOutputFolder(files, System.IO.Path.GetDirectoryName(filePath));
+                    MoveFilesToOutputFolder(files, System.IO.Path.GetDirectoryName(filePath));
                 }
             }
             catch (Exception)     //to handle if files or folder does not exist
