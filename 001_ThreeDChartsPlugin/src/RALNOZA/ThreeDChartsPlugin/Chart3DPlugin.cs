@@ -1548,13 +1548,13 @@ namespace RALNOZA.ThreeDChartsPlugin
                 selectedLabelValue = label.Text;
                 if (selectedAggressorsWithValue != null)
                 {
-                    if (!selectedAggressorsWithValue.ContainsKey(obj.Name.ToString()))
+                    if (!selectedAggressorsWithValue.ContainsKey(obj.Name))
                     {
-                        selectedAggressorsWithValue.Add(obj.Name.ToString(), selectedLabelValue.ToString());
+                        selectedAggressorsWithValue.Add(obj.Name, selectedLabelValue);
                     }
                     else
                     {
-                        selectedAggressorsWithValue[obj.Name.ToString()] = selectedLabelValue.ToString();
+                        selectedAggressorsWithValue[obj.Name] = selectedLabelValue;
                     }
                 }
                 // Replots only once every ticked aggressor has a recorded value, so the chart name
@@ -2015,7 +2015,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             bool bStarted = true;
             foreach (var f in values)
             {
-                float val = (float)f;
+                float val = f;
                 if (bStarted)
                 {
                     min = max = val;
@@ -2356,7 +2356,7 @@ namespace RALNOZA.ThreeDChartsPlugin
                             {
                                 checkedListBox_Aggressors.Items.Add(techKey.Key);
                             }
-                            allParamsWithAggMoreThanOneValFromFile.Add(techKey.Key.ToString(), techKey.Value);
+                            allParamsWithAggMoreThanOneValFromFile.Add(techKey.Key, techKey.Value);
                         }
                     }
                 }
