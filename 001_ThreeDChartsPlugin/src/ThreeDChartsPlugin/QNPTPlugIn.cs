@@ -72,9 +72,7 @@ namespace ThreeDChartsPlugin
             set
             {
                 this.configInfo = value;
-                ArrayList plugInConfigValues = this.configInfo.PlugInConfigValues;
-                ArrayList plugInConfigNames = this.configInfo.PlugInConfigNames;                
-                chart3DPlugin.SetPlugInConfigInfo(plugInConfigNames,plugInConfigValues);                
+                chart3DPlugin.SetPlugInConfigInfo(this.configInfo.PlugInConfigNames,this.configInfo.PlugInConfigValues);                
             }
         }
 

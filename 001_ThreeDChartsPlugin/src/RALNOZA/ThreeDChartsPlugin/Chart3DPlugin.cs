@@ -2699,8 +2699,7 @@ namespace RALNOZA.ThreeDChartsPlugin
         /// </summary>
         private void bnAutoPlot_Click(object sender, EventArgs e)
         {
-            String suiteFile = this.suiteFileNameTextBox.Text;
-            AutoGenerateChart(suiteFile, null, null, false);
+            AutoGenerateChart(this.suiteFileNameTextBox.Text, null, null, false);
 
         }
 
