@@ -32,8 +32,7 @@ namespace WindowsFormsApplication2
                 {
                     InitializeChart();
                     PlotChart();
-                    string outputFileName = PlotState.OutPut_File_Name;
-                    chart1.SaveImage(outputFileName, ChartImageFormat.Png);
+                    chart1.SaveImage(PlotState.OutPut_File_Name, ChartImageFormat.Png);
                     // "-H" exits once the PNG is written, so the form is never left open.
                     if (PlotState.Visibility == "-H")
                     {
@@ -1960,8 +1959,7 @@ namespace WindowsFormsApplication2
                 currentPointIndex = 0;
                 for (; currentPointIndex < EmptyPointCount; )
                 {
-                    int tmpEmptyPoint = EmptyPointList[currentPointIndex];
-                    chart1.Series[SeriesName].Points[tmpEmptyPoint].IsEmpty = true;
+                    chart1.Series[SeriesName].Points[EmptyPointList[currentPointIndex]].IsEmpty = true;
                     currentPointIndex++;
                 }
             }
