@@ -47,8 +47,7 @@ namespace QSPRCustomAction
             {
                 // If a parameter value is null, ToString throws here, and the exception leaves
                 // Install.
-                string param = de.Key.ToString() + "=" + de.Value.ToString();
-                this.WriteLogMsg(param);
+                this.WriteLogMsg(de.Key.ToString() + "=" + de.Value.ToString());
             }
 
             // Old runtime DLLs are removed before registration and the config changes, and any
