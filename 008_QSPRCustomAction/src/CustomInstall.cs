@@ -102,10 +102,10 @@ namespace QSPRCustomAction
             Registry.ClassesRoot.Close();     
             
             RegistryKey RootKeyXTT = Registry.ClassesRoot.CreateSubKey("QSPR XTT Test Tree");
-            RegistryKey EXTTt = RootKeyXTT.CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command");
+            RegistryKey commandKey = RootKeyXTT.CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command");
             // The command line quotes both the executable path and %1, so paths with spaces are
             // passed through as one argument.
-            EXTTt.SetValue("", "\"" + dst + "bin\\QSPR.exe" + "\" \"%1\"");
+            commandKey.SetValue("", "\"" + dst + "bin\\QSPR.exe" + "\" \"%1\"");
             RegistryKey icon = RootKeyXTT.CreateSubKey("DefaultIcon");
             icon.SetValue("", dst + "bin\\tree.ico");
 
