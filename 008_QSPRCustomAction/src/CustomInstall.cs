@@ -466,8 +466,8 @@ namespace QSPRCustomAction
             // "C:\App\" gives "C:\App\mfc71.dll", while "C:\App" would give "C:\Appmfc71.dll".
             string pathMFC71 = dst + "mfc71.dll";
             string pathMFC71U = dst + "mfc71u.dll";
-            string pathmswcp71 = dst + "msvcp71.dll";
-            string pathmswcr71 = dst + "msvcr71.dll";
+            string pathMSVCP71 = dst + "msvcp71.dll";
+            string pathMSVCR71 = dst + "msvcr71.dll";
             string shortcut = dst + "QSPR.lnk";
 
             // File.Delete does not throw for a missing file, but any other failure here skips the
@@ -476,8 +476,8 @@ namespace QSPRCustomAction
             {
                 File.Delete(pathMFC71);
                 File.Delete(pathMFC71U);
-                File.Delete(pathmswcp71);
-                File.Delete(pathmswcr71);
+                File.Delete(pathMSVCP71);
+                File.Delete(pathMSVCR71);
                 File.Delete(shortcut);
             }
             catch { }
