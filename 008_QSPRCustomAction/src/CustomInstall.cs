@@ -13,7 +13,7 @@ namespace QSPRCustomAction
     [RunInstaller(true)]
     public class CustomInstall : Installer
     {
-        private const string SUBKEY = "Path";
+        private const string PATH_VARIABLE = "Path";
         private const string QTM_POWER_USERS = "QSPR Power Users";
         private const string QTM_GROUP_DESCRIPTION = "QSPR Power Users have Engineer Privileges to run QSPR";
         private const string QTM_TECH_USERS = "QSPR Tech Users";
@@ -307,7 +307,7 @@ namespace QSPRCustomAction
                 WriteLogMsg("Setting Path variable");
                 // A null Machine Path throws in ToUpper; the catch below only logs it, and the
                 // path is left unchanged.
-                String path = Environment.GetEnvironmentVariable(SUBKEY, EnvironmentVariableTarget.Machine);
+                String path = Environment.GetEnvironmentVariable(PATH_VARIABLE, EnvironmentVariableTarget.Machine);
                 // This is a case-insensitive substring test, so an entry that merely contains the
                 // bin folder, such as "C:\App\bin2", also counts as present and no entry is added.
                 if (path.ToUpper().IndexOf(Path.Combine(dst, "bin").ToUpper().Trim()) == -1)
@@ -315,7 +315,7 @@ namespace QSPRCustomAction
                     // The bin folder is put ahead of the existing entries, so its DLLs and
                     // executables are found before any copies with the same name elsewhere on the
                     // path.
-                    Environment.SetEnvironmentVariable(SUBKEY, Path.Combine(dst, "bin") + ";" + path, EnvironmentVariableTarget.Machine);
+                    Environment.SetEnvironmentVariable(PATH_VARIABLE, Path.Combine(dst, "bin") + ";" + path, EnvironmentVariableTarget.Machine);
                     WriteLogMsg("Adding QSPR directory");
                 }
             }
