@@ -565,7 +565,7 @@ namespace IQCaptureControl
             {
                 return 0;
             }
-            string afterAddedBeforeLast = "";
+            string firstDataLine = "";
 
             using (StreamReader sr = new StreamReader(CsvfileName))
             {
@@ -577,9 +577,9 @@ namespace IQCaptureControl
                 sr.ReadLine();
                 sr.ReadLine();
                 sr.ReadLine();
-                afterAddedBeforeLast = sr.ReadLine();
+                firstDataLine = sr.ReadLine();
                 double number;
-                foreach (string item in afterAddedBeforeLast.Split(','))
+                foreach (string item in firstDataLine.Split(','))
                 {
                     if (double.TryParse(item, out number))
                     {
