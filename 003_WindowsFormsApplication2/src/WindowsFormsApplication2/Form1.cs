@@ -1931,7 +1931,7 @@ namespace WindowsFormsApplication2
                 int B_Color = ColorIndexList[2];
                 chart1.Series[SeriesName].Color = Color.FromArgb(R_Color, G_Color, B_Color);
                 int PolyLine_Jammer_Count = PlotState.Jammer_PolyLines.Count;
-                int HasJammeridx = 0;
+                int pointIdx = 0;
                 List<double> temp = new List<double>();
                 // Each jammer line is preceded by a dummy (0,0) point that is later marked empty.
                 // One series can then hold several disjoint lines without joining them.
@@ -1945,10 +1945,10 @@ namespace WindowsFormsApplication2
                     temp2.Add(0);
                     EmptyPointList.Add(currentPointIndex);
                     currentPointIndex++;
-                    for (HasJammeridx = 0; HasJammeridx < PlotState.Jammer_PolyLines[i].xVals.Count; HasJammeridx++)
+                    for (pointIdx = 0; pointIdx < PlotState.Jammer_PolyLines[i].xVals.Count; pointIdx++)
                     {
-                        temp.Add(PlotState.Jammer_PolyLines[i].xVals[HasJammeridx]);
-                        temp2.Add(PlotState.Jammer_PolyLines[i].yVals[HasJammeridx]);
+                        temp.Add(PlotState.Jammer_PolyLines[i].xVals[pointIdx]);
+                        temp2.Add(PlotState.Jammer_PolyLines[i].yVals[pointIdx]);
                         currentPointIndex++;
                     }
                 }/*for i*/
