@@ -13,7 +13,7 @@ namespace QSPRCustomAction
     [RunInstaller(true)]
     public class CustomInstall : Installer
     {
-        private const string SUBKEY = "Path";
+        private const string PATH_VARIABLE = "Path";
         private const string QTM_POWER_USERS = "QSPR Power Users";
         private const string QTM_GROUP_DESCRIPTION = "QSPR Power Users have Engineer Privileges to run QSPR";
         private const string QTM_TECH_USERS = "QSPR Tech Users";
@@ -47,8 +47,7 @@ namespace QSPRCustomAction
             {
                 // If a parameter value is null, ToString throws here, and the exception leaves
                 // Install.
-                string param = de.Key.ToString() + "=" + de.Value.ToString();
-                this.WriteLogMsg(param);
+                this.WriteLogMsg(de.Key.ToString() + "=" + de.Value.ToString());
             }
 
             // Old runtime DLLs are removed before registration and the config changes, and any
@@ -103,10 +102,10 @@ namespace QSPRCustomAction
             Registry.ClassesRoot.Close();     
             
             RegistryKey RootKeyXTT = Registry.ClassesRoot.CreateSubKey("QSPR XTT Test Tree");
-            RegistryKey EXTTt = RootKeyXTT.CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command");
+            RegistryKey commandKey = RootKeyXTT.CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command");
             // The command line quotes both the executable path and %1, so paths with spaces are
             // passed through as one argument.
-            EXTTt.SetValue("", "\"" + dst + "bin\\QSPR.exe" + "\" \"%1\"");
+            commandKey.SetValue("", "\"" + dst + "bin\\QSPR.exe" + "\" \"%1\"");
             RegistryKey icon = RootKeyXTT.CreateSubKey("DefaultIcon");
             icon.SetValue("", dst + "bin\\tree.ico");
 
@@ -308,7 +307,7 @@ namespace QSPRCustomAction
                 WriteLogMsg("Setting Path variable");
                 // A null Machine Path throws in ToUpper; the catch below only logs it, and the
                 // path is left unchanged.
-                String path = Environment.GetEnvironmentVariable(SUBKEY, EnvironmentVariableTarget.Machine);
+                String path = Environment.GetEnvironmentVariable(PATH_VARIABLE, EnvironmentVariableTarget.Machine);
                 // This is a case-insensitive substring test, so an entry that merely contains the
                 // bin folder, such as "C:\App\bin2", also counts as present and no entry is added.
                 if (path.ToUpper().IndexOf(Path.Combine(dst, "bin").ToUpper().Trim()) == -1)
@@ -316,7 +315,7 @@ namespace QSPRCustomAction
                     // The bin folder is put ahead of the existing entries, so its DLLs and
                     // executables are found before any copies with the same name elsewhere on the
                     // path.
-                    Environment.SetEnvironmentVariable(SUBKEY, Path.Combine(dst, "bin") + ";" + path, EnvironmentVariableTarget.Machine);
+                    Environment.SetEnvironmentVariable(PATH_VARIABLE, Path.Combine(dst, "bin") + ";" + path, EnvironmentVariableTarget.Machine);
                     WriteLogMsg("Adding QSPR directory");
                 }
             }
@@ -467,8 +466,8 @@ namespace QSPRCustomAction
             // "C:\App\" gives "C:\App\mfc71.dll", while "C:\App" would give "C:\Appmfc71.dll".
             string pathMFC71 = dst + "mfc71.dll";
             string pathMFC71U = dst + "mfc71u.dll";
-            string pathmswcp71 = dst + "msvcp71.dll";
-            string pathmswcr71 = dst + "msvcr71.dll";
+            string pathMSVCP71 = dst + "msvcp71.dll";
+            string pathMSVCR71 = dst + "msvcr71.dll";
             string shortcut = dst + "QSPR.lnk";
 
             // File.Delete does not throw for a missing file, but any other failure here skips the
@@ -477,8 +476,8 @@ namespace QSPRCustomAction
             {
                 File.Delete(pathMFC71);
                 File.Delete(pathMFC71U);
-                File.Delete(pathmswcp71);
-                File.Delete(pathmswcr71);
+                File.Delete(pathMSVCP71);
+                File.Delete(pathMSVCR71);
                 File.Delete(shortcut);
             }
             catch { }
