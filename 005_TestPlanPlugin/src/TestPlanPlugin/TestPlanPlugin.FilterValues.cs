@@ -57,7 +57,7 @@ namespace TestPlanPlugin
 
             // Baseline set of values taken from the narrowed cases. Every loop below can only
             // shrink it, never add to it.
-            var prietargeted = GetTargetedValues(Targeted, UnplannedCases);
+            var offeredValues = GetTargetedValues(Targeted, UnplannedCases);
 
            
             #region select and intersect all filters
@@ -70,10 +70,10 @@ namespace TestPlanPlugin
                 // {A, B}; cases with A give {x, y}, cases with B give {y}; only y remains.
                 foreach (var singleVicTech in SelectedVicTech)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleVicTech == x.VicTech).ToList());
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleVicTech == x.VicTech).ToList());
                     // Intersect also removes duplicates, so once any loop runs the result holds
                     // each value once.
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
             // Narrowing on VicBand happens only in this stage.
@@ -81,8 +81,8 @@ namespace TestPlanPlugin
             {
                 foreach (var singleVicBand in SelectedVicBand)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleVicBand == x.VicBand).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleVicBand == x.VicBand).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
@@ -93,8 +93,8 @@ namespace TestPlanPlugin
             {
                 foreach (var singleBand in SelectedAggBands)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleBand == x.AggBand).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleBand == x.AggBand).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
@@ -102,8 +102,8 @@ namespace TestPlanPlugin
             {
                 foreach (var singleChan in SelectedChans)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleChan == x.AggChans).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleChan == x.AggChans).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
@@ -111,8 +111,8 @@ namespace TestPlanPlugin
             {
                 foreach (var singleBandwidth in SelectedBandwidths)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleBandwidth == x.Bandwidth).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleBandwidth == x.Bandwidth).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
        
@@ -121,8 +121,8 @@ namespace TestPlanPlugin
             {
                 foreach (var singleBandwidth in SelectedAggBandwidths)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleBandwidth == x.AggBandwidth).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleBandwidth == x.AggBandwidth).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
@@ -130,53 +130,53 @@ namespace TestPlanPlugin
             {
                 foreach (var singleTech in SelectedAggTech)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleTech == x.AggTech).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleTech == x.AggTech).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
             if (Targeted != FilterProperty.ActiveSlot && SelectedActiveSlot != null && SelectedActiveSlot.Count != 0)
             {
-                foreach (var singleTech in SelectedActiveSlot)
+                foreach (var singleActiveSlot in SelectedActiveSlot)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleTech == x.ActiveSlot).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleActiveSlot == x.ActiveSlot).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
             if (Targeted != FilterProperty.AggActiveSlot && SelectedAggActiveSlot != null && SelectedAggActiveSlot.Count != 0)
             {
-                foreach (var singleTech in SelectedAggActiveSlot)
+                foreach (var singleAggActiveSlot in SelectedAggActiveSlot)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleTech == x.AggActiveSlot).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleAggActiveSlot == x.AggActiveSlot).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
             if (Targeted != FilterProperty.ID && SelectedID != null && SelectedID.Count != 0)
             {
-                foreach (var singleTech in SelectedID)
+                foreach (var singleID in SelectedID)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleTech == x.ID).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleID == x.ID).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
             if (Targeted != FilterProperty.AggID && SelectedAggID != null && SelectedAggID.Count != 0)
             {
-                foreach (var singleTech in SelectedAggID)
+                foreach (var singleAggID in SelectedAggID)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleTech == x.AggID).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleAggID == x.AggID).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
             if (Targeted != FilterProperty.PollType && SelectedPollType != null && SelectedPollType.Count != 0)
             {
-                foreach (var singleTech in SelectedPollType)
+                foreach (var singlePollType in SelectedPollType)
                 {
-                    var thispriorargeted = GetTargetedValues(Targeted, UnplannedCases.Where(x => singleTech == x.PollType).ToList());
-                    prietargeted = prietargeted.Intersect(thispriorargeted).ToList();
+                    var valuesForSelection = GetTargetedValues(Targeted, UnplannedCases.Where(x => singlePollType == x.PollType).ToList());
+                    offeredValues = offeredValues.Intersect(valuesForSelection).ToList();
                 }
             }
 
@@ -184,7 +184,7 @@ namespace TestPlanPlugin
 
 
             // An empty list means no value of Targeted fits every current selection together.
-            return prietargeted;
+            return offeredValues;
         }
 
         /// <summary>
