@@ -529,7 +529,7 @@ namespace TestPlanPlugin
                 }
             }
 
-            List<TestCase> respark = new List<TestCase>();
+            List<TestCase> heldBackCases = new List<TestCase>();
 
             foreach (TestCase Case in Cases)
             {
@@ -538,14 +538,14 @@ namespace TestPlanPlugin
                 if (Case.SelfDesense)
                 {
                     // While self-desense is on without RefScan only, a victim tech that
-                    // TreeOptions doesn't allow to transmit is held back in respark instead of
+                    // TreeOptions doesn't allow to transmit is held back in heldBackCases instead of
                     // being added.
                     if (m_selfDesense && !m_refScanOnly && !TreeOptions.IsTxAllowedForVictim(Case.VicTech))
                     {
                         Case.AggTech = "";
                         Case.StartRBs1 = "";
                         Case.NumRBs1 = "";
-                        respark.Add(Case);
+                        heldBackCases.Add(Case);
                         continue;
                     }
                     Case.AggTech = "";
@@ -575,9 +575,9 @@ namespace TestPlanPlugin
             if (duplicateList.Count > 0) status = status + " " + PluralString(duplicateList.Count, "duplicate case") + " ignored.";
             // Held-back self-desense cases replace the whole status text and are also shown in a
             // message box.
-            if (respark.Count > 0)
+            if (heldBackCases.Count > 0)
             {
-                status = PluralString(respark.Count, "case") + " not added. 'Self Desense' is not a valid test case for WLAN,BT,FM and GNSS victims. If you wish to perform victim Rx Only Sweep, Please select both 'Self Desense' AND 'RefScan only' check box for these cases";
+                status = PluralString(heldBackCases.Count, "case") + " not added. 'Self Desense' is not a valid test case for WLAN,BT,FM and GNSS victims. If you wish to perform victim Rx Only Sweep, Please select both 'Self Desense' AND 'RefScan only' check box for these cases";
                 MessageBox.Show(status);
             }
 
