@@ -305,12 +305,12 @@ namespace TestPlanPlugin
 		{
 			if (e.Key == Key.Space)
 			{
-				var initialState = false;
+				var newCheckedState = false;
 				foreach (TestCase singleCase in dataGridTestCases.SelectedItems)
 				{
 					if (false == singleCase.IsChecked)
 					{
-						initialState = true;
+						newCheckedState = true;
 						break;
 					}
 				}
@@ -320,7 +320,7 @@ namespace TestPlanPlugin
 				// changes.
 				foreach (TestCase singleCase in dataGridTestCases.SelectedItems)
 				{
-					singleCase.IsChecked = initialState;
+					singleCase.IsChecked = newCheckedState;
 				}
 
 				// Marked as handled so the grid's own Space handling does not also run.
