@@ -893,8 +893,7 @@ namespace EvlaRix
         private void RefreshOutputFiles_PC(string folderPath_PC)
         {
             Items_PC.Clear();
-            ObservableCollection<Item> temp = itemProvider_PC.GetItems(folderPath_PC);
-            foreach (var item in temp)
+            foreach (var item in itemProvider_PC.GetItems(folderPath_PC))
             {
                 Items_PC.Add(item);
             }

@@ -453,8 +453,7 @@ namespace TestPlanPlugin
             // a notification, because the timestamp changes.
             set
             {
-                DateTime temp = DateTime.Now;
-                pluginStatus = temp.ToString("T") + ": " + value;
+                pluginStatus = DateTime.Now.ToString("T") + ": " + value;
                 OnPropertyChanged("PluginStatus");
             }
         }

@@ -334,12 +334,10 @@ namespace TestPlanPlugin
 
 				if (result == MessageBoxResult.Yes)
 				{
-					var selectedItems = dataGridTestCases.SelectedItems;
-					var selectedList = selectedItems.Cast<TestCase>();
 					// Copied first because SelectedItems is a live list; if removing a case also
 					// drops its row from the grid, iterating the live list would change under the
 					// loop.
-					var caseList = new List<TestCase>(selectedList);
+					var caseList = new List<TestCase>(dataGridTestCases.SelectedItems.Cast<TestCase>());
 					foreach (var singleCase in caseList)
 					{
 						CurrentCases.Remove(singleCase);
