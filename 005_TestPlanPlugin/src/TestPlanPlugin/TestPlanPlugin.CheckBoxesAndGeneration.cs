@@ -167,11 +167,11 @@ namespace TestPlanPlugin
             // ToString throws.
             if (TestCaseTypeSelectcomboBox.SelectedItem.ToString().Contains("MultiTechCA"))
             {
-                var checkbox = (ComboBox)GetAncestorOfType((Visual)sender, typeof(ComboBox));
+                var comboBox = (ComboBox)GetAncestorOfType((Visual)sender, typeof(ComboBox));
                 // The carrier is taken from the grid column of the enclosing ComboBox, and column
                 // 1 maps to carrier index 0, so the per-carrier boxes must start in column 1. A
                 // box in column 0 would give index -1 and MultiTechProperties[-1] would throw.
-                var selectedCarrier = Grid.GetColumn(checkbox);
+                var selectedCarrier = Grid.GetColumn(comboBox);
                 UpdateMultitechSelectionBoxes(selectedCarrier-1);
             }
         }

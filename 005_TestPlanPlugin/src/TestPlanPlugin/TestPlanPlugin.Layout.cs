@@ -1015,14 +1015,14 @@ namespace TestPlanPlugin
                 labelStatusMessage2.Content = "Test plan XML generation failed. Fix the issues in the testplan table data as they are highlighted.";
                 return;
             }
-            foreach (var mActiveTechns in _VicChannelBands)
+            foreach (var channelRow in _VicChannelBands)
             {
-                if (mActiveTechns.VictimSignalTechnology == "GSM")
+                if (channelRow.VictimSignalTechnology == "GSM")
                 {
                     // A GSM victim row stops generation when its active slot is flagged (value 1)
                     // or left empty. No file is written in that case, and the user is pointed to
                     // the templates instead.
-                    if (mActiveTechns.IsActiveSlotChecked == 1 || String.IsNullOrEmpty(mActiveTechns.VictimActiveSlot))
+                    if (channelRow.IsActiveSlotChecked == 1 || String.IsNullOrEmpty(channelRow.VictimActiveSlot))
                     {
                         labelStatusMessage2.Foreground = System.Windows.Media.Brushes.Red;
                         labelStatusMessage2.Content = "Test plan XML generation failed. Fix the issues in the testplan table data as they are highlighted.";
