@@ -74,7 +74,7 @@ namespace TestPlanPlugin
                 {
                     return Visibility.Visible;
                 }
-                /* jira: 20272 
+                /*
                  * add targetParameters to all NPT templates and entry the same as rfOnDevice accepts only 1 targetSet 
                  * no longer need special case for targetParameters1 != null */
                 bool targetParameters = true;
@@ -92,7 +92,7 @@ namespace TestPlanPlugin
                 {
                     targetParameters = true;
                 }
-                //jojt:21365 SetPHYID
+                //SetPHYID
                 else
                 {
                     targetParameters = false;

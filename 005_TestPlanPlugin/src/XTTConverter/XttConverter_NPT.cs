@@ -140,7 +140,7 @@ namespace XTTConverter
             new List<string>
             {
                  "IQ Capture",   //type: IQCapture
-                 "Calibration Scan", //jojt: 18530 - the default parameters in Calibration Scan are wrong and can result in a failed test case
+                 "Calibration Scan", //the default parameters in Calibration Scan are wrong and can result in a failed test case
                 "Text Marker",
                  
             };
@@ -251,7 +251,7 @@ namespace XTTConverter
                                                     aggressors.parameters.Add(parameter2);
 
 
-                                                    /*JOJT: 18331, xml load unable to load aggcarrierCount when load aggcarriercount <=1, however taken out from below else if will cause exception */
+                                                    /*xml load unable to load aggcarrierCount when load aggcarriercount <=1, however taken out from below else if will cause exception */
                                                     if (p.Name.ToLower().Contains("number of sccs"))
                                                     {
                                                         // Throws if the value is not an integer. An empty
@@ -276,7 +276,7 @@ namespace XTTConverter
                                                     aggressors.parameters.Add(parameter2);
                                                 }
 
-                                                /* jira: 20170 - add optional victim parameters to testcase parameter list */
+                                                /* add optional victim parameters to testcase parameter list */
                                                 else if (p.ParentName.ToLower().Contains("victim"))
                                                 {
                                                     var parameter2 = new Parameter("", "");
@@ -308,7 +308,7 @@ namespace XTTConverter
                                                     param.Name = p.Name;
                                                     param.Value = p.Value;
 
-                                                    /* jira: 20170 - add victim carrier parameters */
+                                                    /* add victim carrier parameters */
                                                     victim.parameters.Add(param);
                                                 }
                                                 else if (carrierCount > 1 && p.ParentName.ToLower().Contains("carrier 2"))
@@ -317,7 +317,7 @@ namespace XTTConverter
                                                     param.Name = p.Name;
                                                     param.Value = p.Value;
 
-                                                    /* jira: 20170 - add victim carrier parameters */
+                                                    /* add victim carrier parameters */
                                                     victim.parameters.Add(param);
                                                 }
 
@@ -327,13 +327,13 @@ namespace XTTConverter
                                                     param.Name = p.Name;
                                                     param.Value = p.Value;
 
-                                                    /* jira: 20170 - add victim carrier parameters */
+                                                    /* add victim carrier parameters */
                                                     victim.parameters.Add(param);
                                                 }
 
 
-                                                /* JOJT 20889: OnDeviceNPTparameterplaceholder parameter has become common parameters */
-                                                /* jira: 20272 add OnDeviceNPT common parameterplaceholder */
+                                                /* OnDeviceNPTparameterplaceholder parameter has become common parameters */
+                                                /* add OnDeviceNPT common parameterplaceholder */
                                                 /* add common parameters generic to NPT */
                                                 else if (p.ParentName.Contains("OnDeviceNPT parameter placeholder") || p.ParentName.Contains("Victim Tx Transmit"))
                                                 {
