@@ -305,12 +305,12 @@ namespace TestPlanPlugin
 		{
 			if (e.Key == Key.Space)
 			{
-				var initialState = false;
+				var newCheckedState = false;
 				foreach (TestCase singleCase in dataGridTestCases.SelectedItems)
 				{
 					if (false == singleCase.IsChecked)
 					{
-						initialState = true;
+						newCheckedState = true;
 						break;
 					}
 				}
@@ -320,7 +320,7 @@ namespace TestPlanPlugin
 				// changes.
 				foreach (TestCase singleCase in dataGridTestCases.SelectedItems)
 				{
-					singleCase.IsChecked = initialState;
+					singleCase.IsChecked = newCheckedState;
 				}
 
 				// Marked as handled so the grid's own Space handling does not also run.
@@ -334,12 +334,10 @@ namespace TestPlanPlugin
 
 				if (result == MessageBoxResult.Yes)
 				{
-					var selectedItems = dataGridTestCases.SelectedItems;
-					var selectedList = selectedItems.Cast<TestCase>();
 					// Copied first because SelectedItems is a live list; if removing a case also
 					// drops its row from the grid, iterating the live list would change under the
 					// loop.
-					var caseList = new List<TestCase>(selectedList);
+					var caseList = new List<TestCase>(dataGridTestCases.SelectedItems.Cast<TestCase>());
 					foreach (var singleCase in caseList)
 					{
 						CurrentCases.Remove(singleCase);
