@@ -331,7 +331,7 @@ Public Class SettingsFactory
             foundDiff = False
             series = CType(p.GetValue(_chart), ArrayList())
             For i = 1 To series.Length
-              For j = 1 To CType(series(i - 1), ArrayList).Count
+              For j = 1 To series(i - 1).Count
                 ' "$$" marks an unset tooltip. The property is saved only when at least one entry
                 ' in any series differs from it.
                 If series(i - 1)(j - 1) <> "$$" Then

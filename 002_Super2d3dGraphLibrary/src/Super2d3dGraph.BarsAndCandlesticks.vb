@@ -435,10 +435,10 @@ Partial Public Class Super2d3dGraph
                     lhigh = (oVal(2) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
                     'Draw the bar
 
-                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), CSng(seriesDelta + w / 2), L - lLow, CSng(seriesDelta + w / 2), L - lClose)
+                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), seriesDelta + w / 2, L - lLow, seriesDelta + w / 2, L - lClose)
                     ' The tick runs right from the stem centre to w / 1.5, so it is w / 6 long.
                     ' For example, w = 18 gives a 3 px tick.
-                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), CSng(seriesDelta + w / 2), L - lhigh, CSng(seriesDelta + w / 1.5), L - lhigh)
+                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), seriesDelta + w / 2, L - lhigh, CSng(seriesDelta + w / 1.5), L - lhigh)
 
                     If m_blnShowValues Or m_blnHotSpots Then
                         ' The caption shows the third value 10 px below the first value's point

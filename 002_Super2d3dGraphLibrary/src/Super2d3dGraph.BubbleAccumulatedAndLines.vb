@@ -253,7 +253,7 @@ Partial Public Class Super2d3dGraph
 
         ' For each serie
         For i = 0 To intNumSerie
-            x = r.Left + sngBarWidth / 2 - CSng(sngBarThickness / 2)
+            x = r.Left + sngBarWidth / 2 - sngBarThickness / 2
             j = -1
             For Each o As Object In m_arrSeries(i)
                 Try

@@ -128,7 +128,7 @@ Partial Public Class Super2d3dGraph
 
                     ' A Nothing item still advances X and the count, which leaves a gap. lngY0
                     ' keeps the last drawn height, so the next segment starts from it.
-                    lngX = CLng(lngX + lngWidthValue)
+                    lngX = lngX + lngWidthValue
                     lngCount = lngCount + 1
                 Catch ex As Exception
                 End Try
@@ -437,7 +437,7 @@ Partial Public Class Super2d3dGraph
                 lngCount = 0
 
                 ' For each item in the list
-                For Each objItem In m_arrSeriesAcum(CInt(lngIndex))
+                For Each objItem In m_arrSeriesAcum(lngIndex)
                     Try
                         If Not objItem Is Nothing Then
 
@@ -453,11 +453,11 @@ Partial Public Class Super2d3dGraph
                             If (lngValue < 0 And lngStep = 0) Or (lngValue >= 0 And lngStep > 0) Then
                                 If lngValue < 0 Then
                                     rNextPos = New RectangleF(lngX, lngY, lngWidthValue, CSng(-lngValue))
-                                    Dim cyl As New Cylinder3dRenderer(_g, rNextPos, sngWidth, sngHeight, m_arrSeriesColor(CInt(lngIndex)))
+                                    Dim cyl As New Cylinder3dRenderer(_g, rNextPos, sngWidth, sngHeight, m_arrSeriesColor(lngIndex))
 
                                 Else
                                     rNextPos = New RectangleF(lngX, CSng(lngY - lngValue), lngWidthValue, CSng(lngValue))
-                                    Dim cyl As New Cylinder3dRenderer(_g, rNextPos, sngWidth, sngHeight, m_arrSeriesColor(CInt(lngIndex)))
+                                    Dim cyl As New Cylinder3dRenderer(_g, rNextPos, sngWidth, sngHeight, m_arrSeriesColor(lngIndex))
 
                                 End If
 

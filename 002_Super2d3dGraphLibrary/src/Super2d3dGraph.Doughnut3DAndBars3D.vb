@@ -440,18 +440,18 @@ Partial Public Class Super2d3dGraph
                       ' of 50 against a total of 200 in 400 pixels gives 100 pixels.
                       lngY1 = CSng(Math.Abs(lngX / m_dblSeriesMaxYAcum * (r.Height - m_sngSlantY)))
                       If (lngY1 = 0) Then lngY1 = 1
-                      rect = New System.Drawing.RectangleF(lngX1, CSng(lngY2 - lngY1), CSng(sngBarThickness), CSng(lngY1))
+                      rect = New System.Drawing.RectangleF(lngX1, lngY2 - lngY1, sngBarThickness, lngY1)
                       Dim bb As New Rectangle3dRenderer(Me._g, rect, sngOffX, sngOffY, r, b, d)
                       If (m_blnShowValues Or m_blnHotSpots) Then
                           If (lngY1 < 0) Then
-                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - lngY1 + 10, CStr(lngX.ToString(m_strValuesFormat)), rect.Left + rect.Width / 2, rect.Top - lngY1))
+                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - lngY1 + 10, lngX.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top - lngY1))
                           Else
-                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - 10, CStr(lngX.ToString(m_strValuesFormat)), rect.Left + rect.Width / 2, rect.Top))
+                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - 10, lngX.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top))
                           End If
                       End If
                       ' lngY2 is the top of the stack so far, so each segment starts where the
                       ' previous one ended.
-                      lngY2 -= CSng(lngY1)
+                      lngY2 -= lngY1
                   End If
               Catch ex As Exception
               End Try
@@ -506,7 +506,7 @@ Partial Public Class Super2d3dGraph
       ReDim lngStackedTot(CInt(m_lngNumX))
       sngBottom = r.Bottom
       ' Columns are m_sngCalcThickness wide and centred in their slot of width sngColWidth.
-      lngX2 = CSng(r.Left + sngColWidth / 2 - m_sngCalcThickness(sngColWidth) / 2)
+      lngX2 = r.Left + sngColWidth / 2 - m_sngCalcThickness(sngColWidth) / 2
       For i = 0 To CInt(m_lngNumX - 1)
           lngX = sngBottom
           For intSeries = 0 To intLastSeries
@@ -522,19 +522,19 @@ Partial Public Class Super2d3dGraph
                       Dim bb As New Rectangle3dRenderer(Me._g, rect, sngOffX, sngOffY, r, b, d)
                       If (m_blnShowValues Or m_blnHotSpots) Then
                           If (lngY < 0) Then
-                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - lngY + 10, CStr(lngValue.ToString(m_strValuesFormat)), rect.Left + rect.Width / 2, rect.Top - lngY))
+                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - lngY + 10, lngValue.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top - lngY))
                           Else
-                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - 10, CStr(lngValue.ToString(m_strValuesFormat)), rect.Left + rect.Width / 2, rect.Top))
+                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - 10, lngValue.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top))
                           End If
                       End If
                       ' lngX holds the running top of the column, not an x coordinate.
-                      lngX -= CSng(lngY)
+                      lngX -= lngY
                   End If
               Catch ex As Exception
               End Try
           Next
 
-          lngX2 += CSng(sngColWidth)
+          lngX2 += sngColWidth
       Next i
 
 
@@ -585,8 +585,8 @@ Partial Public Class Super2d3dGraph
           For intSeries = intLastSeries To 0 Step -1
               ' The column for series s starts at the slot centre, less half the column
               ' thickness, plus s shares of the slant.
-              lngX = CSng(r.Left + sngMinWidth / 2 - m_sngCalcThickness(sngMinWidth) / 2 + intLastSeries * sngOffX)
-              lngX = CSng(lngX - (((UBound(m_arrSeries) - intSeries)) * sngOffX))
+              lngX = r.Left + sngMinWidth / 2 - m_sngCalcThickness(sngMinWidth) / 2 + intLastSeries * sngOffX
+              lngX = lngX - (((UBound(m_arrSeries) - intSeries)) * sngOffX)
               lngY2 = CLng(r.Bottom - m_sngSlantY - m_dblSeriesMiddleY / m_dblSeriesRangeY * (r.Height - m_sngSlantY))
               lngY2 = CLng(lngY2 + ((UBound(m_arrSeries) - intSeries) + 1) * m_sngSlantY / (UBound(m_arrSeries) + 1))
               intItem = 0
@@ -604,10 +604,10 @@ Partial Public Class Super2d3dGraph
                           If (lngY1 < 0 And intPass = 0) Or (lngY1 >= 0 And intPass > 0) Then 'We draw two passes
 
                               If (lngY1 < 0) Then
-                                  rect = New System.Drawing.RectangleF(lngX, CSng(lngY2), CSng(m_sngCalcThickness(sngMinWidth)), CSng(0 - lngY1))
+                                  rect = New System.Drawing.RectangleF(lngX, CSng(lngY2), m_sngCalcThickness(sngMinWidth), CSng(0 - lngY1))
                                   Dim bb As New Rectangle3dRenderer(Me._g, rect, sngOffX, sngOffY, r, d, b)
                               Else
-                                  rect = New System.Drawing.RectangleF(lngX, CSng(lngY2 - lngY1), CSng(m_sngCalcThickness(sngMinWidth)), CSng(lngY1))
+                                  rect = New System.Drawing.RectangleF(lngX, CSng(lngY2 - lngY1), m_sngCalcThickness(sngMinWidth), CSng(lngY1))
                                   Dim bb As New Rectangle3dRenderer(Me._g, rect, sngOffX, sngOffY, r, b, d)
                               End If
 
@@ -626,7 +626,7 @@ Partial Public Class Super2d3dGraph
                       intItem += 1
                       ' Position and index advance even for Nothing values, so columns stay
                       ' aligned with their items.
-                      lngX += CSng(sngMinWidth)
+                      lngX += sngMinWidth
                   Catch ex As Exception
                   End Try
               Loop

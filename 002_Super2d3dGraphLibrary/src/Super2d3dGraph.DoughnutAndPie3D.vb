@@ -217,9 +217,9 @@ Partial Public Class Super2d3dGraph
                                 ' depending on which half the slice midpoint is in. The last
                                 ' argument gives the side.
                                 If x > 0 Then
-                                    zi = New ValueCaption(0, CType(iPie, Int32), CType(rectbig.Left + rectbig.Width + lenCaption, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, 1)
+                                    zi = New ValueCaption(0, CType(iPie, Int32), rectbig.Left + rectbig.Width + lenCaption, CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, 1)
                                 Else
-                                    zi = New ValueCaption(0, CType(iPie, Int32), CType(rectbig.Left - lenCaption, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, -1)
+                                    zi = New ValueCaption(0, CType(iPie, Int32), rectbig.Left - lenCaption, CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, -1)
                                 End If
                         End Select
                         ' The clickable zone is the ring segment itself.
@@ -272,7 +272,7 @@ Partial Public Class Super2d3dGraph
         Next
         ' Reserve vertical room for the depth of every stacked series. For example, depth 10
         ' with 3 series takes 30 px off the height.
-        r = New Rectangle(r.Left, r.Top, r.Width, CInt(r.Height - (m_intDepth * m_arrSeries.Length)))
+        r = New Rectangle(r.Left, r.Top, r.Width, r.Height - (m_intDepth * m_arrSeries.Length))
         If blnTapaSuperior Then
             ' MainIndex is reused here as a pixel count: 10% of the shorter side, so
             ' pushed-out slices stay inside r.
@@ -385,9 +385,9 @@ Partial Public Class Super2d3dGraph
 
                                 Case STYLECAPTIONLOCATION.STYLECAPTIONLOCATION_SMART_PLACEMENT
                                     If x > 0 Then
-                                        zi = New ValueCaption(0, CType(MainIndex, Int32), CType(rectOriginal.Left + rectOriginal.Width + lenCaption, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, 1)
+                                        zi = New ValueCaption(0, CType(MainIndex, Int32), rectOriginal.Left + rectOriginal.Width + lenCaption, CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, 1)
                                     Else
-                                        zi = New ValueCaption(0, CType(MainIndex, Int32), CType(rectOriginal.Left - lenCaption, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, -1)
+                                        zi = New ValueCaption(0, CType(MainIndex, Int32), rectOriginal.Left - lenCaption, CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, -1)
                                     End If
                             End Select
                             ' The clickable zone is the wedge of the top face.

@@ -341,7 +341,7 @@ Partial Public Class Super2d3dGraph
                     For j As Integer = 0 To UBound(data) Step 3
                         Me.m_CalculateColorRampFromItem(i, ganttItemPos, clrTop, clrBottom, clrTopShadow, clrBottomShadow, True, 0.2F)
                         'This is what we call the loadFactor (between 0 et 1): that is, the distance between two series on a same item (that overlaps)
-                        xx1 = CType(r.Top + seriesPos * ganttHeight, Single)
+                        xx1 = r.Top + seriesPos * ganttHeight
                         'We calculate positions coherent with the beginning and end time
                         valueA = CType((data(j).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
                         t = CType((data(j + 1).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
@@ -351,9 +351,9 @@ Partial Public Class Super2d3dGraph
                         'NOTE: If this isn't done, the rectangle disappears, as the width = 0 as 
                         '      start time = end time
                         If t <= valueA Then
-                            t = CType(valueA + 1, Single)
+                            t = valueA + 1
                         ElseIf t < valueA + 1 Then
-                            t = CType(t + 1, Single)
+                            t = t + 1
                         End If
 
                         'Draw the new rectangle based on calculated values
@@ -381,7 +381,7 @@ Partial Public Class Super2d3dGraph
                     If Not IsArray(data) Then Exit Sub
                     For j As Integer = 0 To UBound(data) Step 3
                         Me.m_CalculateColorRampFromItem(i, ganttItemPos, clrTop, clrBottom, clrTopShadow, clrBottomShadow, True, 0.2F)
-                        xx1 = CType(r.Top + seriesPos * ganttHeight, Single)
+                        xx1 = r.Top + seriesPos * ganttHeight
                         valueA = CType((data(j).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
                         t = CType((data(j + 1).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
                         'If end time is the same time as start of next segment or last segment of track, 
@@ -389,9 +389,9 @@ Partial Public Class Super2d3dGraph
                         'NOTE: If this isn't done, the rectangle disappears, as the width = 0 as 
                         '      start time = end time
                         If t <= valueA Then
-                            t = CType(valueA + 1, Single)
+                            t = valueA + 1
                         ElseIf t < valueA + 1 Then
-                            t = CType(t + 1, Single)
+                            t = t + 1
                         End If
 
                         Dim rect As New Rectangle(CType(valueA, Integer), CType(xx1 + ganttShadowDepth, Integer), CType(t - valueA, Integer), CType(ganttHeight - ganttShadowDepth * 2, Integer))

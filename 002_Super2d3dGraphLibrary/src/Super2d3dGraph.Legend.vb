@@ -135,7 +135,7 @@ Partial Public Class Super2d3dGraph
         ' The caption box adds 10 pixels of width and 6 of height around the measured bold
         ' text.
         r3.Width = r3.Width + 10 : r3.Height = r3.Height + 6
-        Dim r5 As RectangleF = New RectangleF(CInt((r.Left + 10)), CInt((r.Top + 5)), CInt((r.Width - 20)), CSng(r.Height)) 'Bounding rectangle for the legend
+        Dim r5 As RectangleF = New RectangleF(r.Left + 10, r.Top + 5, r.Width - 20, CSng(r.Height)) 'Bounding rectangle for the legend
 
         If m_strLegendCaption <> "" Then
             Dim r4 As New RoundedRectangle(_g, New RectangleF(r5.Left + r5.Width / 2 - r3.Width / 2, r5.Top - 3, r3.Width, r3.Height), 0.5)
@@ -161,7 +161,7 @@ Partial Public Class Super2d3dGraph
                     _g.FillRectangle(m_arrLegendColors(intI), rectangle2)
                     _g.DrawRectangle(p, rectangle2)
                     'draw legend
-                    r5 = New RectangleF(CInt((r.Left + m_intLegendHeight + 10)), CInt((lngY)), CInt((r.Width)), CInt((m_intLegendHeight + 10)))
+                    r5 = New RectangleF(r.Left + m_intLegendHeight + 10, lngY, r.Width, m_intLegendHeight + 10)
                     _g.DrawString(m_arrLegendCaptions(intI), m_LegendFont, New SolidBrush(m_LegendColor), r5, bl)
                     ' Assigning to Integer rounds the step. Height 12 gives 12 + 2.4 = 14.4,
                     ' stored as 14.
@@ -174,7 +174,7 @@ Partial Public Class Super2d3dGraph
                     _g.FillRectangle(m_arrLegendColors(intI), rectangle2)
                     _g.DrawRectangle(p, rectangle2)
                     'draw legend
-                    r5 = New RectangleF(CInt((r.Left + m_intLegendHeight + 10)), CInt((lngY)), CInt((r.Width)), CInt((m_intLegendHeight + 10)))
+                    r5 = New RectangleF(r.Left + m_intLegendHeight + 10, lngY, r.Width, m_intLegendHeight + 10)
                     _g.DrawString(m_arrLegendCaptions(intI), m_LegendFont, New SolidBrush(m_LegendColor), r5, bl)
                     lngY = lngY + m_intLegendHeight + m_intLegendHeight / 5
                 Next
@@ -261,7 +261,7 @@ Partial Public Class Super2d3dGraph
                 _g.FillRectangle(m_arrLegendColors(lngI), rectangle2)
                 _g.DrawRectangle(New Pen(Color.Black), rectangle2)
                 'draw legend
-                rect3 = New RectangleF(CInt(lngX + m_intLegendHeight + 5), rect3.Top, CInt(lngW), CInt(rect3.Height))
+                rect3 = New RectangleF(lngX + m_intLegendHeight + 5, rect3.Top, lngW, CInt(rect3.Height))
                 _g.DrawString(m_arrLegendCaptions(lngI), m_LegendFont, New SolidBrush(m_LegendColor), rect3, bl)
 
                 lngX = lngX + (lngW + 20 + m_intLegendHeight)

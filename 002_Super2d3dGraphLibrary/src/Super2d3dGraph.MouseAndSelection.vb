@@ -109,7 +109,7 @@ Partial Public Class Super2d3dGraph
                     For Each g As Super2d3dGraph In m_Charts
                         Dim vcc As ValueCaptionRenderer = g.m_vcc
                         If Not vcc Is Nothing Then
-                            hotSpot = CType(vcc, ValueCaptionRenderer).HitTest(e.X, e.Y, m_HotSpotHitTestPrecision)
+                            hotSpot = vcc.HitTest(e.X, e.Y, m_HotSpotHitTestPrecision)
 
                             If Not hotSpot Is Nothing Then
                                 ' Indices are passed 1-based and the sender is _g. When Ctrl or
@@ -159,7 +159,7 @@ Partial Public Class Super2d3dGraph
                     For Each g As Super2d3dGraph In m_Charts
                         Dim vcc As ValueCaptionRenderer = g.m_vcc
                         If Not vcc Is Nothing Then
-                            hotSpot = CType(vcc, ValueCaptionRenderer).HitTest(e.X, e.Y, m_HotSpotHitTestPrecision)
+                            hotSpot = vcc.HitTest(e.X, e.Y, m_HotSpotHitTestPrecision)
 
                             If Not hotSpot Is Nothing Then
                                 RaiseEvent ValueClick(_g, hotSpot.seriesIndex + 1, hotSpot.itemIndex + 1)
@@ -186,7 +186,7 @@ Partial Public Class Super2d3dGraph
 
 
         If Not m_vcc Is Nothing Then
-            hotSpot = CType(m_vcc, ValueCaptionRenderer).GetByItemIndex(seriesIndex, itemIndex)
+            hotSpot = m_vcc.GetByItemIndex(seriesIndex, itemIndex)
 
             If Not hotSpot Is Nothing Then
                 SelectionAddValueCaption(hotSpot, True)
@@ -308,7 +308,7 @@ Partial Public Class Super2d3dGraph
                     Dim vcc As ValueCaptionRenderer = g.m_vcc
                     If Not vcc Is Nothing Then
 
-                        hotSpot = CType(vcc, ValueCaptionRenderer).HitTest(e.X, e.Y, m_HotSpotHitTestPrecision)
+                        hotSpot = vcc.HitTest(e.X, e.Y, m_HotSpotHitTestPrecision)
 
                         If Not hotSpot Is Nothing Then
                             If (Control.ModifierKeys And Keys.Shift) Then

@@ -49,7 +49,7 @@ Partial Public Class Super2d3dGraph
 
         Select Case seriestylePoint
             Case STYLEPOINT.STYLEPOINT_RECTANGLE
-                _g.FillRectangle(CType(New SolidBrush(clr), Brush), rect)
+                _g.FillRectangle(New SolidBrush(clr), rect)
                 _g.DrawRectangle(New Pen(clr), rect)
             Case STYLEPOINT.STYLEPOINT_CIRCLE
                 _g.FillEllipse(New SolidBrush(clr), rect)
@@ -99,7 +99,7 @@ Partial Public Class Super2d3dGraph
         For serieindex = 0 To serieCount
 
             ' every series starts at the left of the chart, in the middle of the first item
-            posx = r.Left + CSng(itemstep / 2)
+            posx = r.Left + itemstep / 2
 
             dark = System.Windows.Forms.ControlPaint.Dark(m_arrSeriesColor(serieindex), 0.2!)
             light = System.Windows.Forms.ControlPaint.Light(m_arrSeriesColor(serieindex), 0.2!)

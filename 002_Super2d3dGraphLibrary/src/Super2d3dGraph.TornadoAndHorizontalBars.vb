@@ -109,7 +109,7 @@ Partial Public Class Super2d3dGraph
                 'vertical divisions
                 _g.DrawLine(m_GridLineStyle, lngYAxisX, r.Top, lngYAxisX, r.Bottom)
                 'vertical ticks
-                _g.DrawLine(penYAxisTicks, lngYAxisX, r.Bottom, lngYAxisX, CInt(r.Bottom + m_YAxisTickLength))
+                _g.DrawLine(penYAxisTicks, lngYAxisX, r.Bottom, lngYAxisX, r.Bottom + m_YAxisTickLength)
                 'vertical text
                 dblYAxisValue = Math.Abs((lngX * m_dblSeriesMaxY * 2) / m_lngNumDividersY - m_dblSeriesMaxY)
                 ' The labels mirror around the centre. With m_dblSeriesMaxY 100 and 4 dividers,
@@ -122,14 +122,14 @@ Partial Public Class Super2d3dGraph
                     ' label's far end lies Width / 1.4142 right of and above its origin. Starting
                     ' the origin that far left and down puts the end of the text under the tick,
                     ' 10 px below r.Bottom. A 56 px label starts about 40 px left of the tick.
-                    rectLabelValue = New RectangleF(CSng(lngYAxisX - rectLabelMeasure.Width / 1.4142), CSng(CInt(r.Bottom + 10) + rectLabelMeasure.Width / 1.4142), rectLabelMeasure.Width, rectLabelMeasure.Height)
+                    rectLabelValue = New RectangleF(CSng(lngYAxisX - rectLabelMeasure.Width / 1.4142), CSng(r.Bottom + 10 + rectLabelMeasure.Width / 1.4142), rectLabelMeasure.Width, rectLabelMeasure.Height)
                     ' Translate first, then rotate, so the turn happens about the label's own
                     ' origin rather than the control's corner.
                     _g.TranslateTransform(rectLabelValue.Left, rectLabelValue.Top)
                     _g.RotateTransform(-45)
                     rectLabelValue = New RectangleF(0, 0, rectLabelValue.Width, rectLabelValue.Height)
                 Else
-                    rectLabelValue = New RectangleF(CSng(lngYAxisX - ((r.Width / m_lngNumDividersY) / 2)), CInt(r.Bottom + 10), CSng(r.Width / m_lngNumDividersY), 20)
+                    rectLabelValue = New RectangleF(CSng(lngYAxisX - ((r.Width / m_lngNumDividersY) / 2)), r.Bottom + 10, CSng(r.Width / m_lngNumDividersY), 20)
                 End If
                 _g.DrawString(sngValue.ToString(m_YAxisNumericFormat), m_YAxisValuesFont, New SolidBrush(m_YAxisColor), rectLabelValue, sfAxisX)
                 ' Reset after every label, rotated or not, so the next label and the bars start
@@ -432,7 +432,7 @@ Partial Public Class Super2d3dGraph
                 'vertical divisions                
                 _g.DrawLine(m_GridLineStyle, lngYAxisX, r.Top, lngYAxisX, r.Bottom)
                 'vertical ticks
-                _g.DrawLine(penYAxisTicks, lngYAxisX, r.Bottom, lngYAxisX, CInt(r.Bottom + m_YAxisTickLength))
+                _g.DrawLine(penYAxisTicks, lngYAxisX, r.Bottom, lngYAxisX, r.Bottom + m_YAxisTickLength)
                 'vertical texts
                 dblYAxisValue = lngX * m_dblSeriesRangeY / m_lngNumDividersY + m_dblSeriesMinY
                 ' Labels step evenly from m_dblSeriesMinY across the range. Min 0, Range 100 and 4
@@ -441,13 +441,13 @@ Partial Public Class Super2d3dGraph
                 If m_blnYAxisLabelsRotated Then
                     'Y numbers
                     rectLabelMeasure = _g.MeasureString(sngValue.ToString(m_YAxisNumericFormat), m_YAxisValuesFont)
-                    rectLabelValue = New RectangleF(CSng(lngYAxisX - (rectLabelMeasure.Width / 1.4142)), CSng(CInt(r.Bottom + 10) + (rectLabelMeasure.Width / 1.4142)), rectLabelMeasure.Width, rectLabelMeasure.Height)
+                    rectLabelValue = New RectangleF(CSng(lngYAxisX - (rectLabelMeasure.Width / 1.4142)), CSng(r.Bottom + 10 + (rectLabelMeasure.Width / 1.4142)), rectLabelMeasure.Width, rectLabelMeasure.Height)
                     _g.TranslateTransform(rectLabelValue.Left, rectLabelValue.Top)
                     _g.RotateTransform(-45)
                     rectLabelValue = New RectangleF(0, 0, rectLabelValue.Width, rectLabelValue.Height)
                 Else
                     'Horizontal numbers
-                    rectLabelValue = New RectangleF(CSng(lngYAxisX - ((r.Width / m_lngNumDividersY) / 2)), CInt(r.Bottom + 10), CSng(r.Width / m_lngNumDividersY), 20)
+                    rectLabelValue = New RectangleF(CSng(lngYAxisX - ((r.Width / m_lngNumDividersY) / 2)), r.Bottom + 10, CSng(r.Width / m_lngNumDividersY), 20)
                 End If
                 _g.DrawString(sngValue.ToString(m_YAxisNumericFormat), m_YAxisValuesFont, New SolidBrush(m_YAxisColor), rectLabelValue, sfAxisX)
                 ' Reset after every label, rotated or not, so nothing drawn later inherits a

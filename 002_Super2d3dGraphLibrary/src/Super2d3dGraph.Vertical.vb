@@ -578,7 +578,7 @@ Partial Public Class Super2d3dGraph
     ''' </summary>
     Private Sub m_DrawAreaGraph3D(ByVal r As Rectangle, ByVal blnSpline As Boolean, ByVal blnStacked As Boolean, ByVal blnFilled As Boolean)
         Dim n As Integer = UBound(m_arrSeries)
-        Dim sngWidth As Single = CSng((r.Width - m_sngSlantX) / Math.Max(m_lngNumX - 1, 1))
+        Dim sngWidth As Single = (r.Width - m_sngSlantX) / Math.Max(m_lngNumX - 1, 1)
         Dim stepX As Single = m_sngSlantX / (n + 1), stepY As Single = m_sngSlantY / (n + 1)
         Dim dblMin, dblRange As Double
         m_VerticalScale(dblMin, dblRange)
