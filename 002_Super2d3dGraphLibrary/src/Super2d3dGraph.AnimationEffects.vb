@@ -223,7 +223,7 @@ Partial Public Class Super2d3dGraph
 						' m_lngNumX = 10 and i = 35, auxSingle = 3.5 and auxInt2 = 3. Points 0
 						' to 2 are at 100 percent, point 3 is at 50 percent, and later points
 						' are at 0.
-						auxSingle = (m_lngNumX * i) / 100
+						auxSingle = (m_lngNumX * i) / TOTAL_STEPPED
 						auxInt2 = Floor(auxSingle)
 						' j is the point index and k is the series index here, the reverse of
 						' the rise branch. Every series must have at least as many points as
@@ -233,11 +233,11 @@ Partial Public Class Super2d3dGraph
 								auxInt = 0
 							Else
 								If j < auxInt2 Then
-									auxInt = 100
+									auxInt = TOTAL_STEPPED
 								Else
 									' The fraction is converted to a whole percentage for the
 									' point currently being swept.
-									auxInt = (auxSingle - auxInt2) * 100
+									auxInt = (auxSingle - auxInt2) * TOTAL_STEPPED
 								End If
 							End If
 							For k = 0 To m_arrSeries.Length - 1

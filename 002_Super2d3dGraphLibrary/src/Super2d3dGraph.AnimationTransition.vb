@@ -63,7 +63,7 @@ Partial Public Class Super2d3dGraph
                         ' Styles numbered 120 and up keep three values per point. Below that,
                         ' the default styles hold one value per point plus an accumulated
                         ' value.
-                        If m_lngStyle >= 120 Then
+                        If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
                             base(i).Add(New Double() {CDbl(m_arrSeries(i).Item(j)(0)), CDbl(m_arrSeries(i).Item(j)(1)), CDbl(m_arrSeries(i).Item(j)(2))})
                         Else
                             base(i).Add(m_arrSeries(i).Item(j))
@@ -96,7 +96,7 @@ Partial Public Class Super2d3dGraph
                                         ' element is blended as a number.
                                         m_arrSeries(i).Item(j) = New Object() {New Date(CDate(base(i)(j)(0)).Ticks + (CDate(targetSeriesData(i)(j)(0)).Ticks - CDate(base(i)(j)(0)).Ticks) * k / 100), New Date(CDate(base(i)(j)(1)).Ticks + (CDate(targetSeriesData(i)(j)(1)).Ticks - CDate(base(i)(j)(1)).Ticks) * k / 100), base(i)(j)(2) + ((targetSeriesData(i)(j)(2) - base(i)(j)(2)) * k / 100)}
                                     Case Else
-                                        If m_lngStyle >= 120 Then
+                                        If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
                                             m_arrSeries(i).Item(j) = New Double() {base(i)(j)(0) + ((targetSeriesData(i)(j)(0) - base(i)(j)(0)) * k / 100), base(i)(j)(1) + ((targetSeriesData(i)(j)(1) - base(i)(j)(1)) * k / 100), base(i)(j)(2) + ((targetSeriesData(i)(j)(2) - base(i)(j)(2)) * k / 100)}
                                         Else
                                             ' Empty points stay empty for the whole animation
@@ -154,7 +154,7 @@ Partial Public Class Super2d3dGraph
                                     Case STYLE2D3D.STYLE2D_GANTT
                                         m_arrSeries(j).Item(i) = New Object() {New Date(CDate(base(j)(i)(0)).Ticks + (CDate(targetSeriesData(j)(i)(0)).Ticks - CDate(base(j)(i)(0)).Ticks) * sngAnimPorc / 100), New Date(CDate(base(j)(i)(1)).Ticks + (CDate(targetSeriesData(j)(i)(1)).Ticks - CDate(base(j)(i)(1)).Ticks) * sngAnimPorc / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * sngAnimPorc / 100)}
                                     Case Else
-                                        If m_lngStyle >= 120 Then
+                                        If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
                                             m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * sngAnimPorc / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * sngAnimPorc / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * sngAnimPorc / 100)}
                                         Else
                                             If Not base(j)(i) Is Nothing Then

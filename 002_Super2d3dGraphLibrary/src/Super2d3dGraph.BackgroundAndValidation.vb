@@ -198,7 +198,7 @@ Partial Public Class Super2d3dGraph
         m_lngStyle = STYLE2D3D.STYLE2D_XY_LINE Or
         m_lngStyle = STYLE2D3D.STYLE2D_XY_SPLINE Or
         m_lngStyle = STYLE2D3D.STYLE2D_XY_SPLINE_DEV Or
-        m_lngStyle >= 120 Or
+        m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Or
         m_lngStyle = STYLE2D3D.STYLE2D_GAUGE Or
         m_lngStyle = STYLE2D3D.STYLE3D_STACKED_AREA Or
         m_lngStyle = STYLE2D3D.STYLE3D_SPLINE Or

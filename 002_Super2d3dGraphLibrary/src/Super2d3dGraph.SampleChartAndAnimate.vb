@@ -116,7 +116,7 @@ Partial Public Class Super2d3dGraph
     Public Sub Animate()
         ' Styles valued 120 or more are rotated as a surface with a 0.1 radian step, about 63
         ' frames per turn. The others use a step of 2.
-        If CInt(m_lngStyle) >= 120 Then
+        If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
             Animate(0.1F)
         Else
             Animate(2.0F)
@@ -124,7 +124,7 @@ Partial Public Class Super2d3dGraph
     End Sub
     Public Sub Animate(ByVal stepping As Single)
         ValidateParameters()
-        If CInt(m_lngStyle) >= 120 Then
+        If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
             m_AnimateXYZ(stepping)
         Else
             ' Rise and wave are chosen with equal chance.
