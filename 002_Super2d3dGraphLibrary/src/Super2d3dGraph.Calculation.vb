@@ -12,7 +12,7 @@ Partial Public Class Super2d3dGraph
         Dim i As Long
         Dim MyEnumerator As IEnumerator
         Dim dblValueTemp As Double
-        Dim dblSeries0() As Double
+        Dim dblStackTotals() As Double
 
         Dim x As Long
 
@@ -133,7 +133,7 @@ Partial Public Class Super2d3dGraph
         'Ahora el acumulado
         m_dblSeriesMaxYAcum = m_arrSeries(0)(0)
         m_dblSeriesMinYAcum = m_arrSeries(0)(0)
-        ReDim dblSeries0(0 To m_lngNumX - 1)
+        ReDim dblStackTotals(0 To m_lngNumX - 1)
         ReDim m_arrSeriesAcum(0 To UBound(m_arrSeries))
 
         ' Stacked totals: series y at point x holds the signed sum of series 0..y at x. Series
@@ -145,17 +145,17 @@ Partial Public Class Super2d3dGraph
             m_arrSeriesAcum(y) = New ArrayList()
             Do While (MyEnumerator.MoveNext())
 
-                If x > UBound(dblSeries0) Then ReDim Preserve dblSeries0(0 To x)
+                If x > UBound(dblStackTotals) Then ReDim Preserve dblStackTotals(0 To x)
 
                 If y = 0 Then
-                    dblSeries0(x) = MyEnumerator.Current
+                    dblStackTotals(x) = MyEnumerator.Current
                 Else
-                    dblSeries0(x) += MyEnumerator.Current
+                    dblStackTotals(x) += MyEnumerator.Current
                 End If
-                m_arrSeriesAcum(y).Add(dblSeries0(x))
+                m_arrSeriesAcum(y).Add(dblStackTotals(x))
 
-                If dblSeries0(x) < m_dblSeriesMinYAcum Then m_dblSeriesMinYAcum = dblSeries0(x)
-                If dblSeries0(x) > m_dblSeriesMaxYAcum Then m_dblSeriesMaxYAcum = dblSeries0(x)
+                If dblStackTotals(x) < m_dblSeriesMinYAcum Then m_dblSeriesMinYAcum = dblStackTotals(x)
+                If dblStackTotals(x) > m_dblSeriesMaxYAcum Then m_dblSeriesMaxYAcum = dblStackTotals(x)
                 x += 1
             Loop
         Next
@@ -310,33 +310,33 @@ Partial Public Class Super2d3dGraph
         Dim s As Integer
         Dim dblTmp As Double
         Dim dblTmp2 As Double
-        Dim dblTmp3() As Double
+        Dim dblPointValues() As Double
 
         Dim j As Integer
-        Dim lngTmp As Integer
-        Dim ss As Integer
+        Dim intPointCount As Integer
+        Dim intSeriesCount As Integer
 
         If IsArray(m_arrSeries) = False Then Exit Sub
 
 
         ' The overlay length follows series 0, not the longest series.
-        lngTmp = m_arrSeries(0).Count
-        ss = m_arrSeries.Length
+        intPointCount = m_arrSeries(0).Count
+        intSeriesCount = m_arrSeries.Length
 
-        ReDim m_arrCalculation(0 To lngTmp - 1)
-        ReDim dblTmp3(0 To lngTmp - 1)
+        ReDim m_arrCalculation(0 To intPointCount - 1)
+        ReDim dblPointValues(0 To intPointCount - 1)
 
 
         Select Case m_CalculationStyle
             Case CALCULATION.CALCULATION_TOP_LINE, CALCULATION.CALCULATION_TOP_SPLINE
-                For i = 1 To lngTmp
+                For i = 1 To intPointCount
                     ' Double.MinValue means no series has given a value yet. For array points the
                     ' first present series sets it, and after that the largest absolute value
                     ' wins.
                     dblTmp = Double.MinValue
                     If IsArray(m_arrSeries(0)(i - 1)) = True Then
                         'Es un array
-                        For s = 1 To ss
+                        For s = 1 To intSeriesCount
                             ' For array points the last element is the plotted value.
                             If m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1))) IsNot Nothing Then
                                 If s = 1 Or Math.Abs(dblTmp) < Math.Abs(m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1)))) Then
@@ -346,7 +346,7 @@ Partial Public Class Super2d3dGraph
                         Next
                     Else
 
-                        For s = 1 To ss
+                        For s = 1 To intSeriesCount
                             If m_arrSeries(s - 1)(i - 1) IsNot Nothing Then
                                 If s = 1 Or dblTmp < Math.Abs(m_arrSeries(s - 1)(i - 1)) Then
                                     dblTmp = m_arrSeries(s - 1)(i - 1)
@@ -354,21 +354,21 @@ Partial Public Class Super2d3dGraph
                             End If
                         Next
                     End If
-                    dblTmp3(i - 1) = dblTmp
+                    dblPointValues(i - 1) = dblTmp
                 Next
-                For i = 1 To lngTmp
-                    m_arrCalculation(i - 1) = dblTmp3(i - 1)
+                For i = 1 To intPointCount
+                    m_arrCalculation(i - 1) = dblPointValues(i - 1)
                 Next
 
 
             Case CALCULATION.CALCULATION_AVERAGE, CALCULATION.CALCULATION_AVERAGE_SPLINE
-                For i = 1 To lngTmp
+                For i = 1 To intPointCount
                     ' Double.MinValue marks "no value yet". It turns into 0 on the first present
                     ' value, so an all-missing point stays Double.MinValue.
                     dblTmp2 = Double.MinValue
                     If IsArray(m_arrSeries(0)(i - 1)) = True Then
                         'Es un array
-                        For s = 1 To ss
+                        For s = 1 To intSeriesCount
                             If m_arrSeries(s - 1).Count >= s Then
                                 If m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1))) IsNot Nothing Then
                                     If dblTmp2 = Double.MinValue Then dblTmp2 = 0
@@ -379,7 +379,7 @@ Partial Public Class Super2d3dGraph
 
                     Else
 
-                        For s = 1 To ss
+                        For s = 1 To intSeriesCount
                             If m_arrSeries(s - 1)(i - 1) IsNot Nothing Then
                                 If dblTmp2 = Double.MinValue Then dblTmp2 = 0
                                 dblTmp2 = dblTmp2 + m_arrSeries(s - 1)(i - 1)
@@ -387,30 +387,30 @@ Partial Public Class Super2d3dGraph
                         Next
                     End If
                     If dblTmp2 = Double.MinValue Then
-                        dblTmp3(i - 1) = Double.MinValue
+                        dblPointValues(i - 1) = Double.MinValue
                     Else
                         ' Divides by the number of all series, not the number present: values 6,
                         ' missing, 3 over three series give 3.
-                        dblTmp3(i - 1) = dblTmp2 / ss
+                        dblPointValues(i - 1) = dblTmp2 / intSeriesCount
                     End If
                 Next
-                m_arrCalculation(0) = dblTmp3(0)
-                m_arrCalculation(lngTmp - 1) = dblTmp3(lngTmp - 1)
+                m_arrCalculation(0) = dblPointValues(0)
+                m_arrCalculation(intPointCount - 1) = dblPointValues(intPointCount - 1)
                 ' Smooths over a three-point window. A neighbour is counted only while every point
                 ' to its left in the window is present, so 2, 4, 9 gives 5, and a missing left
                 ' point gives Double.MinValue. The first and last points were copied above without
                 ' smoothing.
-                For i = 2 To lngTmp - 1
+                For i = 2 To intPointCount - 1
                     j = 0
                     m_arrCalculation(i - 1) = 0
-                    If dblTmp3(i - 2) > Double.MinValue Then
-                        m_arrCalculation(i - 1) += dblTmp3(i - 2)
+                    If dblPointValues(i - 2) > Double.MinValue Then
+                        m_arrCalculation(i - 1) += dblPointValues(i - 2)
                         j += 1
-                        If dblTmp3(i - 1) > Double.MinValue Then
-                            m_arrCalculation(i - 1) += dblTmp3(i - 1)
+                        If dblPointValues(i - 1) > Double.MinValue Then
+                            m_arrCalculation(i - 1) += dblPointValues(i - 1)
                             j += 1
-                            If dblTmp3(i) > Double.MinValue Then
-                                m_arrCalculation(i - 1) += dblTmp3(i)
+                            If dblPointValues(i) > Double.MinValue Then
+                                m_arrCalculation(i - 1) += dblPointValues(i)
                                 j += 1
                             End If
                         End If
@@ -427,12 +427,12 @@ Partial Public Class Super2d3dGraph
 
             Case CALCULATION.CALCULATION_PARETO
                 dblTmp = 0
-                For i = 1 To lngTmp
+                For i = 1 To intPointCount
                     dblTmp2 = Double.MinValue
 
                     If IsArray(m_arrSeries(0)(i - 1)) = True Then
                         'Es un array
-                        For s = 1 To ss
+                        For s = 1 To intSeriesCount
                             If m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1))) IsNot Nothing Then
                                 If dblTmp2 = Double.MinValue Then dblTmp2 = 0
                                 dblTmp2 += m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1)))
@@ -440,7 +440,7 @@ Partial Public Class Super2d3dGraph
                         Next
 
                     Else
-                        For s = 1 To ss
+                        For s = 1 To intSeriesCount
                             If m_arrSeries(s - 1)(i - 1) IsNot Nothing Then
                                 If dblTmp2 = Double.MinValue Then dblTmp2 = 0
                                 dblTmp2 = dblTmp2 + m_arrSeries(s - 1)(i - 1)
@@ -448,24 +448,24 @@ Partial Public Class Super2d3dGraph
                         Next
                     End If
                     If dblTmp2 > Double.MinValue Then
-                        dblTmp2 = dblTmp2 / ss 'Average
+                        dblTmp2 = dblTmp2 / intSeriesCount 'Average
                         ' Running total of per-point averages, which makes the cumulative Pareto
                         ' curve.
                         dblTmp = dblTmp + dblTmp2
-                        dblTmp3(i - 1) = dblTmp
+                        dblPointValues(i - 1) = dblTmp
                     Else
-                        dblTmp3(i - 1) = Double.MinValue
+                        dblPointValues(i - 1) = Double.MinValue
                     End If
                 Next
-                For i = 1 To lngTmp
-                    If dblTmp3(i - 1) > Double.MinValue Then
+                For i = 1 To intPointCount
+                    If dblPointValues(i - 1) > Double.MinValue Then
                         ' Maps the running total as a share of the grand total into the Y range.
                         ' With averages 5, 3, 2 the running totals are 5, 8, 10, the shares are
                         ' 0.5, 0.8, 1.0, and with min 0 and range 20 the results are 10, 16, 20.
                         ' Missing points stay Double.MinValue.
-                        m_arrCalculation(i - 1) = m_dblSeriesMinY + m_dblSeriesRangeY * dblTmp3(i - 1) / dblTmp
+                        m_arrCalculation(i - 1) = m_dblSeriesMinY + m_dblSeriesRangeY * dblPointValues(i - 1) / dblTmp
                     Else
-                        m_arrCalculation(i - 1) = dblTmp3(i - 1)
+                        m_arrCalculation(i - 1) = dblPointValues(i - 1)
                     End If
                 Next
 

@@ -155,19 +155,19 @@ Partial Public Class Super2d3dGraph
 				Exit Sub
 			End If
 
-			Dim dFirstElement As DateTime = m_arrSeries(0)(0)(0)
-			Dim dLastElement As DateTime = dFirstElement
+			Dim dEarliest As DateTime = m_arrSeries(0)(0)(0)
+			Dim dLatest As DateTime = dEarliest
 			m_dblSeriesMaxY = m_arrSeries(0)(0)(1)
 			m_dblSeriesMinY = m_dblSeriesMaxY
 
 			ReDim m_dblSeriesRangeSumY(UBound(m_arrSeries))
 			For j As Integer = 0 To UBound(m_arrSeries)
 				For Each arrData As Object In m_arrSeries(j)
-					If arrData(0) < dFirstElement Then
-						dFirstElement = arrData(0)
+					If arrData(0) < dEarliest Then
+						dEarliest = arrData(0)
 					End If
-					If arrData(0) > dLastElement Then
-						dLastElement = arrData(0)
+					If arrData(0) > dLatest Then
+						dLatest = arrData(0)
 					End If
 					If arrData(1) > m_dblSeriesMaxY Then
 						m_dblSeriesMaxY = arrData(1)
@@ -181,8 +181,8 @@ Partial Public Class Super2d3dGraph
 
 			' Any mode other than the two automatic ones uses the configured fixed dates.
 			If m_XAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC Or m_XAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO Then
-				m_XAxisMinDateTime = dFirstElement
-				m_XAxisMaxDateTime = dLastElement
+				m_XAxisMinDateTime = dEarliest
+				m_XAxisMaxDateTime = dLatest
 			Else
 				m_XAxisMinDateTime = m_XAxisScaleMinimumDateTime
 				m_XAxisMaxDateTime = m_XAxisScaleMaximumDateTime
@@ -222,24 +222,24 @@ Partial Public Class Super2d3dGraph
 		' failure is swallowed.
 		ReDim m_arrSeriesAcum(UBound(m_arrSeries))
 		Try
-			Dim dFirstElement As DateTime = m_arrSeries(0)(0)(0)
-			Dim dLastElement As DateTime = m_arrSeries(0)(0)(1)
+			Dim dEarliest As DateTime = m_arrSeries(0)(0)(0)
+			Dim dLatest As DateTime = m_arrSeries(0)(0)(1)
 
 			For j As Integer = 0 To UBound(m_arrSeries)
 				For Each arrData As Object In m_arrSeries(j)
-					If arrData(0) < dFirstElement Then
-						dFirstElement = arrData(0)
+					If arrData(0) < dEarliest Then
+						dEarliest = arrData(0)
 					End If
 					' The end date of each item is read from its second-to-last element.
-					If arrData(UBound(arrData) - 1) > dLastElement Then
-						dLastElement = arrData(UBound(arrData) - 1)
+					If arrData(UBound(arrData) - 1) > dLatest Then
+						dLatest = arrData(UBound(arrData) - 1)
 					End If
 				Next
 			Next
 
 			If m_XAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC Or m_XAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO Then
-				m_XAxisMinDateTime = dFirstElement
-				m_XAxisMaxDateTime = dLastElement
+				m_XAxisMinDateTime = dEarliest
+				m_XAxisMaxDateTime = dLatest
 			Else
 				m_XAxisMinDateTime = m_XAxisScaleMinimumDateTime
 				m_XAxisMaxDateTime = m_XAxisScaleMaximumDateTime
