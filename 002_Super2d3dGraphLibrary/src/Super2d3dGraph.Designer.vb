@@ -312,11 +312,11 @@ Partial Public Class Super2d3dGraph
 
 
     Private Sub ContextMenu_BackGroundColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = Me.BackColor
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            Me.BackColor = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = Me.BackColor
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            Me.BackColor = dlgColor.Color
             If m_blnAutoRefresh = False Then
                 m_RefreshGraph(True)
             End If
@@ -324,11 +324,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_HotSpotBackColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = m_HotSpotBackColor
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            HotSpotBackColor = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = m_HotSpotBackColor
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            HotSpotBackColor = dlgColor.Color
             If m_blnAutoRefresh = False Then
                 m_RefreshGraph(True)
             End If
@@ -336,11 +336,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_HotSpotColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = m_HotSpotColor
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            HotSpotColor = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = m_HotSpotColor
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            HotSpotColor = dlgColor.Color
             If m_blnAutoRefresh = False Then
                 m_RefreshGraph(True)
             End If
@@ -374,11 +374,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_DatatableBackgroundColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = Me.DataTableBackColor
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            Me.DataTableBackColor = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = Me.DataTableBackColor
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            Me.DataTableBackColor = dlgColor.Color
             If Not (m_blnAutoRefresh) Then
                 m_RefreshGraph(True)
             End If
@@ -386,11 +386,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_PrimaryColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = WallsBackColorPrincipal
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            WallsBackColorPrincipal = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = WallsBackColorPrincipal
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            WallsBackColorPrincipal = dlgColor.Color
             If Not (m_blnAutoRefresh) Then
                 m_RefreshGraph(True)
             End If
@@ -398,11 +398,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_SecondaryColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = WallsBackColorSecondary
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            WallsBackColorSecondary = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = WallsBackColorSecondary
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            WallsBackColorSecondary = dlgColor.Color
             If Not (m_blnAutoRefresh) Then
                 m_RefreshGraph(True)
             End If
@@ -410,11 +410,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_ValuesBackgroundColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = ValuesBackColor
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            ValuesBackColor = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = ValuesBackColor
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            ValuesBackColor = dlgColor.Color
             If Not (m_blnAutoRefresh) Then
                 m_RefreshGraph(True)
             End If
@@ -422,11 +422,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_ValuesColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = ValuesColor
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            ValuesColor = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = ValuesColor
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            ValuesColor = dlgColor.Color
             If Not (m_blnAutoRefresh) Then
                 m_RefreshGraph(True)
             End If
@@ -434,11 +434,11 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     Private Sub ContextMenu_LegendColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmBase1 As ColorDialog = New ColorDialog
-        frmBase1.FullOpen = True
-        frmBase1.Color = m_LegendColor
-        If (frmBase1.ShowDialog() = DialogResult.OK) Then
-            LegendColor = frmBase1.Color
+        Dim dlgColor As ColorDialog = New ColorDialog
+        dlgColor.FullOpen = True
+        dlgColor.Color = m_LegendColor
+        If (dlgColor.ShowDialog() = DialogResult.OK) Then
+            LegendColor = dlgColor.Color
             If Not (m_blnAutoRefresh) Then
                 m_RefreshGraph(True)
             End If
