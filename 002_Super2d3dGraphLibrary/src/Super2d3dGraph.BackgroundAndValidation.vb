@@ -121,7 +121,7 @@ Partial Public Class Super2d3dGraph
 #Region "Calculation"
     Private Sub m_DrawCalculationAverageHorizontal(ByVal r As Rectangle)
         Dim lngSerieX As Integer
-        Dim lngX1, lngX2, lngY1 As Long
+        Dim lngX1, lngX2, lngPrevX2 As Long
         Dim lngNumValues As Integer
         Dim sngItemPosition As Single
         Dim dblGap As Single
@@ -142,7 +142,7 @@ Partial Public Class Super2d3dGraph
         End If
         ' -1 means no earlier point yet, so the first valid value only records its offset and
         ' draws nothing.
-        lngY1 = -1
+        lngPrevX2 = -1
         For lngSerieX = 0 To UBound(m_arrCalculation)
             Try
                 ' Double.MinValue marks a missing value; it is skipped but the row position still
@@ -153,12 +153,12 @@ Partial Public Class Super2d3dGraph
                     ' range gives a non-finite result whose conversion to Long throws, so the
                     ' Catch below skips that point and its row position is not advanced.
                     lngX2 = (m_arrCalculation(lngSerieX) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Width - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Width
-                    If lngY1 <> -1 Then
+                    If lngPrevX2 <> -1 Then
                         ' Each segment runs from the previous row's centre to this row's centre,
                         ' both measured from the baseline lngX1.
-                        _g.DrawLine(m_CalculationLineStyle, CSng(lngX1 + lngY1), sngItemPosition - dblGap, CSng(lngX1 + lngX2), sngItemPosition)
+                        _g.DrawLine(m_CalculationLineStyle, CSng(lngX1 + lngPrevX2), sngItemPosition - dblGap, CSng(lngX1 + lngX2), sngItemPosition)
                     End If
-                    lngY1 = lngX2
+                    lngPrevX2 = lngX2
                 End If
                 sngItemPosition = sngItemPosition + dblGap
 
@@ -217,20 +217,20 @@ Partial Public Class Super2d3dGraph
     <Description("Verifica que se han proporcionado todos los valores adecuados")>
     Public Sub ValidateParameters()
         Dim lngIndice As Integer
-        Dim lngArraySize1, lngArraySize2 As Integer
-        Dim lngSerieY As Integer
+        Dim lngItemCount, lngSeriesCount As Integer
+        Dim lngColorCount As Integer
         Dim objPen As Pen
         Dim sngRandomType As Single
 
         Try
             If Not IsArray(m_arrSeries) Then
-                lngArraySize2 = 0
-                lngArraySize1 = 0
+                lngSeriesCount = 0
+                lngItemCount = 0
             Else
-                lngArraySize2 = m_arrSeries.Length
+                lngSeriesCount = m_arrSeries.Length
                 ' Items are counted from the first series only; an empty series array makes this
                 ' throw, which ends validation.
-                lngArraySize1 = m_arrSeries(0).Count
+                lngItemCount = m_arrSeries(0).Count
             End If
             ' Pie, doughnut and Gantt charts colour each item rather than each series, so their
             ' colour, fill and line arrays are sized by the item count.
@@ -239,9 +239,9 @@ Partial Public Class Super2d3dGraph
                 m_lngStyle = STYLE2D3D.STYLE2D_PIE Or
                 m_lngStyle = STYLE2D3D.STYLE3D_DOUGHNUT Or
                 m_lngStyle = STYLE2D3D.STYLE3D_PIE Then
-                lngSerieY = lngArraySize1
+                lngColorCount = lngItemCount
             Else
-                lngSerieY = lngArraySize2
+                lngColorCount = lngSeriesCount
             End If
 
             If Not IsArray(m_arrItemsLegend) Then
@@ -249,9 +249,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrItemsLegend.Length()
             End If
-            If lngIndice < lngArraySize1 Then
-                ReDim Preserve m_arrItemsLegend(lngArraySize1 - 1)
-                Do While lngIndice < lngArraySize1
+            If lngIndice < lngItemCount Then
+                ReDim Preserve m_arrItemsLegend(lngItemCount - 1)
+                Do While lngIndice < lngItemCount
                     ' Generated item names are numbered from 1; series legends below are numbered
                     ' from 0.
                     m_arrItemsLegend(lngIndice) = "Item " & CStr(lngIndice + 1)
@@ -264,9 +264,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrItemsHighlight.Length()
             End If
-            If lngIndice < lngArraySize1 Then
-                ReDim Preserve m_arrItemsHighlight(lngArraySize1 - 1)
-                Do While lngIndice < lngArraySize1
+            If lngIndice < lngItemCount Then
+                ReDim Preserve m_arrItemsHighlight(lngItemCount - 1)
+                Do While lngIndice < lngItemCount
                     m_arrItemsHighlight(lngIndice) = ""
                     lngIndice = lngIndice + 1
                 Loop
@@ -277,9 +277,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrSeriesBorderStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_arrSeriesBorderStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_arrSeriesBorderStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_arrSeriesBorderStyle(lngIndice) = New Pen(Color.Black, 1)
                     lngIndice = lngIndice + 1
                 Loop
@@ -290,9 +290,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrSeriesColor.Length()
             End If
-            If lngIndice < lngSerieY Then
-                ReDim Preserve m_arrSeriesColor(lngSerieY - 1)
-                Do While lngIndice < lngSerieY
+            If lngIndice < lngColorCount Then
+                ReDim Preserve m_arrSeriesColor(lngColorCount - 1)
+                Do While lngIndice < lngColorCount
                     If m_lngStyle = STYLE2D3D.STYLE2D_GANTT Then
                         ' Gantt pads with the first colour; if none was set, that is the default
                         ' Color value.
@@ -311,9 +311,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrSeriesFillStyle.Length()
             End If
-            If lngIndice < lngSerieY Then
-                ReDim Preserve m_arrSeriesFillStyle(lngSerieY - 1)
-                Do While lngIndice < lngSerieY
+            If lngIndice < lngColorCount Then
+                ReDim Preserve m_arrSeriesFillStyle(lngColorCount - 1)
+                Do While lngIndice < lngColorCount
                     m_arrSeriesFillStyle(lngIndice) = New SolidBrush(m_arrSeriesColor(lngIndice))
                     lngIndice = lngIndice + 1
                 Loop
@@ -324,9 +324,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrSeriesLineStyle.Length()
             End If
-            If lngIndice < lngSerieY Then
-                ReDim Preserve m_arrSeriesLineStyle(lngSerieY - 1)
-                Do While lngIndice < lngSerieY
+            If lngIndice < lngColorCount Then
+                ReDim Preserve m_arrSeriesLineStyle(lngColorCount - 1)
+                Do While lngIndice < lngColorCount
                     ' When a default pen is set, every padded entry holds that same Pen instance,
                     ' so changing one changes them all.
                     If Not m_SeriesLineStyleDefault Is Nothing Then
@@ -358,9 +358,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrSeriesLegend.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_arrSeriesLegend(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_arrSeriesLegend(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_arrSeriesLegend(lngIndice) = "Legend " & CStr(lngIndice)
                     lngIndice = lngIndice + 1
                 Loop
@@ -371,9 +371,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_arrSeriesPictures.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_arrSeriesPictures(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_arrSeriesPictures(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     ' Padded series get a blank 10x10 bitmap instead of Nothing.
                     m_arrSeriesPictures(lngIndice) = New System.Drawing.Bitmap(10, 10)
                     lngIndice = lngIndice + 1
@@ -403,9 +403,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeBackStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeBackStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeBackStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeBackStyle(lngIndice) = New SolidBrush(m_arrSeriesColor(lngIndice))
                     lngIndice = lngIndice + 1
                 Loop
@@ -416,9 +416,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeBigTickStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeBigTickStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeBigTickStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeBigTickStyle(lngIndice) = New Pen(m_arrSeriesColor(lngIndice), 5)
                     lngIndice = lngIndice + 1
                 Loop
@@ -429,9 +429,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeSmallTickStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeSmallTickStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeSmallTickStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeSmallTickStyle(lngIndice) = New Pen(m_arrSeriesColor(lngIndice), 1)
                     lngIndice = lngIndice + 1
                 Loop
@@ -442,9 +442,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeBorderStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeBorderStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeBorderStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeBorderStyle(lngIndice) = New Pen(m_arrSeriesColor(lngIndice), 3)
                     lngIndice = lngIndice + 1
                 Loop
@@ -455,9 +455,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeCentralCircleBackStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeCentralCircleBackStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeCentralCircleBackStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeCentralCircleBackStyle(lngIndice) = New SolidBrush(m_arrSeriesColor(lngIndice))
                     lngIndice = lngIndice + 1
                 Loop
@@ -468,9 +468,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeCentralCircleBorderStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeCentralCircleBorderStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeCentralCircleBorderStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeCentralCircleBorderStyle(lngIndice) = New Pen(m_arrSeriesColor(lngIndice))
                     lngIndice = lngIndice + 1
                 Loop
@@ -481,9 +481,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeCentralCircleRadius.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeCentralCircleRadius(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeCentralCircleRadius(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeCentralCircleRadius(lngIndice) = 0.25
                     lngIndice = lngIndice + 1
                 Loop
@@ -494,9 +494,9 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_GaugeNeedleStyle.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_GaugeNeedleStyle(lngArraySize2 - 1)
-                Do While lngIndice < lngArraySize2
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_GaugeNeedleStyle(lngSeriesCount - 1)
+                Do While lngIndice < lngSeriesCount
                     m_GaugeNeedleStyle(lngIndice) = New Pen(Color.Blue, 4)
                     lngIndice = lngIndice + 1
                 Loop
@@ -513,12 +513,12 @@ Partial Public Class Super2d3dGraph
             Else
                 lngIndice = m_HotSpotToolTips.Length()
             End If
-            If lngIndice < lngArraySize2 Then
-                ReDim Preserve m_HotSpotToolTips(lngArraySize2 - 1)
+            If lngIndice < lngSeriesCount Then
+                ReDim Preserve m_HotSpotToolTips(lngSeriesCount - 1)
             End If
             ' Each series gets a tooltip list padded with "$$" entries up to that series' value
             ' count.
-            For lngIndice = 1 To lngArraySize2
+            For lngIndice = 1 To lngSeriesCount
                 If m_HotSpotToolTips(lngIndice - 1) Is Nothing Then
                     m_HotSpotToolTips(lngIndice - 1) = New ArrayList
                 End If
@@ -540,7 +540,7 @@ Partial Public Class Super2d3dGraph
             m_blnItemsLegendSet = False
             If IsArray(m_arrItemsLegend) Then
                 If m_arrItemsLegend.Length > 0 Then
-                    m_blnItemsLegendSet = lngArraySize1 >= (m_arrItemsLegend.Length - 1) And
+                    m_blnItemsLegendSet = lngItemCount >= (m_arrItemsLegend.Length - 1) And
                                             m_arrItemsLegend(0) <> "Item 1"
                 End If
             End If

@@ -57,40 +57,39 @@ Partial Public Class Super2d3dGraph
                     _g.g.DrawImage(m_GridBackgroundImage, r)
                 End If
             End If
-            Dim lgnLinesNumber, lgnColumnsNumber As Integer
+            Dim intCellsAcross, intCellsDown As Integer
             Dim x1, y1 As Integer
             Dim newRect As Rectangle
             'We determine how many rows and lines the gauge has to be splitted in
             Select Case m_arrSeries.Length
                 Case 1
-                    lgnColumnsNumber = 1
-                    lgnLinesNumber = 1
+                    intCellsDown = 1
+                    intCellsAcross = 1
                 Case 2
-                    lgnColumnsNumber = 1
-                    lgnLinesNumber = 2
+                    intCellsDown = 1
+                    intCellsAcross = 2
                 Case 3, 4
-                    lgnColumnsNumber = 2
-                    lgnLinesNumber = 2
+                    intCellsDown = 2
+                    intCellsAcross = 2
                 Case 5, 6
-                    lgnColumnsNumber = 2
-                    lgnLinesNumber = 3
+                    intCellsDown = 2
+                    intCellsAcross = 3
                 Case 7, 8, 9
-                    lgnColumnsNumber = 3
-                    lgnLinesNumber = 3
+                    intCellsDown = 3
+                    intCellsAcross = 3
                 Case Else
-                    lgnColumnsNumber = 3
-                    lgnLinesNumber = 4
+                    intCellsDown = 3
+                    intCellsAcross = 4
             End Select
-            ' x1 divides the width by lgnLinesNumber, so lgnLinesNumber counts cells across and
-            ' lgnColumnsNumber counts cells down. With 5 series that gives 3 across by 2 down, and
-            ' the sixth cell stays empty.
-            x1 = CType(CDbl(r.Width) / CDbl(lgnLinesNumber), Integer)
-            y1 = CType(CDbl(r.Height) / CDbl(lgnColumnsNumber), Integer)
+            ' x1 is the width and y1 the height of one cell. With 5 series that gives 3 across by
+            ' 2 down, and the sixth cell stays empty.
+            x1 = CType(CDbl(r.Width) / CDbl(intCellsAcross), Integer)
+            y1 = CType(CDbl(r.Height) / CDbl(intCellsDown), Integer)
             Dim gaugeIndex As Integer = 0
             ' The grid never has more than 3 x 4 = 12 cells, so only the first twelve series get a
             ' gauge.
-            For i As Integer = 0 To lgnColumnsNumber - 1
-                For j As Integer = 0 To lgnLinesNumber - 1
+            For i As Integer = 0 To intCellsDown - 1
+                For j As Integer = 0 To intCellsAcross - 1
                     If gaugeIndex < m_arrSeries.Length Then
                         ' Each cell is inset by m_GaugeMarginFactor of its size on every side. A
                         ' 300 px wide cell with factor 0.1 starts 30 px in and is 240 px wide.

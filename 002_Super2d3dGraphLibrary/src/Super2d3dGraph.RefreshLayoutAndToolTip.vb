@@ -28,14 +28,14 @@ Partial Public Class Super2d3dGraph: Inherits System.Windows.Forms.UserControl
     <System.ComponentModel.Description("Refresco del gráfico; esta función llama a las demás")> _
     Private Sub m_RefreshGraph(ByRef m_surface As Bitmap)
 
-        Dim xdate0 As DateTime
-        Dim xdate1 As DateTime
-        Dim xfloat0 As Single
-        Dim xfloat1 As Single
-        Dim yfloat0 As Single
-        Dim yfloat1 As Single
-        Dim zfloat0 As Single
-        Dim zfloat1 As Single
+        Dim xdateMax As DateTime
+        Dim xdateMin As DateTime
+        Dim xfloatMax As Single
+        Dim xfloatMin As Single
+        Dim yfloatMax As Single
+        Dim yfloatMin As Single
+        Dim zfloatMax As Single
+        Dim zfloatMin As Single
 
         Dim intDataTableHeight As Integer
         Dim intLegENH As Integer
@@ -72,18 +72,16 @@ Partial Public Class Super2d3dGraph: Inherits System.Windows.Forms.UserControl
             _g.Prepare(grph, ImageWidthPoints, ImageHeightPoints)
 
 
-            ' The full axis limits are saved before m_ZoomApply narrows them. The names are
-            ' crossed: the ...0 variables hold the maximums and the ...1 variables hold the
-            ' minimums.
+            ' The full axis limits are saved before m_ZoomApply narrows them.
             If m_ZoomEnabled Then
-                xdate0 = m_XAxisScaleMaximumDateTime
-                xdate1 = m_XAxisScaleMinimumDateTime
-                xfloat0 = m_XAxisScaleMaximumNumeric
-                xfloat1 = m_XAxisScaleMinimumNumeric
-                yfloat0 = m_YAxisScaleMaximum
-                yfloat1 = m_YAxisScaleMinimum
-                zfloat0 = m_ZAxisScaleMaximumNumeric
-                zfloat1 = m_ZAxisScaleMinimumNumeric
+                xdateMax = m_XAxisScaleMaximumDateTime
+                xdateMin = m_XAxisScaleMinimumDateTime
+                xfloatMax = m_XAxisScaleMaximumNumeric
+                xfloatMin = m_XAxisScaleMinimumNumeric
+                yfloatMax = m_YAxisScaleMaximum
+                yfloatMin = m_YAxisScaleMinimum
+                zfloatMax = m_ZAxisScaleMaximumNumeric
+                zfloatMin = m_ZAxisScaleMinimumNumeric
                 m_ZoomApply()
             End If
 
@@ -397,14 +395,14 @@ Partial Public Class Super2d3dGraph: Inherits System.Windows.Forms.UserControl
         ' The saved limits are put back so zooming never changes the stored scale, and m_DoCalc
         ' then recomputes from the full limits.
         If Me.m_ZoomEnabled Then
-            m_XAxisScaleMaximumDateTime = xdate0
-            m_XAxisScaleMinimumDateTime = xdate1
-            m_XAxisScaleMaximumNumeric = xfloat0
-            m_XAxisScaleMinimumNumeric = xfloat1
-            m_YAxisScaleMaximum = yfloat0
-            m_YAxisScaleMinimum = yfloat1
-            m_ZAxisScaleMaximumNumeric = zfloat0
-            m_ZAxisScaleMinimumNumeric = zfloat1
+            m_XAxisScaleMaximumDateTime = xdateMax
+            m_XAxisScaleMinimumDateTime = xdateMin
+            m_XAxisScaleMaximumNumeric = xfloatMax
+            m_XAxisScaleMinimumNumeric = xfloatMin
+            m_YAxisScaleMaximum = yfloatMax
+            m_YAxisScaleMinimum = yfloatMin
+            m_ZAxisScaleMaximumNumeric = zfloatMax
+            m_ZAxisScaleMinimumNumeric = zfloatMin
             m_DoCalc()
         End If
     End Sub

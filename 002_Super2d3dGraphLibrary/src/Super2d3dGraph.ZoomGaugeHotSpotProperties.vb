@@ -31,21 +31,21 @@ Partial Public Class Super2d3dGraph
         ' afterwards, which also overrides whatever the loop copied into AutoRefresh.
         m_blnAutoRefresh = False
 
-        For Each oCurrentProperty As PropertyDescriptor In oDefaultProperties
+        For Each oDefaultProperty As PropertyDescriptor In oDefaultProperties
             ' Or and And do not short-circuit, so every operand is evaluated for every
             ' property. The filter is true for Series only when clearData is True.
-            If (clearData Or Not (oCurrentProperty.Name = "Series")) And Not oCurrentProperty.IsReadOnly And oCurrentProperty.ComponentType.Name = "Super2d3dGraph" Then
-                If oCurrentProperties.Contains(oCurrentProperty) Then
-                    Dim oNewProperty As PropertyDescriptor = oCurrentProperties(oCurrentProperty.Name)
+            If (clearData Or Not (oDefaultProperty.Name = "Series")) And Not oDefaultProperty.IsReadOnly And oDefaultProperty.ComponentType.Name = "Super2d3dGraph" Then
+                If oCurrentProperties.Contains(oDefaultProperty) Then
+                    Dim oTargetProperty As PropertyDescriptor = oCurrentProperties(oDefaultProperty.Name)
 
                     ' The value goes through the property setter, so setter side effects run
                     ' here too, such as the HoleSize clamp and BackgroundImage switching the
                     ' background style. Pen, Font and array properties whose getters return
                     ' the field hand over the default chart's own instances.
-                    oNewProperty.SetValue(Me, oCurrentProperty.GetValue(oDefaultChart))
+                    oTargetProperty.SetValue(Me, oDefaultProperty.GetValue(oDefaultChart))
                 End If
             End If
-        Next oCurrentProperty
+        Next oDefaultProperty
 
         m_blnAutoRefresh = currentAutoRefresh
 
@@ -159,7 +159,7 @@ Partial Public Class Super2d3dGraph
     ''' 4.96875, and it stops there because the gap of 0.03125 is under 0.05.
     ''' </summary>
     Private Sub TimerEventProcessor(ByVal myObject As Object, ByVal myEventArgs As EventArgs)
-        Dim blnTried As Boolean
+        Dim blnChanged As Boolean
 
         If Math.Abs(m_ZoomTargetFactor - m_ZoomFactor) > (m_ZoomInterval / 10.0) Then
             m_ZoomFactor = m_ZoomFactor + ((m_ZoomTargetFactor - m_ZoomFactor) / 2)
@@ -173,26 +173,26 @@ Partial Public Class Super2d3dGraph
                 m_ZoomTargetFactor = 90
                 m_ZoomFactor = 90
             End If
-            blnTried = True
+            blnChanged = True
         End If
 
         ' Offsets stop moving once they are within one unit of their target.
         If Math.Abs(m_ZoomTargetOffsetX - m_ZoomOffsetX) > 1 Then
             m_ZoomOffsetX = m_ZoomOffsetX + (m_ZoomTargetOffsetX - m_ZoomOffsetX) / 2
-            blnTried = True
+            blnChanged = True
         End If
 
         If Math.Abs(m_ZoomTargetOffsetY - m_ZoomOffsetY) > 1 Then
             m_ZoomOffsetY = m_ZoomOffsetY + (m_ZoomTargetOffsetY - m_ZoomOffsetY) / 2
-            blnTried = True
+            blnChanged = True
         End If
 
         If Math.Abs(m_ZoomTargetOffsetZ - m_ZoomOffsetZ) > 1 Then
             m_ZoomOffsetZ = m_ZoomOffsetZ + ((m_ZoomTargetOffsetZ - m_ZoomOffsetZ) / 2)
-            blnTried = True
+            blnChanged = True
         End If
 
-        If blnTried Then
+        If blnChanged Then
             ' Frames drawn during the animation use HighSpeed smoothing and a cleared caption.
             ' The configured quality is put back right after each frame.
             Dim saveQuality As SmoothingMode = Me.m_Quality
