@@ -38,9 +38,9 @@ Partial Public Class Super2d3dGraph
 		Dim i As Single
 		Dim j As Integer
 		Dim k As Integer
-		Dim auxSingle As Single
-		Dim auxInt As Integer
-		Dim auxInt2 As Integer
+		Dim sweepPosition As Single
+		Dim pointPercent As Integer
+		Dim sweptPoint As Integer
 		Dim totalKnotValues() As ArrayList
 		Dim totalKnotValuesAcum() As ArrayList
 		Dim ex As Exception
@@ -220,24 +220,24 @@ Partial Public Class Super2d3dGraph
 				Case STYLEANIMATION.STYLEANIMATION_WAVE
 					For i = intStart To intEnd Step intStep
 						' Wave progress is measured in points, not in value. For example, with
-						' m_lngNumX = 10 and i = 35, auxSingle = 3.5 and auxInt2 = 3. Points 0
+						' m_lngNumX = 10 and i = 35, sweepPosition = 3.5 and sweptPoint = 3. Points 0
 						' to 2 are at 100 percent, point 3 is at 50 percent, and later points
 						' are at 0.
-						auxSingle = (m_lngNumX * i) / TOTAL_STEPPED
-						auxInt2 = Floor(auxSingle)
+						sweepPosition = (m_lngNumX * i) / TOTAL_STEPPED
+						sweptPoint = Floor(sweepPosition)
 						' j is the point index and k is the series index here, the reverse of
 						' the rise branch. Every series must have at least as many points as
 						' series 0.
 						For j = 0 To m_arrSeries(0).Count - 1
-							If j > auxInt2 Then
-								auxInt = 0
+							If j > sweptPoint Then
+								pointPercent = 0
 							Else
-								If j < auxInt2 Then
-									auxInt = TOTAL_STEPPED
+								If j < sweptPoint Then
+									pointPercent = TOTAL_STEPPED
 								Else
 									' The fraction is converted to a whole percentage for the
 									' point currently being swept.
-									auxInt = (auxSingle - auxInt2) * TOTAL_STEPPED
+									pointPercent = (sweepPosition - sweptPoint) * TOTAL_STEPPED
 								End If
 							End If
 							For k = 0 To m_arrSeries.Length - 1
@@ -247,22 +247,22 @@ Partial Public Class Super2d3dGraph
 											totalKnotValues(k)(j)(0), _
 											totalKnotValues(k)(j)(1) _
 										}
-										m_arrSeries(k)(j)(0) = m_dblSeriesMiddleX + (auxInt * (totalKnotValues(k)(j)(0) - m_dblSeriesMiddleX)) / TOTAL_STEPPED
-										m_arrSeries(k)(j)(1) = m_dblSeriesMiddleY + (auxInt * (totalKnotValues(k)(j)(1) - m_dblSeriesMiddleY)) / TOTAL_STEPPED
+										m_arrSeries(k)(j)(0) = m_dblSeriesMiddleX + (pointPercent * (totalKnotValues(k)(j)(0) - m_dblSeriesMiddleX)) / TOTAL_STEPPED
+										m_arrSeries(k)(j)(1) = m_dblSeriesMiddleY + (pointPercent * (totalKnotValues(k)(j)(1) - m_dblSeriesMiddleY)) / TOTAL_STEPPED
 									Case STYLE2D3D.STYLE2D_HIGHLOW
 										m_arrSeries(k)(j) = New Double() { _
 											totalKnotValues(k)(j)(0), _
 											totalKnotValues(k)(j)(1) _
 										}
-										m_arrSeries(k)(j)(0) = m_dblSeriesMinY + (auxInt * (totalKnotValues(k)(j)(0) - m_dblSeriesMinY)) / TOTAL_STEPPED
-										m_arrSeries(k)(j)(1) = m_dblSeriesMinY + (auxInt * (totalKnotValues(k)(j)(1) - m_dblSeriesMinY)) / TOTAL_STEPPED
+										m_arrSeries(k)(j)(0) = m_dblSeriesMinY + (pointPercent * (totalKnotValues(k)(j)(0) - m_dblSeriesMinY)) / TOTAL_STEPPED
+										m_arrSeries(k)(j)(1) = m_dblSeriesMinY + (pointPercent * (totalKnotValues(k)(j)(1) - m_dblSeriesMinY)) / TOTAL_STEPPED
 									Case STYLE2D3D.STYLE2D_BUBBLE, STYLE2D3D.STYLE2D_HIGHLOWCLOSE, STYLE2D3D.STYLE2D_XY_SPLINE_DEV
 										m_arrSeries(k)(j) = New Double() { _
 											totalKnotValues(k)(j)(0), _
 											totalKnotValues(k)(j)(1), _
 											totalKnotValues(k)(j)(2) _
 										}
-										m_arrSeries(k)(j)(2) = totalKnotValues(k)(j)(0) + (auxInt * (totalKnotValues(k)(j)(2) - totalKnotValues(k)(j)(0))) / TOTAL_STEPPED
+										m_arrSeries(k)(j)(2) = totalKnotValues(k)(j)(0) + (pointPercent * (totalKnotValues(k)(j)(2) - totalKnotValues(k)(j)(0))) / TOTAL_STEPPED
 									Case STYLE2D3D.STYLE2D_CANDLESTICK
 										m_arrSeries(k)(j) = New Double() { _
 											totalKnotValues(k)(j)(0), _
@@ -270,20 +270,20 @@ Partial Public Class Super2d3dGraph
 											totalKnotValues(k)(j)(2), _
 											totalKnotValues(k)(j)(3) _
 										}
-										m_arrSeries(k)(j)(3) = totalKnotValues(k)(j)(2) + (auxInt * (totalKnotValues(k)(j)(3) - totalKnotValues(k)(j)(2))) / TOTAL_STEPPED
+										m_arrSeries(k)(j)(3) = totalKnotValues(k)(j)(2) + (pointPercent * (totalKnotValues(k)(j)(3) - totalKnotValues(k)(j)(2))) / TOTAL_STEPPED
 									Case STYLE2D3D.STYLE2D_GANTT
 										m_arrSeries(k)(j) = New Object() { _
 											totalKnotValues(k)(j)(0), _
 											totalKnotValues(k)(j)(1), _
 											totalKnotValues(k)(j)(2) _
 										}
-										m_arrSeries(k)(j)(0) = New DateTime(CLng(m_XAxisMinDateTime.Ticks + (CDate(totalKnotValues(k)(j)(0)).Ticks - m_XAxisMinDateTime.Ticks) * (auxInt / TOTAL_STEPPED)))
-										m_arrSeries(k)(j)(1) = New DateTime(CLng(m_XAxisMinDateTime.Ticks + (CDate(totalKnotValues(k)(j)(1)).Ticks - m_XAxisMinDateTime.Ticks) * (auxInt / TOTAL_STEPPED)))
-										m_arrSeries(k)(j)(2) = (auxInt * totalKnotValues(k)(j)(2)) / TOTAL_STEPPED
+										m_arrSeries(k)(j)(0) = New DateTime(CLng(m_XAxisMinDateTime.Ticks + (CDate(totalKnotValues(k)(j)(0)).Ticks - m_XAxisMinDateTime.Ticks) * (pointPercent / TOTAL_STEPPED)))
+										m_arrSeries(k)(j)(1) = New DateTime(CLng(m_XAxisMinDateTime.Ticks + (CDate(totalKnotValues(k)(j)(1)).Ticks - m_XAxisMinDateTime.Ticks) * (pointPercent / TOTAL_STEPPED)))
+										m_arrSeries(k)(j)(2) = (pointPercent * totalKnotValues(k)(j)(2)) / TOTAL_STEPPED
 									Case STYLE2D3D.STYLE2D_GAUGE
 										' Unlike the rise branch, this scales gauge values
 										' from zero, not from GaugesScaleMinimum.
-										m_arrSeries(k)(j) = (auxInt * totalKnotValues(k)(j)) / TOTAL_STEPPED
+										m_arrSeries(k)(j) = (pointPercent * totalKnotValues(k)(j)) / TOTAL_STEPPED
 									Case Else
 										If (m_lngStyle >= STYLE2D3D.STYLE2D_RIBBON) Then
 											m_arrSeries(k)(j) = New Double() { _
@@ -291,17 +291,17 @@ Partial Public Class Super2d3dGraph
 												totalKnotValues(k)(j)(1), _
 												totalKnotValues(k)(j)(2) _
 											}
-											m_arrSeries(k)(j)(0) = m_dblSeriesMinX + (auxInt * (totalKnotValues(k)(j)(0) - m_dblSeriesMinX)) / TOTAL_STEPPED
-											m_arrSeries(k)(j)(1) = m_dblSeriesMinY + (auxInt * (totalKnotValues(k)(j)(1) - m_dblSeriesMinY)) / TOTAL_STEPPED
-											m_arrSeries(k)(j)(2) = m_dblSeriesMinZ + (auxInt * (totalKnotValues(k)(j)(2) - m_dblSeriesMinZ)) / TOTAL_STEPPED
+											m_arrSeries(k)(j)(0) = m_dblSeriesMinX + (pointPercent * (totalKnotValues(k)(j)(0) - m_dblSeriesMinX)) / TOTAL_STEPPED
+											m_arrSeries(k)(j)(1) = m_dblSeriesMinY + (pointPercent * (totalKnotValues(k)(j)(1) - m_dblSeriesMinY)) / TOTAL_STEPPED
+											m_arrSeries(k)(j)(2) = m_dblSeriesMinZ + (pointPercent * (totalKnotValues(k)(j)(2) - m_dblSeriesMinZ)) / TOTAL_STEPPED
 										Else
 											If Not totalKnotValues(k)(j) Is Nothing Then
 												If m_dblSeriesMinY >= 0 Then
-													m_arrSeries(k)(j) = m_dblSeriesMinY + (auxInt * (totalKnotValues(k)(j) - m_dblSeriesMinY)) / TOTAL_STEPPED
-													m_arrSeriesAcum(k)(j) = m_dblSeriesMinYAcum + (auxInt * (totalKnotValuesAcum(k)(j) - m_dblSeriesMinYAcum)) / TOTAL_STEPPED
+													m_arrSeries(k)(j) = m_dblSeriesMinY + (pointPercent * (totalKnotValues(k)(j) - m_dblSeriesMinY)) / TOTAL_STEPPED
+													m_arrSeriesAcum(k)(j) = m_dblSeriesMinYAcum + (pointPercent * (totalKnotValuesAcum(k)(j) - m_dblSeriesMinYAcum)) / TOTAL_STEPPED
 												Else
-													m_arrSeries(k)(j) = (auxInt * (totalKnotValues(k)(j))) / TOTAL_STEPPED
-													m_arrSeriesAcum(k)(j) = (auxInt * (totalKnotValuesAcum(k)(j))) / TOTAL_STEPPED
+													m_arrSeries(k)(j) = (pointPercent * (totalKnotValues(k)(j))) / TOTAL_STEPPED
+													m_arrSeriesAcum(k)(j) = (pointPercent * (totalKnotValuesAcum(k)(j))) / TOTAL_STEPPED
 												End If
 											Else
 												m_arrSeries(k)(j) = Nothing

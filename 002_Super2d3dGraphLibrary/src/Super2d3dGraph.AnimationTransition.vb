@@ -124,42 +124,42 @@ Partial Public Class Super2d3dGraph
                         Application.DoEvents()
                     Next k
                 Case STYLEANIMATION.STYLEANIMATION_WAVE
-                    ' sngAnimPorc is an Integer, so the share of the point under the cursor is
+                    ' pointPercent is an Integer, so the share of the point under the cursor is
                     ' rounded to whole percents.
-                    Dim cursor As Single, velX As Single, index As Integer, sngAnimPorc As Integer
+                    Dim cursor As Single, sweepPosition As Single, index As Integer, pointPercent As Integer
                     For cursor = 0 To 100 Step intStep
-                        ' With m_lngNumX 10 and cursor 35, velX is 3.5 and index is 3. Points
+                        ' With m_lngNumX 10 and cursor 35, sweepPosition is 3.5 and index is 3. Points
                         ' 0 to 2 are at 100 percent, point 3 at 50 and points 4 and up at 0.
-                        velX = m_lngNumX * cursor / 100
-                        index = Floor(velX)
+                        sweepPosition = m_lngNumX * cursor / 100
+                        index = Floor(sweepPosition)
                         ' Unlike the rise loop, i is the point and j the series here. The
                         ' point count of series 0 is used for every series, so no series may
                         ' be shorter.
                         For i = 0 To m_arrSeries(0).Count - 1
                             If i > index Then
-                                sngAnimPorc = 0
+                                pointPercent = 0
                             ElseIf i < index Then
-                                sngAnimPorc = 100
+                                pointPercent = 100
                             Else
-                                sngAnimPorc = CInt(((velX - index) * 100.0))
+                                pointPercent = CInt(((sweepPosition - index) * 100.0))
                             End If
                             For j = 0 To m_arrSeries.Length - 1
                                 Select Case m_lngStyle
                                     Case STYLE2D3D.STYLE2D_XY_SPLINE_DEV, STYLE2D3D.STYLE2D_BUBBLE, STYLE2D3D.STYLE2D_HIGHLOWCLOSE
-                                        m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * sngAnimPorc / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * sngAnimPorc / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * sngAnimPorc / 100)}
+                                        m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * pointPercent / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * pointPercent / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * pointPercent / 100)}
                                     Case STYLE2D3D.STYLE2D_XY, STYLE2D3D.STYLE2D_XY_LINE, STYLE2D3D.STYLE2D_XY_SPLINE, STYLE2D3D.STYLE2D_HIGHLOW
-                                        m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * sngAnimPorc / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * sngAnimPorc / 100)}
+                                        m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * pointPercent / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * pointPercent / 100)}
                                     Case STYLE2D3D.STYLE2D_CANDLESTICK
-                                        m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * sngAnimPorc / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * sngAnimPorc / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * sngAnimPorc / 100), base(j)(i)(3) + ((targetSeriesData(j)(i)(3) - base(j)(i)(3)) * sngAnimPorc / 100)}
+                                        m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * pointPercent / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * pointPercent / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * pointPercent / 100), base(j)(i)(3) + ((targetSeriesData(j)(i)(3) - base(j)(i)(3)) * pointPercent / 100)}
                                     Case STYLE2D3D.STYLE2D_GANTT
-                                        m_arrSeries(j).Item(i) = New Object() {New Date(CDate(base(j)(i)(0)).Ticks + (CDate(targetSeriesData(j)(i)(0)).Ticks - CDate(base(j)(i)(0)).Ticks) * sngAnimPorc / 100), New Date(CDate(base(j)(i)(1)).Ticks + (CDate(targetSeriesData(j)(i)(1)).Ticks - CDate(base(j)(i)(1)).Ticks) * sngAnimPorc / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * sngAnimPorc / 100)}
+                                        m_arrSeries(j).Item(i) = New Object() {New Date(CDate(base(j)(i)(0)).Ticks + (CDate(targetSeriesData(j)(i)(0)).Ticks - CDate(base(j)(i)(0)).Ticks) * pointPercent / 100), New Date(CDate(base(j)(i)(1)).Ticks + (CDate(targetSeriesData(j)(i)(1)).Ticks - CDate(base(j)(i)(1)).Ticks) * pointPercent / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * pointPercent / 100)}
                                     Case Else
                                         If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
-                                            m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * sngAnimPorc / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * sngAnimPorc / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * sngAnimPorc / 100)}
+                                            m_arrSeries(j).Item(i) = New Double() {base(j)(i)(0) + ((targetSeriesData(j)(i)(0) - base(j)(i)(0)) * pointPercent / 100), base(j)(i)(1) + ((targetSeriesData(j)(i)(1) - base(j)(i)(1)) * pointPercent / 100), base(j)(i)(2) + ((targetSeriesData(j)(i)(2) - base(j)(i)(2)) * pointPercent / 100)}
                                         Else
                                             If Not base(j)(i) Is Nothing Then
-                                                m_arrSeries(j).Item(i) = base(j)(i) + (((targetSeriesData(j)(i) - base(j)(i)) * sngAnimPorc) / 100)
-                                                m_arrSeriesAcum(j).Item(i) = baseAcum(j)(i) + (((targetSeriesData(j)(i) - baseAcum(j)(i)) * sngAnimPorc) / 100)
+                                                m_arrSeries(j).Item(i) = base(j)(i) + (((targetSeriesData(j)(i) - base(j)(i)) * pointPercent) / 100)
+                                                m_arrSeriesAcum(j).Item(i) = baseAcum(j)(i) + (((targetSeriesData(j)(i) - baseAcum(j)(i)) * pointPercent) / 100)
                                             Else
                                                 m_arrSeries(j).Item(i) = Nothing
                                                 m_arrSeriesAcum(j).Item(i) = Nothing

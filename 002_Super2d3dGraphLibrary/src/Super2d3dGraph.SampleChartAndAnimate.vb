@@ -17,7 +17,7 @@ Partial Public Class Super2d3dGraph
     Implements ICloneable
 
     Public Sub SampleChart(ByVal chartStyleIndex As Integer)
-        Dim remainingQuantity As Integer
+        Dim sampleIndex As Integer
 
         ' Automatic refresh is switched off so the many property sets below do not each
         ' repaint. It is restored at the end and followed by a single refresh.
@@ -27,12 +27,12 @@ Partial Public Class Super2d3dGraph
         If chartStyleIndex < 0 Then
             ' Rnd() is below 1, so this gives 0 to 19, one of the 20 cases below. Any negative
             ' index picks at random.
-            remainingQuantity = CInt(Int(Rnd() * 20))
+            sampleIndex = CInt(Int(Rnd() * 20))
         Else
-            remainingQuantity = chartStyleIndex Mod 20
+            sampleIndex = chartStyleIndex Mod 20
         End If
 
-        Select Case remainingQuantity
+        Select Case sampleIndex
             Case 0 : Style = STYLE2D3D.STYLE2D_ACUM
             Case 1 : Style = STYLE2D3D.STYLE2D_ACUM_FIXED
             Case 2 : Style = STYLE2D3D.STYLE2D_BAR
