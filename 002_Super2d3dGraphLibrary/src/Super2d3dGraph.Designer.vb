@@ -303,8 +303,7 @@ Partial Public Class Super2d3dGraph
 
 
     Private Sub ContextMenu_additionalCalculations_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim intChartIndex As Integer = Array.IndexOf(additionalCalculations, CType(sender, MenuItem).Text)
-        Calculation = additionalCalculations_Values(intChartIndex)
+        Calculation = additionalCalculations_Values(Array.IndexOf(additionalCalculations, CType(sender, MenuItem).Text))
         If m_blnAutoRefresh = False Then
             m_RefreshGraph(True)
         End If

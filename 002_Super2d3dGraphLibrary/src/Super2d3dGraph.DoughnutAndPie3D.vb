@@ -67,8 +67,7 @@ Partial Public Class Super2d3dGraph
 
         ' Width of the widest possible caption. It decides inside placement and how far smart
         ' placement moves captions off the circle.
-        Dim sizItem As SizeF = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont)
-        Dim lenCaption As Single = sizItem.Width
+        Dim lenCaption As Single = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont).Width
 
         Dim iPie As Int64
         Dim sngStartAngle As Single
@@ -281,8 +280,7 @@ Partial Public Class Super2d3dGraph
         End If
         sf.Alignment = StringAlignment.Center
         sf.LineAlignment = StringAlignment.Center
-        Dim sizItem As SizeF = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont)
-        lenCaption = sizItem.Width
+        lenCaption = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont).Width
         For iOuter = 0 To m_arrSeries.Length - 1
             'reduce the height according to x rotation, for the iOuter element
             rectanglebigOuter3d = New Rectangle(CInt(r.Left + r.Width / 2 - r.Height / 2 + m_sngSlantX * iOuter / 2), _

@@ -280,8 +280,7 @@ Partial Public Class Super2d3dGraph
                     'We declare the hotspots
                     If m_blnHotSpots Then
                         ' The caption is anchored at the needle tip.
-                        Dim vc As ValueCaption = New ValueCaption(seriesIndex, gsSeriesIndex, xx2, yy2, gsData.Current)
-                        m_vcc.AddCaption(vc)
+                        m_vcc.AddCaption(New ValueCaption(seriesIndex, gsSeriesIndex, xx2, yy2, gsData.Current))
                     End If
 
                 End While

@@ -366,8 +366,7 @@ Partial Public Class Super2d3dGraph
         '   Jun-16-2004     Initial coding
         '
         '********************************************************************************************/
-        Dim lngI As Integer = _g.MeasureString(CStr(m_dblSeriesMaxY), m_ValuesFont).Width
-        Return lngI
+        Return _g.MeasureString(CStr(m_dblSeriesMaxY), m_ValuesFont).Width
     End Function
 
 #End Region

@@ -461,8 +461,7 @@ Partial Public Class Super2d3dGraph
             percentageOneFrame = percentageOneFrame + 100 / intFrames
             Dim q As New ImageQuantization.OctreeQuantizer(255, 8)
 
-            Dim bmBD As Bitmap = q.Quantize(Image)
-            bmBD.Save(binImagen, System.Drawing.Imaging.ImageFormat.Gif)
+            q.Quantize(Image).Save(binImagen, System.Drawing.Imaging.ImageFormat.Gif)
             Dim arr() As Byte
             arr = binImagen.ToArray
             ' The first 13 bytes of the first frame's encoding are written once. Every frame then

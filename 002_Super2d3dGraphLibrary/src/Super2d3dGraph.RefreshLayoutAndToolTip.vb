@@ -109,8 +109,7 @@ Partial Public Class Super2d3dGraph: Inherits System.Windows.Forms.UserControl
             ' The height of one legend row is taken from the height of a single "A" in the legend
             ' font.
             If Me.m_blnLegend Then
-                Dim GSZ As SizeF = _g.MeasureString("A", Me.m_LegendFont)
-                m_intLegendHeight = CType(GSZ.Height, Integer)
+                m_intLegendHeight = CType(_g.MeasureString("A", Me.m_LegendFont).Height, Integer)
                 intLegENH = m_intLegendMaxHeight()
             End If
 
@@ -570,9 +569,8 @@ Partial Public Class Super2d3dGraph: Inherits System.Windows.Forms.UserControl
     Public ReadOnly Property IsPie() As Boolean
         Get
             ' True for the 2D and 3D pie and doughnut styles only.
-            Dim blnPie As Boolean = m_lngStyle = STYLE2D3D.STYLE2D_DOUGHNUT Or m_lngStyle = STYLE2D3D.STYLE2D_PIE Or _
+            Return m_lngStyle = STYLE2D3D.STYLE2D_DOUGHNUT Or m_lngStyle = STYLE2D3D.STYLE2D_PIE Or _
                 m_lngStyle = STYLE2D3D.STYLE3D_DOUGHNUT Or m_lngStyle = STYLE2D3D.STYLE3D_PIE
-            Return blnPie
         End Get
     End Property
 

@@ -128,8 +128,7 @@ Partial Public Class Super2d3dGraph
             m_AnimateXYZ(stepping)
         Else
             ' Rise and wave are chosen with equal chance.
-            Dim randomValue As Single = Rnd()
-            If randomValue <= 0.5 Then
+            If Rnd() <= 0.5 Then
                 m_AnimateOne(0, 100, STYLEANIMATION.STYLEANIMATION_RISE, stepping)
             Else
                 m_AnimateOne(0, 100, STYLEANIMATION.STYLEANIMATION_WAVE, stepping)
