@@ -280,10 +280,10 @@ Partial Public Class Super2d3dGraph
 	Friend WithEvents m_DataSource As System.Windows.Forms.DataGridView
 
 	Private Sub ContextMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim intChartIndex As Integer = Array.IndexOf(names, CType(sender, MenuItem).Text)
-        If intChartIndex >= 0 Then
+        Dim intStyleIndex As Integer = Array.IndexOf(names, CType(sender, MenuItem).Text)
+        If intStyleIndex >= 0 Then
             Dim lngIndex As Integer = ContextMenu_SelectChart()
-            m_Charts.Item(lngIndex).Style = values(intChartIndex)
+            m_Charts.Item(lngIndex).Style = values(intStyleIndex)
             If m_blnAutoRefresh = False Or lngIndex > 1 Then
                 m_RefreshGraph(True)
             End If
@@ -292,9 +292,9 @@ Partial Public Class Super2d3dGraph
 
 
     Private Sub ContextMenu_BackgroundStyle_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim intChartIndex As Integer = Array.IndexOf(backgroundStyles, CType(sender, MenuItem).Text)
-        If intChartIndex >= 0 Then
-            BackStyle = backgroundStyles_Values(intChartIndex)
+        Dim intStyleIndex As Integer = Array.IndexOf(backgroundStyles, CType(sender, MenuItem).Text)
+        If intStyleIndex >= 0 Then
+            BackStyle = backgroundStyles_Values(intStyleIndex)
             If m_blnAutoRefresh = False Then
                 m_RefreshGraph(True)
             End If
