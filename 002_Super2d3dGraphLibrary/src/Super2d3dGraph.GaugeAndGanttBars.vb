@@ -57,40 +57,39 @@ Partial Public Class Super2d3dGraph
                     _g.g.DrawImage(m_GridBackgroundImage, r)
                 End If
             End If
-            Dim lgnLinesNumber, lgnColumnsNumber As Integer
+            Dim intCellsAcross, intCellsDown As Integer
             Dim x1, y1 As Integer
             Dim newRect As Rectangle
             'We determine how many rows and lines the gauge has to be splitted in
             Select Case m_arrSeries.Length
                 Case 1
-                    lgnColumnsNumber = 1
-                    lgnLinesNumber = 1
+                    intCellsDown = 1
+                    intCellsAcross = 1
                 Case 2
-                    lgnColumnsNumber = 1
-                    lgnLinesNumber = 2
+                    intCellsDown = 1
+                    intCellsAcross = 2
                 Case 3, 4
-                    lgnColumnsNumber = 2
-                    lgnLinesNumber = 2
+                    intCellsDown = 2
+                    intCellsAcross = 2
                 Case 5, 6
-                    lgnColumnsNumber = 2
-                    lgnLinesNumber = 3
+                    intCellsDown = 2
+                    intCellsAcross = 3
                 Case 7, 8, 9
-                    lgnColumnsNumber = 3
-                    lgnLinesNumber = 3
+                    intCellsDown = 3
+                    intCellsAcross = 3
                 Case Else
-                    lgnColumnsNumber = 3
-                    lgnLinesNumber = 4
+                    intCellsDown = 3
+                    intCellsAcross = 4
             End Select
-            ' x1 divides the width by lgnLinesNumber, so lgnLinesNumber counts cells across and
-            ' lgnColumnsNumber counts cells down. With 5 series that gives 3 across by 2 down, and
-            ' the sixth cell stays empty.
-            x1 = CType(CDbl(r.Width) / CDbl(lgnLinesNumber), Integer)
-            y1 = CType(CDbl(r.Height) / CDbl(lgnColumnsNumber), Integer)
+            ' x1 is the width and y1 the height of one cell. With 5 series that gives 3 across by
+            ' 2 down, and the sixth cell stays empty.
+            x1 = CType(CDbl(r.Width) / CDbl(intCellsAcross), Integer)
+            y1 = CType(CDbl(r.Height) / CDbl(intCellsDown), Integer)
             Dim gaugeIndex As Integer = 0
             ' The grid never has more than 3 x 4 = 12 cells, so only the first twelve series get a
             ' gauge.
-            For i As Integer = 0 To lgnColumnsNumber - 1
-                For j As Integer = 0 To lgnLinesNumber - 1
+            For i As Integer = 0 To intCellsDown - 1
+                For j As Integer = 0 To intCellsAcross - 1
                     If gaugeIndex < m_arrSeries.Length Then
                         ' Each cell is inset by m_GaugeMarginFactor of its size on every side. A
                         ' 300 px wide cell with factor 0.1 starts 30 px in and is 240 px wide.
@@ -281,8 +280,7 @@ Partial Public Class Super2d3dGraph
                     'We declare the hotspots
                     If m_blnHotSpots Then
                         ' The caption is anchored at the needle tip.
-                        Dim vc As ValueCaption = New ValueCaption(seriesIndex, gsSeriesIndex, xx2, yy2, gsData.Current)
-                        m_vcc.AddCaption(vc)
+                        m_vcc.AddCaption(New ValueCaption(seriesIndex, gsSeriesIndex, xx2, yy2, gsData.Current))
                     End If
 
                 End While
@@ -341,7 +339,7 @@ Partial Public Class Super2d3dGraph
                     For j As Integer = 0 To UBound(data) Step 3
                         Me.m_CalculateColorRampFromItem(i, ganttItemPos, clrTop, clrBottom, clrTopShadow, clrBottomShadow, True, 0.2F)
                         'This is what we call the loadFactor (between 0 et 1): that is, the distance between two series on a same item (that overlaps)
-                        xx1 = CType(r.Top + seriesPos * ganttHeight, Single)
+                        xx1 = r.Top + seriesPos * ganttHeight
                         'We calculate positions coherent with the beginning and end time
                         valueA = CType((data(j).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
                         t = CType((data(j + 1).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
@@ -351,9 +349,9 @@ Partial Public Class Super2d3dGraph
                         'NOTE: If this isn't done, the rectangle disappears, as the width = 0 as 
                         '      start time = end time
                         If t <= valueA Then
-                            t = CType(valueA + 1, Single)
+                            t = valueA + 1
                         ElseIf t < valueA + 1 Then
-                            t = CType(t + 1, Single)
+                            t = t + 1
                         End If
 
                         'Draw the new rectangle based on calculated values
@@ -381,7 +379,7 @@ Partial Public Class Super2d3dGraph
                     If Not IsArray(data) Then Exit Sub
                     For j As Integer = 0 To UBound(data) Step 3
                         Me.m_CalculateColorRampFromItem(i, ganttItemPos, clrTop, clrBottom, clrTopShadow, clrBottomShadow, True, 0.2F)
-                        xx1 = CType(r.Top + seriesPos * ganttHeight, Single)
+                        xx1 = r.Top + seriesPos * ganttHeight
                         valueA = CType((data(j).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
                         t = CType((data(j + 1).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed
                         'If end time is the same time as start of next segment or last segment of track, 
@@ -389,9 +387,9 @@ Partial Public Class Super2d3dGraph
                         'NOTE: If this isn't done, the rectangle disappears, as the width = 0 as 
                         '      start time = end time
                         If t <= valueA Then
-                            t = CType(valueA + 1, Single)
+                            t = valueA + 1
                         ElseIf t < valueA + 1 Then
-                            t = CType(t + 1, Single)
+                            t = t + 1
                         End If
 
                         Dim rect As New Rectangle(CType(valueA, Integer), CType(xx1 + ganttShadowDepth, Integer), CType(t - valueA, Integer), CType(ganttHeight - ganttShadowDepth * 2, Integer))

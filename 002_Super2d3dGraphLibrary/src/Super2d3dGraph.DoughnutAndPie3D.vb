@@ -67,8 +67,7 @@ Partial Public Class Super2d3dGraph
 
         ' Width of the widest possible caption. It decides inside placement and how far smart
         ' placement moves captions off the circle.
-        Dim sizItem As SizeF = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont)
-        Dim lenCaption As Single = sizItem.Width
+        Dim lenCaption As Single = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont).Width
 
         Dim iPie As Int64
         Dim sngStartAngle As Single
@@ -217,9 +216,9 @@ Partial Public Class Super2d3dGraph
                                 ' depending on which half the slice midpoint is in. The last
                                 ' argument gives the side.
                                 If x > 0 Then
-                                    zi = New ValueCaption(0, CType(iPie, Int32), CType(rectbig.Left + rectbig.Width + lenCaption, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, 1)
+                                    zi = New ValueCaption(0, CType(iPie, Int32), rectbig.Left + rectbig.Width + lenCaption, CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, 1)
                                 Else
-                                    zi = New ValueCaption(0, CType(iPie, Int32), CType(rectbig.Left - lenCaption, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, -1)
+                                    zi = New ValueCaption(0, CType(iPie, Int32), rectbig.Left - lenCaption, CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), sEtiqueta, sngExtentAngle, CType(x * 0.9 + rectbig.Left + rectbig.Width / 2, Single), CType(y * 0.9 + rectbig.Top + rectbig.Height / 2, Single), 0, -1)
                                 End If
                         End Select
                         ' The clickable zone is the ring segment itself.
@@ -272,7 +271,7 @@ Partial Public Class Super2d3dGraph
         Next
         ' Reserve vertical room for the depth of every stacked series. For example, depth 10
         ' with 3 series takes 30 px off the height.
-        r = New Rectangle(r.Left, r.Top, r.Width, CInt(r.Height - (m_intDepth * m_arrSeries.Length)))
+        r = New Rectangle(r.Left, r.Top, r.Width, r.Height - (m_intDepth * m_arrSeries.Length))
         If blnTapaSuperior Then
             ' MainIndex is reused here as a pixel count: 10% of the shorter side, so
             ' pushed-out slices stay inside r.
@@ -281,8 +280,7 @@ Partial Public Class Super2d3dGraph
         End If
         sf.Alignment = StringAlignment.Center
         sf.LineAlignment = StringAlignment.Center
-        Dim sizItem As SizeF = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont)
-        lenCaption = sizItem.Width
+        lenCaption = _g.MeasureString(m_dblSeriesMaxY.ToString(m_strValuesFormat) + " (100%)", m_ValuesFont).Width
         For iOuter = 0 To m_arrSeries.Length - 1
             'reduce the height according to x rotation, for the iOuter element
             rectanglebigOuter3d = New Rectangle(CInt(r.Left + r.Width / 2 - r.Height / 2 + m_sngSlantX * iOuter / 2), _
@@ -385,9 +383,9 @@ Partial Public Class Super2d3dGraph
 
                                 Case STYLECAPTIONLOCATION.STYLECAPTIONLOCATION_SMART_PLACEMENT
                                     If x > 0 Then
-                                        zi = New ValueCaption(0, CType(MainIndex, Int32), CType(rectOriginal.Left + rectOriginal.Width + lenCaption, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, 1)
+                                        zi = New ValueCaption(0, CType(MainIndex, Int32), rectOriginal.Left + rectOriginal.Width + lenCaption, CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, 1)
                                     Else
-                                        zi = New ValueCaption(0, CType(MainIndex, Int32), CType(rectOriginal.Left - lenCaption, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, -1)
+                                        zi = New ValueCaption(0, CType(MainIndex, Int32), rectOriginal.Left - lenCaption, CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), Etiqueta, sngExtentAngle, CType(x * 0.8 + rectOriginal.Left + rectOriginal.Width / 2, Single), CType(y * 0.8 + rectOriginal.Top + rectOriginal.Height / 2, Single), 0, -1)
                                     End If
                             End Select
                             ' The clickable zone is the wedge of the top face.

@@ -17,7 +17,7 @@ Partial Public Class Super2d3dGraph
     Implements ICloneable
 
     Public Sub SampleChart(ByVal chartStyleIndex As Integer)
-        Dim remainingQuantity As Integer
+        Dim sampleIndex As Integer
 
         ' Automatic refresh is switched off so the many property sets below do not each
         ' repaint. It is restored at the end and followed by a single refresh.
@@ -27,12 +27,12 @@ Partial Public Class Super2d3dGraph
         If chartStyleIndex < 0 Then
             ' Rnd() is below 1, so this gives 0 to 19, one of the 20 cases below. Any negative
             ' index picks at random.
-            remainingQuantity = CInt(Int(Rnd() * 20))
+            sampleIndex = CInt(Int(Rnd() * 20))
         Else
-            remainingQuantity = chartStyleIndex Mod 20
+            sampleIndex = chartStyleIndex Mod 20
         End If
 
-        Select Case remainingQuantity
+        Select Case sampleIndex
             Case 0 : Style = STYLE2D3D.STYLE2D_ACUM
             Case 1 : Style = STYLE2D3D.STYLE2D_ACUM_FIXED
             Case 2 : Style = STYLE2D3D.STYLE2D_BAR
@@ -116,7 +116,7 @@ Partial Public Class Super2d3dGraph
     Public Sub Animate()
         ' Styles valued 120 or more are rotated as a surface with a 0.1 radian step, about 63
         ' frames per turn. The others use a step of 2.
-        If CInt(m_lngStyle) >= 120 Then
+        If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
             Animate(0.1F)
         Else
             Animate(2.0F)
@@ -124,12 +124,11 @@ Partial Public Class Super2d3dGraph
     End Sub
     Public Sub Animate(ByVal stepping As Single)
         ValidateParameters()
-        If CInt(m_lngStyle) >= 120 Then
+        If m_lngStyle >= STYLE2D3D.STYLE3D_XYZ_SCATTER Then
             m_AnimateXYZ(stepping)
         Else
             ' Rise and wave are chosen with equal chance.
-            Dim randomValue As Single = Rnd()
-            If randomValue <= 0.5 Then
+            If Rnd() <= 0.5 Then
                 m_AnimateOne(0, 100, STYLEANIMATION.STYLEANIMATION_RISE, stepping)
             Else
                 m_AnimateOne(0, 100, STYLEANIMATION.STYLEANIMATION_WAVE, stepping)
