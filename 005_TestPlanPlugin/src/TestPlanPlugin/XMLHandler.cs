@@ -188,20 +188,11 @@ namespace TestPlanPlugin
         public static void SaveTestPlan(ObservableCollection<TestCase> plan, string filepath)
         {
             // The plan is written whether or not the file already exists, and File.Create
-            // truncates an existing file before writing.
+            // truncates an existing file before writing. A failure reaches the caller.
+            XmlSerializer s = new XmlSerializer(typeof(ObservableCollection<TestCase>));
+            using (FileStream writer = File.Create(filepath))
             {
-                try
-                {
-                    XmlSerializer s = new XmlSerializer(typeof(ObservableCollection<TestCase>));
-                    using (FileStream writer = File.Create(filepath))
-                    {
-                        s.Serialize(writer, plan);
-                    }
-                }
-                catch
-                {
-                    throw;
-                }
+                s.Serialize(writer, plan);
             }
         }
 
