@@ -789,11 +789,7 @@ namespace NPTGUI
                 DialogResult res = MessageBox.Show("You are trying to enable Tx when 'Cal Mode' is turned ON. If the cal test setup is conducted, you might feed the sig gen with reverse power from DUT." + Environment.NewLine
                     +" Are you sure you want to Continue ?", "Sig Gen reverse power warning", MessageBoxButtons.YesNo);
 
-                if (res == DialogResult.Yes)
-                {
-                    // Continue with the remaining checks.
-                }
-                else if (res == DialogResult.No)
+                if (res == DialogResult.No)
                 {
                     return false;
                 }
