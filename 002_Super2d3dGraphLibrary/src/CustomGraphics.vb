@@ -58,7 +58,9 @@ Public Class CustomGraphics
         _g.FillRectangle(brush, r)
     End Sub
     Public Sub DrawString(ByVal text As String, ByVal font As Font, ByVal brush As SolidBrush, ByVal x As Integer, ByVal y As Integer)
-        DrawString(text, font, brush, x, y, New StringFormat())
+        Using sf As New StringFormat()
+            DrawString(text, font, brush, x, y, sf)
+        End Using
     End Sub
     Public Sub DrawString(ByVal text As String, ByVal font As Font, ByVal brush As SolidBrush, ByVal rf As RectangleF, ByVal sf As StringFormat)
         If _svgMode Then
@@ -163,11 +165,14 @@ Public Class CustomGraphics
         _g.TranslateTransform(dx, dy)
     End Sub
     ''' <summary>
-    ''' Only the flag is cleared, and the stored angle and offset remain. A later RotateTransform on
-    ''' its own is recorded together with the last offset stored before this reset.
+    ''' The flag, the stored angle and the stored offset are all cleared. A later RotateTransform on
+    ''' its own is recorded without any offset stored before this reset.
     ''' </summary>
     Public Sub ResetTransform()
         _transform = False
+        _angle = 0
+        _dx = 0
+        _dy = 0
         _g.ResetTransform()
     End Sub
     Public ReadOnly Property g() As Graphics
@@ -216,8 +221,10 @@ Public Class CustomGraphics
         ' Only the bounds of the path are passed on, so the recorder draws its own rounded
         ' corners. The corner shape in p is used only on screen.
         If _svgMode Then _svg.DrawRectangleRounded(borderColor, backColor, p.GetBounds())
-        _g.FillPath(New SolidBrush(backColor), p)
-        _g.DrawPath(New Pen(borderColor), p)
+        Using backBrush As New SolidBrush(backColor), borderPen As New Pen(borderColor)
+            _g.FillPath(backBrush, p)
+            _g.DrawPath(borderPen, p)
+        End Using
     End Sub
     Public Sub FillHorizontalRoundedRectangle(ByVal pen As Pen, ByVal brush As LinearGradientBrush, ByVal p As GraphicsPath)
         If _svgMode Then _svg.DrawRectangleRounded(pen, brush, p.GetBounds())
