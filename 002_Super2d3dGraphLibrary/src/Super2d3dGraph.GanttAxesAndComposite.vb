@@ -111,7 +111,7 @@ Partial Public Class Super2d3dGraph
 		End If
 
 		intAltoXAxisItems = 0
-		If m_blnXAxis And UBound(m_arrItemsLegend, 1) > 0 Then
+		If m_blnXAxis And UBound(m_arrItemsLegend, 1) >= 0 Then
 			szText = _g.MeasureString(m_arrItemsLegend(0), m_XAxisValuesFont)
 			intAltoXAxisItems = CInt(szText.Height)
 			If m_blnXAxisLabelsRotated90 Then
@@ -171,12 +171,16 @@ Partial Public Class Super2d3dGraph
 							End If
 							If m_WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_BANDS Then
 								rectBand = Rectangle.FromLTRB(r.Left, CInt(r.Bottom - (i + 1) * r.Height / lngNumSeries), r.Right, CInt(sngY))
-								_g.FillRectangle(New SolidBrush(colBand), rectBand)
+								Using brBand As New SolidBrush(colBand)
+									_g.FillRectangle(brBand, rectBand)
+								End Using
 							Else
 								For j = 0 To m_lngNumX - 1
 									sngX = r.Left + j * sngAnchoDivision
 									rectCell = Rectangle.FromLTRB(CInt(sngX), CInt(r.Bottom - (i + 1) * r.Height / lngNumSeries), CInt(r.Left + (j + 1) * sngAnchoDivision), CInt(sngY))
-									_g.FillRectangle(New SolidBrush(colBand), rectCell)
+									Using brCell As New SolidBrush(colBand)
+										_g.FillRectangle(brCell, rectCell)
+									End Using
 									' Picks the colour for the next cell from (j + i) parity.
 									' Cells alternate along a row, and each row starts with the
 									' opposite colour of the row below, so the cells form a
@@ -276,8 +280,8 @@ Partial Public Class Super2d3dGraph
 					' Each label date is interpolated in ticks: label i sits at min + i * range /
 					' dividers. For a one-day range (864,000,000,000 ticks) and 10 dividers,
 					' labels step by 86,400,000,000 ticks, which is 2.4 hours.
-					dtmLabel = CDate(New DateTime(CLng(lngMinTicks + i * lngRangoTicks / intNumDividersX)).ToString(XAxisNumericFormat))
-					szLabel = _g.MeasureString(CStr(dtmLabel), m_XAxisValuesFont)
+					dtmLabel = New DateTime(CLng(lngMinTicks + i * lngRangoTicks / intNumDividersX))
+					szLabel = _g.MeasureString(dtmLabel.ToString(XAxisNumericFormat), m_XAxisValuesFont)
 					intAnchoLabel = CInt(szLabel.Width + 10)
 					intAltoLabel = CInt(szLabel.Height)
 					intAnchoLabel = Math.Min(m_intXAxisHeight, intAnchoLabel)
@@ -288,13 +292,13 @@ Partial Public Class Super2d3dGraph
 					_g.RotateTransform(270)
 					_g.TranslateTransform(rectText.Left - intAltoLabel / 2, rectText.Top + intAnchoLabel, MatrixOrder.Append)
 					rectText = New RectangleF(0, 0, rectText.Width, rectText.Height)
-					_g.DrawString(CStr(dtmLabel), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rectText, sfXAxisItems)
+					_g.DrawString(dtmLabel.ToString(XAxisNumericFormat), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rectText, sfXAxisItems)
 					_g.ResetTransform()
 				Next
 			ElseIf m_blnXAxisLabelsRotated Then
 				For i = 0 To intNumDividersX
-					dtmLabel = CDate(New DateTime(CLng(lngMinTicks + i * lngRangoTicks / intNumDividersX)).ToString(XAxisNumericFormat))
-					szLabel = _g.MeasureString(CStr(dtmLabel), m_XAxisValuesFont)
+					dtmLabel = New DateTime(CLng(lngMinTicks + i * lngRangoTicks / intNumDividersX))
+					szLabel = _g.MeasureString(dtmLabel.ToString(XAxisNumericFormat), m_XAxisValuesFont)
 					intAnchoLabel45 = CInt(szLabel.Width + 10)
 					intAltoLabel45 = CInt(szLabel.Height + 100)
 					' Moves the box left and down by width / 1.4142 so that after the -45 degree
@@ -303,7 +307,7 @@ Partial Public Class Super2d3dGraph
 					_g.RotateTransform(-45)
 					_g.TranslateTransform(rectText.Left, rectText.Top, MatrixOrder.Append)
 					rectText = New RectangleF(0, 0, rectText.Width, rectText.Height)
-					_g.DrawString(CStr(dtmLabel), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rectText, sfXAxisItems)
+					_g.DrawString(dtmLabel.ToString(XAxisNumericFormat), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rectText, sfXAxisItems)
 					_g.ResetTransform()
 				Next
 			Else
@@ -312,10 +316,10 @@ Partial Public Class Super2d3dGraph
 				' Horizontal labels go on every second division to limit overlap. With 10
 				' divisions that gives 6 labels, at 0, 2, ..., 10.
 				For i = 0 To intNumDividersX Step 2
-					dtmLabel = CDate(New DateTime(CLng(lngMinTicks + i * lngRangoTicks / intNumDividersX)).ToString(m_XAxisNumericFormat))
-					sngAnchoLabel = Math.Max(sngOffsetX, _g.MeasureString(CStr(dtmLabel), m_XAxisValuesFont).Width)
+					dtmLabel = New DateTime(CLng(lngMinTicks + i * lngRangoTicks / intNumDividersX))
+					sngAnchoLabel = Math.Max(sngOffsetX, _g.MeasureString(dtmLabel.ToString(m_XAxisNumericFormat), m_XAxisValuesFont).Width)
 					rectText = New RectangleF(r.Left + i * sngAnchoDivision + sngOffsetX / 2 - sngAnchoLabel / 2, r.Bottom + 10, sngAnchoLabel, 250)
-					_g.DrawString(CStr(dtmLabel), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rectText, sfXAxisItems)
+					_g.DrawString(dtmLabel.ToString(m_XAxisNumericFormat), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rectText, sfXAxisItems)
 				Next
 			End If
 		End If
