@@ -158,7 +158,7 @@ Partial Public Class Super2d3dGraph
                 For intI = UBound(m_arrLegendCaptions) To 0 Step -1
                     'draw legend symbol
                     Dim rectangle2 As New Drawing.Rectangle(r.Left + 5, lngY, m_intLegendHeight, m_intLegendHeight)
-                    _g.FillRectangle(m_arrLegendColors(intI), rectangle2)
+                    If Not m_arrLegendColors(intI) Is Nothing Then _g.FillRectangle(m_arrLegendColors(intI), rectangle2)
                     _g.DrawRectangle(p, rectangle2)
                     'draw legend
                     r5 = New RectangleF(r.Left + m_intLegendHeight + 10, lngY, r.Width, m_intLegendHeight + 10)
@@ -171,7 +171,7 @@ Partial Public Class Super2d3dGraph
                 For intI = 0 To UBound(m_arrLegendCaptions)
                     'draw legend symbol
                     Dim rectangle2 As New Drawing.Rectangle(r.Left + 5, lngY, m_intLegendHeight, m_intLegendHeight)
-                    _g.FillRectangle(m_arrLegendColors(intI), rectangle2)
+                    If Not m_arrLegendColors(intI) Is Nothing Then _g.FillRectangle(m_arrLegendColors(intI), rectangle2)
                     _g.DrawRectangle(p, rectangle2)
                     'draw legend
                     r5 = New RectangleF(r.Left + m_intLegendHeight + 10, lngY, r.Width, m_intLegendHeight + 10)
@@ -182,6 +182,7 @@ Partial Public Class Super2d3dGraph
         Catch ex As Exception
             'Ignore generated error.
         End Try
+        boldfont.Dispose()
 
     End Sub
 
@@ -258,8 +259,8 @@ Partial Public Class Super2d3dGraph
 
                 'draw legend symbol
                 Dim rectangle2 As New Rectangle(lngX, rect3.Top + rect3.Height / 2 - m_intLegendHeight / 2, m_intLegendHeight, m_intLegendHeight)
-                _g.FillRectangle(m_arrLegendColors(lngI), rectangle2)
-                _g.DrawRectangle(New Pen(Color.Black), rectangle2)
+                If Not m_arrLegendColors(lngI) Is Nothing Then _g.FillRectangle(m_arrLegendColors(lngI), rectangle2)
+                _g.DrawRectangle(Pens.Black, rectangle2)
                 'draw legend
                 rect3 = New RectangleF(lngX + m_intLegendHeight + 5, rect3.Top, lngW, CInt(rect3.Height))
                 _g.DrawString(m_arrLegendCaptions(lngI), m_LegendFont, New SolidBrush(m_LegendColor), rect3, bl)
@@ -293,9 +294,9 @@ Partial Public Class Super2d3dGraph
         '********************************************************************************************/
         Dim lngI As Long, lngW, lngX As Long
 
-        ' Item captions are measured only when this instance has item legends enabled and is a
+        ' Item captions are measured only when the given chart has item legends enabled and is a
         ' pie; otherwise the given chart's series captions are measured.
-        If m_blnItemsLegend And IsPie Then
+        If chart.ShowItemsLegend And chart.IsPie Then
             For lngI = 0 To UBound(chart.ItemsLegend)
                 lngX = CLng(_g.MeasureString(chart.m_arrItemsLegend(lngI), m_LegendFont).Width)
                 If lngX > lngW Then lngW = lngX
