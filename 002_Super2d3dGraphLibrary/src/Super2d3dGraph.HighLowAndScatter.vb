@@ -76,12 +76,16 @@ Partial Public Class Super2d3dGraph
 
                     'now draw this rectangle after calculating it
                     r2 = New Rectangle(CInt(sngThisX + sngRectWidth / 2 - m_sngCalcThickness(sngRectWidth) / 2), CInt(sngBaseY - sngPointY2), CInt(m_sngCalcThickness(sngRectWidth)), CInt(sngHighGap))
-                    _g.FillRectangle(New Drawing2D.LinearGradientBrush(r2, leftColorEnd, leftColorStart, LinearGradientMode.Vertical), r2)
+                    Using br As New Drawing2D.LinearGradientBrush(r2, leftColorEnd, leftColorStart, LinearGradientMode.Vertical)
+                        _g.FillRectangle(br, r2)
+                    End Using
                     m_DrawRectShadow(r2, rightColorStart, rightColorEnd)
 
-                    'increment X
-                    sngThisX = sngThisX + sngSeriesOffset
                 Catch ex As Exception
+                Finally
+                    'increment X
+                    lngListIndex = lngListIndex + 1
+                    sngThisX = sngThisX + sngSeriesOffset
                 End Try
             Next objData
             'endwhile
@@ -133,10 +137,11 @@ Partial Public Class Super2d3dGraph
                         objCaption.AddZoneRectangle(r2)
                         m_vcc.AddCaption(objCaption)
                     End If
+                Catch ex As Exception
+                Finally
                     'increment X
                     lngListIndex = lngListIndex + 1
                     sngThisX = sngThisX + sngSeriesOffset
-                Catch ex As Exception
                 End Try
             Next objData
         Next x 'end
@@ -289,12 +294,17 @@ Partial Public Class Super2d3dGraph
                             myPen.Width = m_arrSeriesLineStyle(intIndex1).Width
                             ' Draw the line
                             _g.DrawLine(myPen, sngPastX, sngPastY, sngThisX, sngCurrentY)
+                            myPen.Dispose()
+                            ' Screen Y grows downwards, so a rising point has the smaller Y.
+                            Dim blnRising As Boolean = sngCurrentY < sngPastY
                             sngPastX = sngThisX
                             sngPastY = sngCurrentY
 
                             If m_blnShowValues Or m_blnHotSpots Then
                                 Dim v As ValueCaption
-                                If sngPastY < sngCurrentY Then
+                                ' As in the line graph, a rising point gets its caption above
+                                ' and a falling or level one below.
+                                If blnRising Then
                                     v = New ValueCaption(intIndex1, k, sngThisX, sngCurrentY - 10, CStr(objData(1)), sngThisX, sngCurrentY)
                                 Else
                                     v = New ValueCaption(intIndex1, k, sngThisX, sngCurrentY + 15, CStr(objData(1)), sngThisX, sngCurrentY)
@@ -325,7 +335,7 @@ Partial Public Class Super2d3dGraph
                     Try
                         sngThisX = CSng((((objData(0).Ticks - m_XAxisMinDateTime.Ticks) / lngRangeX) * r.Width) + r.Left)
                         sngCurrentY = CSng(lngMiddleY - ((((objData(1) - m_dblSeriesMinY) / m_dblSeriesRangeY) * r.Height) - (m_dblSeriesMiddleY / m_dblSeriesRangeY) * r.Height))
-                        m_DrawPoint(sngThisX, sngCurrentY, intIndex1)
+                        If objData(1) IsNot Nothing Then m_DrawPoint(sngThisX, sngCurrentY, intIndex1)
                     Catch ex As Exception
                     End Try
                 Next objData
