@@ -107,6 +107,8 @@ Partial Public Class Super2d3dGraph
                             brhShadow.SurroundColors = New Color() {BeginningColorShadow}
                             brhShadow.CenterColor = EndColorShadow
                             _g.FillBubble(brhShadow, rectEShadow)
+                            brhShadow.Dispose()
+                            phShadow.Dispose()
                         End If
                         ph = New GraphicsPath
                         ph.AddEllipse(rectE)
@@ -118,13 +120,19 @@ Partial Public Class Super2d3dGraph
                         brh.SurroundColors = New Color() {BeginningColor}
                         brh.CenterColor = EndColor
                         _g.FillBubble(brh, rectE)
+                        brh.Dispose()
+                        ph.Dispose()
                     Else
-                        _g.FillBubble(New SolidBrush(Color.White), rectE)
+                        Using sb As New SolidBrush(Color.White)
+                            _g.FillBubble(sb, rectE)
+                        End Using
                     End If
 
                     ' A faint outline with alpha 32 keeps white or pale bubbles visible against
                     ' the background.
-                    _g.DrawEllipse(New Pen(Color.FromArgb(32, 0, 0, 0)), rectE)
+                    Using pn As New Pen(Color.FromArgb(32, 0, 0, 0))
+                        _g.DrawEllipse(pn, rectE)
+                    End Using
 
                     ' Add value or captions de la serie
                     If m_blnShowValues Or m_blnHotSpots Then
@@ -276,6 +284,7 @@ Partial Public Class Super2d3dGraph
                         br = New LinearGradientBrush(rect, BeginningColor, EndColor, LinearGradientMode.Vertical)
                         _g.FillRectangle(br, rect)
                         _g.DrawRectangle(m_arrSeriesBorderStyle(i), rect)
+                        br.Dispose()
 
                         ' Add value or captions de la serie
                         If m_blnShowValues Or m_blnHotSpots Then
@@ -392,21 +401,22 @@ Partial Public Class Super2d3dGraph
                     m_CalculateColorRampFromItem(i, j, BeginningColor, EndColor, BeginningColorShadow, EndColorShadow, True, 0.2F)
                     If (m_dblSeriesMaxYAcum <> 0) Then
                         cant = (Math.Abs(o) / m_dblSeriesMaxYAcum) * r.Height
-                        ' Unlike the share graph, the running top is only lowered for a segment
-                        ' that was actually drawn.
+                        ' As in the share graph, the running top is lowered for every segment,
+                        ' drawn or not.
                         If CInt(cant) > 0 Then
                             rect = New Rectangle(CInt(x), CInt(r.Bottom - arrAcum(j)), CInt(sngBarThickness), CInt(cant))
                             br = New LinearGradientBrush(rect, BeginningColor, EndColor, LinearGradientMode.Vertical)
                             _g.FillRectangle(br, rect)
                             _g.DrawRectangle(m_arrSeriesBorderStyle(i), rect)
+                            br.Dispose()
                             ' Add value or captions de la serie
                             If m_blnShowValues Or m_blnHotSpots Then
                                 vco = New ValueCaption(i, j, CInt(x + (sngBarThickness / 2)), CInt(r.Bottom - arrAcum(j) + (cant / 2)), CDbl(Math.Abs(CSng(o))))
                                 vco.AddZoneRectangle(rect)
                                 m_vcc.AddCaption(vco)
                             End If
-                            arrAcum(j) -= cant
                         End If
+                        arrAcum(j) -= cant
                     End If
                     x += sngBarWidth
                 Catch
