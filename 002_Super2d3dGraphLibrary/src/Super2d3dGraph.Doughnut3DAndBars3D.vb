@@ -176,9 +176,13 @@ Partial Public Class Super2d3dGraph
                           ' Zone 0 is the top face and takes the b to d ramp; the lower layers
                           ' form the side and take c to e.
                           If intZone <= 0 Then
-                              _g.FillPath(New System.Drawing.Drawing2D.LinearGradientBrush(recRect, b, d, System.Drawing.Drawing2D.LinearGradientMode.Vertical), subPath)
+                              Using brush As New System.Drawing.Drawing2D.LinearGradientBrush(recRect, b, d, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
+                                  _g.FillPath(brush, subPath)
+                              End Using
                           Else
-                              _g.FillPath(New System.Drawing.Drawing2D.LinearGradientBrush(recRect, c, e, System.Drawing.Drawing2D.LinearGradientMode.Vertical), subPath)
+                              Using brush As New System.Drawing.Drawing2D.LinearGradientBrush(recRect, c, e, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
+                                  _g.FillPath(brush, subPath)
+                              End Using
                           End If
 
 
@@ -203,7 +207,7 @@ Partial Public Class Super2d3dGraph
                               sngX = CSng(xx * (recRect.Width / 2 + 10))
                               tt = Math.Sin(CDbl(sngStartingAngle - sngSweep / 2) * Math.PI / 180)
                               sngY = CSng(tt * (recRect.Height / 2 + 10))
-                              dblValue = CSng(Math.Abs(enume.Current) / Me.m_dblSeriesRangeSumY(0))
+                              dblValue = CSng(Math.Abs(enume.Current) / Me.m_dblSeriesRangeSumY(intSerie))
 
                               If (UBound(m_arrItemsLegend) >= lngItem) Then
                                   strItem = m_arrItemsLegend(CInt(lngItem))
@@ -251,6 +255,8 @@ Partial Public Class Super2d3dGraph
                               vc.AddZonePath(subPath)
                               m_vcc.AddCaption(vc)
 
+                          Else
+                              subPath.Dispose()
                           End If
                       End If
 
