@@ -43,6 +43,7 @@ Partial Public Class Super2d3dGraph
                     objImageAttributes.SetColorMatrix(objColorMatrix, Drawing.Imaging.ColorMatrixFlag.Default, Drawing.Imaging.ColorAdjustType.Bitmap)
 
                     _g.g.DrawImage(m_GridBackgroundImage, r, 0, 0, m_GridBackgroundImage.Width, m_GridBackgroundImage.Height, GraphicsUnit.Pixel, objImageAttributes)
+                    objImageAttributes.Dispose()
 
 
                 Else
