@@ -181,7 +181,7 @@ Partial Public Class Super2d3dGraph
             _g.DrawRectangle(New Pen(Color.Black), rectLegend)
 
             ' The loop stops at whichever runs out first: the legend names or the visible columns.
-            For i = 0 To Math.Min(UBound(m_arrItemsLegend), numxvisible - 1)
+            For i = m_DataTableStartIndex_CurrentValue To Math.Min(UBound(m_arrItemsLegend), m_DataTableLastIndex_CurrentValue)
 
                 If m_blnIsPie Then
                     rectInside1 = New Rectangle(x0 + 5, lngY0 + 5, CellHeight - 10, CellHeight - 10)
@@ -259,6 +259,7 @@ Partial Public Class Super2d3dGraph
                                 Dim cf2 As Font
                                 cf2 = New Font(m_DataTableFont, FontStyle.Bold)
                                 _g.DrawString(strCell, cf2, New SolidBrush(Color.Blue), rectInside, aF)
+                                cf2.Dispose()
                                 _g.DrawRectangle(New Pen(Color.Black, 2), rectInside1)
 
                             ElseIf (valorCell <= ChartThis.SeriesMinY) And ChartThis.MarkLowest Then
@@ -267,6 +268,7 @@ Partial Public Class Super2d3dGraph
                                 Dim cf2 As Font
                                 cf2 = New Font(m_DataTableFont, FontStyle.Bold)
                                 _g.DrawString(strCell, cf2, New SolidBrush(Color.Yellow), rectInside, aF)
+                                cf2.Dispose()
                                 _g.DrawRectangle(New Pen(Color.Black, 2), rectInside1)
 
                             Else
@@ -455,7 +457,7 @@ Partial Public Class Super2d3dGraph
                 ' disegna il nome
                 rectCell = New RectangleF(rectInside.Left + 5, lngY0, r.Width, CellHeight)
                 _g.DrawString(m_arrItemsLegend(j - 1), m_DataTableFont, New SolidBrush(m_DataTableColor), rectCell, s)
-                x0 = y0 + intLegendKeyWidth + CellHeight
+                x0 = y0 + 15 + intLegendKeyWidth + CellHeight
 
                 rectCell = New RectangleF(x0, lngY0, lngDeltaX, CellHeight)
                 ' Each item of the first series is an array holding the start date at 0, the end
@@ -518,6 +520,8 @@ Partial Public Class Super2d3dGraph
             pthGrBrush.WrapMode = Drawing.Drawing2D.WrapMode.Clamp
 
             _g.FillBlurredPath(pthGrBrush, path)
+            pthGrBrush.Dispose()
+            path.Dispose()
         Else
             ' The gradient runs vertically, c1 at the top and c2 at the bottom.
             _g.FillRectangle(New Drawing.Drawing2D.LinearGradientBrush(rectRect, c1, c2, Drawing.Drawing2D.LinearGradientMode.Vertical), rectRect)
