@@ -131,12 +131,16 @@ Partial Public Class Super2d3dGraph
                 Else
                     rectLabelValue = New RectangleF(CSng(lngYAxisX - ((r.Width / m_lngNumDividersY) / 2)), r.Bottom + 10, CSng(r.Width / m_lngNumDividersY), 20)
                 End If
-                _g.DrawString(sngValue.ToString(m_YAxisNumericFormat), m_YAxisValuesFont, New SolidBrush(m_YAxisColor), rectLabelValue, sfAxisX)
+                Using brushLabel As New SolidBrush(m_YAxisColor)
+                    _g.DrawString(sngValue.ToString(m_YAxisNumericFormat), m_YAxisValuesFont, brushLabel, rectLabelValue, sfAxisX)
+                End Using
                 ' Reset after every label, rotated or not, so the next label and the bars start
                 ' from an untransformed origin.
                 _g.ResetTransform()
             Next lngX
         End If
+
+        penYAxisTicks.Dispose()
 
         ' The Y-label pass may have left Far alignment, so the row labels start again from
         ' centred.
@@ -253,10 +257,10 @@ Partial Public Class Super2d3dGraph
                             End If
                         End If
 
+                    Catch BoundaryException As System.Exception
+                    Finally
                         intNumItems = intNumItems + 1
                         sngCurrentX = sngCurrentX + dblXAxisTick
-
-                    Catch BoundaryException As System.Exception
                     End Try
                 Next
 
@@ -296,14 +300,18 @@ Partial Public Class Super2d3dGraph
                             ' The dark colour always sits at the outer tip: at the left end of
                             ' left-pointing bars and at the right end of right-pointing ones. The
                             ' shadow calls swap their colours the same way.
-                            _g.FillRectangle(New LinearGradientBrush(rectElement, colorEndDark, colorEnd, LinearGradientMode.Horizontal), rectElement)
+                            Using brushBar As New LinearGradientBrush(rectElement, colorEndDark, colorEnd, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(brushBar, rectElement)
+                            End Using
                         Else
                             'Generate the rectangle AND paint the bars from left to rigth
                             If dblColorEnd = 0 Then dblColorEnd = 1
                             ' A zero value is widened to 1 px so the bar, its border and its hover
                             ' zone still exist.
                             rectElement = New Rectangle(lngXAxisX, sngCurrentX, dblColorEnd, sngThickness)
-                            _g.FillRectangle(New LinearGradientBrush(rectElement, colorEnd, colorEndDark, LinearGradientMode.Horizontal), rectElement)
+                            Using brushBar As New LinearGradientBrush(rectElement, colorEnd, colorEndDark, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(brushBar, rectElement)
+                            End Using
                         End If
 
                         _g.DrawRectangle(Me.m_arrSeriesBorderStyle(lngX), rectElement)
@@ -326,13 +334,12 @@ Partial Public Class Super2d3dGraph
 
                     End If
 
-                    ' These increments sit inside the Try. An item that throws is skipped without
-                    ' advancing, so the next item is drawn in that row and takes that index. A
-                    ' Nothing item still advances and leaves its row empty.
+                Catch BoundaryException As System.Exception
+                Finally
+                    ' An item that throws still advances here, so later items keep their own rows
+                    ' and indices. A Nothing item also advances and leaves its row empty.
                     intNumItems = intNumItems + 1
                     sngCurrentX = sngCurrentX + dblXAxisTick
-
-                Catch BoundaryException As System.Exception
                 End Try
             Next
 
@@ -551,10 +558,10 @@ Partial Public Class Super2d3dGraph
 
                         End If
 
+                    Catch BoundaryException As System.Exception
+                    Finally
                         intNumItems = intNumItems + 1
                         sngCurrentX = sngCurrentX + dblXAxisTick
-
-                    Catch BoundaryException As System.Exception
                     End Try
                 Next objItem
 
@@ -587,7 +594,9 @@ Partial Public Class Super2d3dGraph
                         If sngItemValue < 0 Then
                             'Generate the rectangle for bars from rigth to left.
                             rectElement = New Rectangle(CInt(lngXAxisX + sngItemValue), CInt(sngCurrentX), -sngItemValue, dblThickness)
-                            _g.FillRectangle(New LinearGradientBrush(rectElement, colorEndDark, colorEnd, LinearGradientMode.Horizontal), rectElement)
+                            Using brushBar As New LinearGradientBrush(rectElement, colorEndDark, colorEnd, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(brushBar, rectElement)
+                            End Using
                         Else
                             'Generate the rectangle AND paint the bars from left to rigth.
                             If sngItemValue = 0 Then
@@ -596,7 +605,9 @@ Partial Public Class Super2d3dGraph
                             ' A zero value was widened to 1 px above, so the bar, its border and
                             ' its hover zone still exist.
                             rectElement = New Rectangle(lngXAxisX, CInt(sngCurrentX), sngItemValue, dblThickness)
-                            _g.FillRectangle(New LinearGradientBrush(rectElement, colorEnd, colorEndDark, LinearGradientMode.Horizontal), rectElement)
+                            Using brushBar As New LinearGradientBrush(rectElement, colorEnd, colorEndDark, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(brushBar, rectElement)
+                            End Using
                         End If
 
                         _g.DrawRectangle(Me.m_arrSeriesBorderStyle(lngX), rectElement)
@@ -613,10 +624,10 @@ Partial Public Class Super2d3dGraph
                         End If
                     End If
 
+                Catch BoundaryException As System.Exception
+                Finally
                     intNumItems = intNumItems + 1
                     sngCurrentX = sngCurrentX + dblXAxisTick
-
-                Catch BoundaryException As System.Exception
                 End Try
             Next
         Next lngX
