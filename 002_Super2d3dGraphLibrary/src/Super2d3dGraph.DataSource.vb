@@ -129,6 +129,7 @@ Public Partial Class Super2d3dGraph
     Private Sub DataSourceUpdate(ByVal serie As Integer, ByVal index As Integer, ByVal value As Object)
         If m_DataSource Is Nothing Or m_DataSourceMode = DATASOURCE_SCHEME.NONE Then Exit Sub
 
+        Dim wasUpdating As Boolean = m_blnDataSourceUpdating
         Try
             m_blnDataSourceUpdating = True
 
@@ -145,7 +146,7 @@ Public Partial Class Super2d3dGraph
             End With
         Catch ex As Exception
         Finally
-            m_blnDataSourceUpdating = False
+            m_blnDataSourceUpdating = wasUpdating
         End Try
     End Sub
 
@@ -175,9 +176,11 @@ Public Partial Class Super2d3dGraph
                 End If
 
                 If newCell Then
-                    prevRow = m_DataSource.CurrentCell.RowIndex
-                    prevColumn = m_DataSource.CurrentCell.ColumnIndex
-                    prevValue = currentVal
+                    If m_DataSource.CurrentCell IsNot Nothing Then
+                        prevRow = m_DataSource.CurrentCell.RowIndex
+                        prevColumn = m_DataSource.CurrentCell.ColumnIndex
+                        prevValue = currentVal
+                    End If
 
                     DataSourceReload()
                 End If
@@ -207,8 +210,10 @@ Public Partial Class Super2d3dGraph
                 If Not newCell Then newCell = (Me.m_DataSource.CurrentCell.RowIndex <> prevRow) Or (m_DataSource.CurrentCell.ColumnIndex <> prevColumn)
 
                 If newCell Then
-                    prevRow = m_DataSource.CurrentCell.RowIndex
-                    prevColumn = m_DataSource.CurrentCell.ColumnIndex
+                    If m_DataSource.CurrentCell IsNot Nothing Then
+                        prevRow = m_DataSource.CurrentCell.RowIndex
+                        prevColumn = m_DataSource.CurrentCell.ColumnIndex
+                    End If
                     DataSourceShowSelected()
                 End If
             End If
