@@ -770,11 +770,6 @@ Partial Public Class Super2d3dGraph
         End Get
         Set(ByVal Value As Boolean)
             m_blnShadowSmooth = Value
-            If Value = False Then
-                ' Writes the field directly, so the XAxisLabelsRotated90 setter's side effect
-                ' of clearing the other rotation flag does not run.
-                m_blnXAxisLabelsRotated90 = False
-            End If
             Call Me.m_RefreshGraph(False)
         End Set
     End Property
