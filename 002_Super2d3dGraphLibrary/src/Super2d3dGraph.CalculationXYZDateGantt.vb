@@ -188,11 +188,12 @@ Partial Public Class Super2d3dGraph
 				m_XAxisMaxDateTime = m_XAxisScaleMaximumDateTime
 			End If
 
-			' Only fixed mode replaces the Y extents here. Min-zero mode keeps the scanned
-			' minimum.
+			' Fixed mode replaces the Y extents here. Min-zero mode sets the minimum to zero.
 			If m_YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED Then
 				m_dblSeriesMinY = m_YAxisScaleMinimum
 				m_dblSeriesMaxY = m_YAxisScaleMaximum
+			ElseIf m_YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO Then
+				m_dblSeriesMinY = 0
 			End If
 
 			m_dblSeriesRangeY = Abs(m_dblSeriesMaxY - m_dblSeriesMinY)
