@@ -361,10 +361,11 @@ Partial Public Class Super2d3dGraph
                         '      that the shadow overlays the others. By doing this, it allows the other rectangles to mask the shadow of others
                         Me.m_DrawRectShadow(rect, clrTopShadow, clrBottomShadow)
                     Next
-                    ganttItemPos += 1
-                    seriesPos += 1
                 Catch ex As Exception
                     'On error, skip this item
+                Finally
+                    ganttItemPos += 1
+                    seriesPos += 1
                 End Try
             Next
         Next
@@ -429,10 +430,11 @@ Partial Public Class Super2d3dGraph
                         End If
 
                     Next
-                    ganttItemPos += 1
-                    seriesPos += 1
                 Catch ex As Exception
                     'On error, skip this item
+                Finally
+                    ganttItemPos += 1
+                    seriesPos += 1
                 End Try
 
             Next
