@@ -116,14 +116,18 @@ Public Class ValueCaptionRenderer
                     If vc.RECT.Width Then
                         _g.DrawPath(chart.HotSpotOutlineStyle, vc.PATH)
                     Else
-                        _g.FillEllipse(New SolidBrush(chart.HotSpotOutlineStyle.Color), _
-                            New Rectangle(vc.X_HotSpot - chart.PointSize / 2 - 1, _
-                                          vc.Y_HotSpot - chart.PointSize / 2 - 1, _
-                                          chart.PointSize + 2, chart.PointSize + 2))
-                        _g.DrawEllipse(New Pen(Color.Black), _
-                            New Rectangle(vc.X_HotSpot - chart.PointSize / 2 - 1, _
-                                        vc.Y_HotSpot - chart.PointSize / 2 - 1, _
-                                        chart.PointSize + 2, chart.PointSize + 2))
+                        Using brHot As New SolidBrush(chart.HotSpotOutlineStyle.Color)
+                            _g.FillEllipse(brHot, _
+                                New Rectangle(vc.X_HotSpot - chart.PointSize / 2 - 1, _
+                                              vc.Y_HotSpot - chart.PointSize / 2 - 1, _
+                                              chart.PointSize + 2, chart.PointSize + 2))
+                        End Using
+                        Using pnHot As New Pen(Color.Black)
+                            _g.DrawEllipse(pnHot, _
+                                New Rectangle(vc.X_HotSpot - chart.PointSize / 2 - 1, _
+                                            vc.Y_HotSpot - chart.PointSize / 2 - 1, _
+                                            chart.PointSize + 2, chart.PointSize + 2))
+                        End Using
                     End If
                 End If
             Next
@@ -242,6 +246,7 @@ Public Class ValueCaptionRenderer
                                         m_colVC(j).sngYDisplacementDirection = -1
                                     End If
                                 Else
+                                    px = 0
                                     If vc.sngXDisplacementDirection > 0 Then
                                         px = Rnd() * 10
                                     ElseIf vc.sngXDisplacementDirection < 0 Then
@@ -285,6 +290,7 @@ Public Class ValueCaptionRenderer
                 m_colVC.Item(j).X = m_colVC.Item(j).X_BestSoFar
                 m_colVC.Item(j).Y = m_colVC.Item(j).Y_BestSoFar
             Next
+            f.Dispose()
 
         End If
 
@@ -409,10 +415,15 @@ Public Class ValueCaptionRenderer
                 ' The shadow is drawn first, offset 1 pixel, so the main text lands on top of it.
                 If chart.ValuesStyle = STYLECAPTION.STYLECAPTION_SHADOWED Then
                     rFshadow = New RectangleF(rectF.Left + 1, rectF.Top + 1, rectF.Width, rectF.Height)
-                    _g.DrawString(strValue, f, New SolidBrush(c1), rFshadow, m_sf)
+                    Using brShadow As New SolidBrush(c1)
+                        _g.DrawString(strValue, f, brShadow, rFshadow, m_sf)
+                    End Using
 
                 End If
-                _g.DrawString(strValue, f, New SolidBrush(c2), rectF, m_sf)
+                Using brText As New SolidBrush(c2)
+                    _g.DrawString(strValue, f, brText, rectF, m_sf)
+                End Using
+                f.Dispose()
 
                 If blnHorizontalTextToggle Then _g.ResetTransform()
 
