@@ -24,6 +24,7 @@ Public Class SVG
     End Function
 
     Function GetXml(ByVal scaleToFit As Boolean) As String
+        Dim body As String = xml
         ' Gradient definitions are collected during drawing and written once here, after all body
         ' content and just before the closing tag.
         If gradientBlends.Count > 0 Then
@@ -77,6 +78,7 @@ Public Class SVG
 
         ' The header is prepended here, so xml holds only body content until this point.
         GetXml = svg & xml
+        xml = body
     End Function
 
     'svg requires numbers with a dot as decimal point.
@@ -304,7 +306,8 @@ Public Class SVG
     Sub FillPolygon(ByVal c As Color, ByVal points() As PointF)
         xml &= "<polygon fill=""rgb(" & c.R & "," & c.G & "," & c.B & ")"" points = """
         For i As Integer = 0 To points.Length - 1
-            xml &= points(i).X & "," & points(i).Y & " "
+            xml &= CStr(points(i).X).Replace(",", ".") & "," & _
+            CStr(points(i).Y).Replace(",", ".") & " "
         Next
         xml &= """ />"
     End Sub
@@ -419,13 +422,13 @@ Public Class SVG
 
         ElseIf TypeOf brush Is PathGradientBrush Then
             Dim gb As PathGradientBrush = CType(brush, PathGradientBrush)
-            xml &= "fill:url(#f" & gradientBlends.Count & ");"
             Try
                 Dim colorBlend As Drawing2D.ColorBlend = gb.InterpolationColors
+                xml &= "fill:url(#f" & gradientBlends.Count & ");"
                 gradientBlends.Add(New Object() {colorBlend.Colors, _
                     colorBlend.Positions, gb.Transform.Elements()})
             Catch ex As Exception
-                'ignore
+                xml &= "fill:none;"
             End Try
 
         End If
@@ -465,14 +468,14 @@ Public Class SVG
 
         ' userSpaceOnUse puts cx, cy and r in canvas coordinates, not in the ellipse's bounding
         ' box.
-        xml &= "<defs><radialGradient id=""f" & iterFilter() & """ gradientUnits=""userSpaceOnUse"" " & _
+        xml &= "<defs><radialGradient id=""r" & iterFilter() & """ gradientUnits=""userSpaceOnUse"" " & _
         "cx=""" & x & """ cy=""" & y & """ r=""" & rx & """ fx=""" & fx & _
         """ fy=""" & fy & """><stop offset=""0%"" stop-color=""rgb(" & _
         c.R & "," & c.G & "," & c.B & ")"" /><stop offset=""100%"" stop-color=""rgb(" & _
         surr.R & "," & surr.G & "," & surr.B & _
         ")"" /></radialGradient></defs>"
 
-        xml &= "<ellipse fill=""url(#f" & _iter & ")"" cx=""" & x & _
+        xml &= "<ellipse fill=""url(#r" & _iter & ")"" cx=""" & x & _
         """ cy=""" & y & """ rx=""" & rx & """ ry=""" & ry & """ />"
     End Sub
 
