@@ -47,6 +47,10 @@ Partial Public Class ChartTests
         Dim cast As Boolean = chart.CastShadows
         Entry(chart.ContextMenu, "Shadows", "Cast shadows").PerformClick()
         Assert.Equal(Not cast, chart.CastShadows)
+        ' Smooth shadows leave the label rotation alone.
+        chart.XAxisLabelsRotated90 = True
+        Entry(chart.ContextMenu, "Shadows", "Smooth").PerformClick()
+        Assert.True(chart.XAxisLabelsRotated90)
         ' The menu follows the language and lists the styles that take the data's points.
         chart.BuiltinDialogLanguage = LANGUAGE.LANG_SPANISH
         Entry(chart.ContextMenu, "Paredes", "Ocultas").PerformClick()

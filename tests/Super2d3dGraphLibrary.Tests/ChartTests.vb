@@ -88,8 +88,7 @@ Public Class ChartTests
         Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_COLUMN, Values(10.0, 30.0, 20.0, 40.0))
         Dim svg As String = chart.CreateSVG(True)
         ' Each item's label is centred on its column's caption.
-        Dim captions As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
-        For Each vc As ValueCaption In captions
+        For Each vc As ValueCaption In Captions(chart)
             Dim label As String = Regex.Match(svg, "<text x=""([\d.]+)""[^>]*>" & chart.ItemsLegend(vc.itemIndex) & "</text>").Groups(1).Value
             Assert.InRange(CSng(Val(label)), vc.X_HotSpot - 2, vc.X_HotSpot + 2)
         Next
@@ -155,6 +154,42 @@ Public Class ChartTests
         sf.AddPoint(-2, 1) : sf.AddPoint(6, 3)
         chart = Draw(STYLE2D3D.STYLE2D_XY, sf.Series(0))
         Assert.Equal(8.0, CDbl(Field(chart, "m_dblSeriesRangeX")))
+        ' Date-time points start the Y axis at zero in min-zero mode too.
+        sf = New SeriesFactory
+        sf.AddDateTimeValue(#1/1/2024#, 4) : sf.AddDateTimeValue(#1/2/2024#, 8)
+        chart = Draw(STYLE2D3D.STYLE2D_XY_LINE_DATETIME, sf.Series(0))
+        chart.YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
+        Assert.Equal(0.0, CDbl(Field(chart, "m_dblSeriesMinY")))
+    End Sub
+
+    Private Shared Function Captions(ByVal chart As Super2d3dGraph) As ValueCaption()
+        Dim all As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
+        Return all.Cast(Of ValueCaption)().ToArray()
+    End Function
+
+    <Fact>
+    Public Sub DateTimeLineCaptionsSitAboveRisingPointsAndBelowFallingOnes()
+        Dim sf As New SeriesFactory
+        Dim day As Date = #1/1/2024#
+        For Each value As Double In New Double() {10, 30, 35, 20, 50}
+            sf.AddDateTimeValue(day, value) : day = day.AddDays(1)
+        Next
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_XY_LINE_DATETIME, sf.Series(0))
+        chart.ShowValues = True
+        chart.RefreshChart()
+        Dim byX As ValueCaption() = Captions(chart).OrderBy(Function(c) c.X_HotSpot).ToArray()
+        Assert.True(byX(1).Y < byX(1).Y_HotSpot)
+        Assert.True(byX(3).Y > byX(3).Y_HotSpot)
+    End Sub
+
+    <Fact>
+    Public Sub DoughnutCaptionsShowTheShareOfTheirOwnRing()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_DOUGHNUT, Values(10.0, 30.0), 2)
+        chart.Series = New ArrayList() {Values(10.0, 30.0), Values(1.0, 1.0)}
+        chart.ShowValues = True
+        chart.RefreshChart()
+        Dim shares As String() = Captions(chart).Select(Function(c) c.Item("")).ToArray()
+        Assert.Equal(2, shares.Count(Function(c) c.EndsWith("(" & 0.5.ToString("p") & ")")))
     End Sub
 
     <Fact>
@@ -176,8 +211,7 @@ Public Class ChartTests
         Dim clicked As New List(Of Integer)
         AddHandler chart.ValueClick, Sub(g As CustomGraphics, serie As Integer, item As Integer) clicked.Add(item)
         ' A click on each point from left to right names the items 1 to 4.
-        Dim captions As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
-        For Each vc As ValueCaption In captions.Cast(Of ValueCaption)().OrderBy(Function(c) c.X_HotSpot)
+        For Each vc As ValueCaption In Captions(chart).OrderBy(Function(c) c.X_HotSpot)
             Dim e As New MouseEventArgs(MouseButtons.Left, 1, CInt(vc.X_HotSpot), CInt(vc.Y_HotSpot), 0)
             GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chart, New Object() {e})
         Next
