@@ -391,15 +391,15 @@ namespace NPTGUI
         }
 
         // Plot new value
-        private void PlotValues(int channelC0, double freqC0, double rssiC0, int markerSizeIndexC0,
-            int channelC1, double freqC1, double rssiC1, int markerSizeIndexC1,
-            int channelC2, double freqC2, double rssiC2, int markerSizeIndexC2,
-            int channelC3, double freqC3, double rssiC3, int markerSizeIndexC3)
+        private void PlotValues(int channelC0, double freqC0, double rssiC0, int markerSizeC0,
+            int channelC1, double freqC1, double rssiC1, int markerSizeC1,
+            int channelC2, double freqC2, double rssiC2, int markerSizeC2,
+            int channelC3, double freqC3, double rssiC3, int markerSizeC3)
         {
             // The X value is a label made of the channel and frequency joined by a newline, so
             // points are placed in arrival order rather than on a numeric axis.
             chart1.Series[seriesName].Points.AddXY(channelC0 + Environment.NewLine + freqC0, rssiC0);
-            if (markerSizeIndexC0 == MARKER_SIZE_3DB_TRANSIENT)
+            if (markerSizeC0 == MARKER_SIZE_3DB_TRANSIENT)
             {
                 // The marker is applied to the last point, the one just added above, so these
                 // lines must stay directly after AddXY.
@@ -407,7 +407,7 @@ namespace NPTGUI
                 chart1.Series[seriesName].Points[chart1.Series[seriesName].Points.Count - 1].MarkerSize = MARKER_SIZE_3DB_TRANSIENT;
                 chart1.Series[seriesName].Points[chart1.Series[seriesName].Points.Count - 1].MarkerStyle = MarkerStyle.Star5;
             }
-            else if (markerSizeIndexC0 == MARKER_SIZE_6DB_TRANSIENT)
+            else if (markerSizeC0 == MARKER_SIZE_6DB_TRANSIENT)
             {
                 chart1.Series[seriesName].Points[chart1.Series[seriesName].Points.Count - 1].MarkerColor = Color.DarkBlue;
                 chart1.Series[seriesName].Points[chart1.Series[seriesName].Points.Count - 1].MarkerSize = MARKER_SIZE_6DB_TRANSIENT;
@@ -453,13 +453,13 @@ namespace NPTGUI
             if (cbDiversity.Checked || ((cbMode.SelectedItem.ToString().Contains("WLAN")) && WLANrxChainMask.ToString() == "3"))
             {
                 chart1.Series[seriesNameC1].Points.AddXY(channelC1 + Environment.NewLine + freqC1, rssiC1);
-                if (markerSizeIndexC1 == MARKER_SIZE_3DB_TRANSIENT)
+                if (markerSizeC1 == MARKER_SIZE_3DB_TRANSIENT)
                 {
                     chart1.Series[seriesNameC1].Points[chart1.Series[seriesNameC1].Points.Count - 1].MarkerColor = Color.DarkBlue;
                     chart1.Series[seriesNameC1].Points[chart1.Series[seriesNameC1].Points.Count - 1].MarkerSize = MARKER_SIZE_3DB_TRANSIENT;
                     chart1.Series[seriesNameC1].Points[chart1.Series[seriesNameC1].Points.Count - 1].MarkerStyle = MarkerStyle.Star5;
                 }
-                else if (markerSizeIndexC1 == MARKER_SIZE_6DB_TRANSIENT)
+                else if (markerSizeC1 == MARKER_SIZE_6DB_TRANSIENT)
                 {
                     chart1.Series[seriesNameC1].Points[chart1.Series[seriesNameC1].Points.Count - 1].MarkerColor = Color.DarkBlue;
                     chart1.Series[seriesNameC1].Points[chart1.Series[seriesNameC1].Points.Count - 1].MarkerSize = MARKER_SIZE_6DB_TRANSIENT;
@@ -501,13 +501,13 @@ namespace NPTGUI
                 if (cbMode.SelectedItem.ToString().Contains("LTE") || cbMode.SelectedItem.ToString().Contains("SUB6"))
                 {
                     chart1.Series[seriesNameC2].Points.AddXY(channelC2 + Environment.NewLine + freqC2, rssiC2);
-                    if (markerSizeIndexC2 == MARKER_SIZE_3DB_TRANSIENT)
+                    if (markerSizeC2 == MARKER_SIZE_3DB_TRANSIENT)
                     {
                         chart1.Series[seriesNameC2].Points[chart1.Series[seriesNameC2].Points.Count - 1].MarkerColor = Color.DarkBlue;
                         chart1.Series[seriesNameC2].Points[chart1.Series[seriesNameC2].Points.Count - 1].MarkerSize = MARKER_SIZE_3DB_TRANSIENT;
                         chart1.Series[seriesNameC2].Points[chart1.Series[seriesNameC2].Points.Count - 1].MarkerStyle = MarkerStyle.Star5;
                     }
-                    else if (markerSizeIndexC2 == MARKER_SIZE_6DB_TRANSIENT)
+                    else if (markerSizeC2 == MARKER_SIZE_6DB_TRANSIENT)
                     {
                         chart1.Series[seriesNameC2].Points[chart1.Series[seriesNameC2].Points.Count - 1].MarkerColor = Color.DarkBlue;
                         chart1.Series[seriesNameC2].Points[chart1.Series[seriesNameC2].Points.Count - 1].MarkerSize = MARKER_SIZE_6DB_TRANSIENT;
@@ -544,13 +544,13 @@ namespace NPTGUI
                     }
 
                     chart1.Series[seriesNameC3].Points.AddXY(channelC3 + Environment.NewLine + freqC3, rssiC3);
-                    if (markerSizeIndexC3 == MARKER_SIZE_3DB_TRANSIENT)
+                    if (markerSizeC3 == MARKER_SIZE_3DB_TRANSIENT)
                     {
                         chart1.Series[seriesNameC3].Points[chart1.Series[seriesNameC3].Points.Count - 1].MarkerColor = Color.DarkBlue;
                         chart1.Series[seriesNameC3].Points[chart1.Series[seriesNameC3].Points.Count - 1].MarkerSize = MARKER_SIZE_3DB_TRANSIENT;
                         chart1.Series[seriesNameC3].Points[chart1.Series[seriesNameC3].Points.Count - 1].MarkerStyle = MarkerStyle.Star5;
                     }
-                    else if (markerSizeIndexC3 == MARKER_SIZE_6DB_TRANSIENT)
+                    else if (markerSizeC3 == MARKER_SIZE_6DB_TRANSIENT)
                     {
                         chart1.Series[seriesNameC3].Points[chart1.Series[seriesNameC3].Points.Count - 1].MarkerColor = Color.DarkBlue;
                         chart1.Series[seriesNameC3].Points[chart1.Series[seriesNameC3].Points.Count - 1].MarkerSize = MARKER_SIZE_6DB_TRANSIENT;
