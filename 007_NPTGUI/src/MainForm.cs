@@ -105,9 +105,9 @@ namespace NPTGUI
                 {
                     // Mono has no kernel32; its console already is the shell's.
                 }
-                // In help mode the parser has already put the usage text in errorString; it is
-                // printed and the constructor returns without touching any control, and
-                // AutoCloseApp_CLI is set so the app closes itself.
+                // In help mode the parser has already put the help or version text in
+                // errorString; it is printed and the constructor returns without touching any
+                // control, and AutoCloseApp_CLI is set so the app closes itself.
                 if (commandLineObj.helpMode)
                 {
                     AutoCloseApp_CLI = true;
@@ -1104,8 +1104,8 @@ namespace NPTGUI
                             // written to the automation log.
                             appExitErrorCode = (int)AppExitErrorCodes.ERROR_INPUT_VALIDATION;
                             LogAutomationError();
-                            // This reads /autocloseapp directly, so on the error path a value such
-                            // as "TRUE" still closes the app, even if it was reported above.
+                            // This reads /autocloseapp directly, with the same test as the setting
+                            // above.
                             if (commandLineObj.autoCloseApp.ToLower().Contains("true"))
                             {
                                 AutoCloseApp_CLI = true;

@@ -111,8 +111,7 @@ namespace NPTGUI
                     using (var fsc = File.OpenRead(file))
                     {
                         mc_result5G = mc_xs.Deserialize(fsc) as List<TechInfo>;
-                        // Extra files still produce a list when the main file is missing or could
-                        // not be read.
+                        // Extra files still produce a list when the main file could not be read.
                         if (mc_result == null)
                         {
                             mc_result = new List<TechInfo>();
