@@ -435,7 +435,7 @@ namespace RALNOZA.ThreeDChartsPlugin
                     if (File.Exists(@"C:\Talvavan\QDART\NPTConfig\NPTAutoPlotConfig.csv"))
                     {
                         string[] plotDisc = null;
-                        string[] YminDesc = null;
+                        string[] rowFields = null;
                         string[] YmaxDesc = null;
                         // The leading "\n" keeps the appended entry on its own line when the file
                         // does not end with a newline.
@@ -511,8 +511,8 @@ namespace RALNOZA.ThreeDChartsPlugin
                                     AggTechYmin.Clear();
                                     VicTechYmax.Clear();
                                     AggTechYmax.Clear();
-                                    YminDesc = line.Split(',');
-                                    foreach (var item in YminDesc)
+                                    rowFields = line.Split(',');
+                                    foreach (var item in rowFields)
                                     {
                                         item.Trim();
                                         if (item.ToUpper().Contains("YMIN"))
@@ -528,27 +528,27 @@ namespace RALNOZA.ThreeDChartsPlugin
                                             var tempArray = item.Split(';');
                                             foreach (var items in tempArray)
                                             {
-                                                var tempiteam = items.Split('=');
-                                                if (tempiteam[0].Contains("YMIN_VIC_"))
+                                                var keyValue = items.Split('=');
+                                                if (keyValue[0].Contains("YMIN_VIC_"))
                                                 {
-                                                    if (tempiteam.Length > 0)
-                                                        VicTechYmin.Add(tempiteam[0].Substring(9).ToUpper(), tempiteam[1]);
+                                                    if (keyValue.Length > 0)
+                                                        VicTechYmin.Add(keyValue[0].Substring(9).ToUpper(), keyValue[1]);
                                                 }
-                                                else if (tempiteam[0].Replace(" ", "").ToUpper() == "YMIN")
+                                                else if (keyValue[0].Replace(" ", "").ToUpper() == "YMIN")
                                                 {
                                                     // A bare YMIN key, compared after removing spaces
                                                     // and upper-casing, becomes the fallback used when
                                                     // no technology key matches.
-                                                    VicTechYmin.Add("ALLOTHERS", tempiteam[1]);
+                                                    VicTechYmin.Add("ALLOTHERS", keyValue[1]);
                                                 }
-                                                if (tempiteam[0].Contains("YMIN_AGG_"))
+                                                if (keyValue[0].Contains("YMIN_AGG_"))
                                                 {
-                                                    if (tempiteam.Length > 0)
-                                                        AggTechYmin.Add(tempiteam[0].Substring(9).ToUpper(), tempiteam[1]);
+                                                    if (keyValue.Length > 0)
+                                                        AggTechYmin.Add(keyValue[0].Substring(9).ToUpper(), keyValue[1]);
                                                 }
-                                                else if(tempiteam[0].Replace(" ", "").ToUpper() == "YMIN")
+                                                else if(keyValue[0].Replace(" ", "").ToUpper() == "YMIN")
                                                 {
-                                                    AggTechYmin.Add("ALLOTHERS", tempiteam[1]);
+                                                    AggTechYmin.Add("ALLOTHERS", keyValue[1]);
                                                 }
                                             }
                                         }
@@ -557,24 +557,24 @@ namespace RALNOZA.ThreeDChartsPlugin
                                             var tempArray = item.Split(';');
                                             foreach (var items in tempArray)
                                             {
-                                                var tempiteam = items.Split('=');
-                                                if (tempiteam[0].Contains("YMAX_VIC_"))
+                                                var keyValue = items.Split('=');
+                                                if (keyValue[0].Contains("YMAX_VIC_"))
                                                 {
-                                                    if (tempiteam.Length > 0)
-                                                        VicTechYmax.Add(tempiteam[0].Substring(9).ToUpper(), tempiteam[1]);
+                                                    if (keyValue.Length > 0)
+                                                        VicTechYmax.Add(keyValue[0].Substring(9).ToUpper(), keyValue[1]);
                                                 }
-                                                else if (tempiteam[0].Replace(" ", "").ToUpper() == "YMAX")
+                                                else if (keyValue[0].Replace(" ", "").ToUpper() == "YMAX")
                                                 {
-                                                    VicTechYmax.Add("ALLOTHERS", tempiteam[1]);
+                                                    VicTechYmax.Add("ALLOTHERS", keyValue[1]);
                                                 }
-                                                if (tempiteam[0].Contains("YMAX_AGG_"))
+                                                if (keyValue[0].Contains("YMAX_AGG_"))
                                                 {
-                                                    if (tempiteam.Length > 0)
-                                                        AggTechYmax.Add(tempiteam[0].Substring(9).ToUpper(), tempiteam[1]);
+                                                    if (keyValue.Length > 0)
+                                                        AggTechYmax.Add(keyValue[0].Substring(9).ToUpper(), keyValue[1]);
                                                 }
-                                                else if(tempiteam[0].Replace(" ", "").ToUpper() == "YMAX")
+                                                else if(keyValue[0].Replace(" ", "").ToUpper() == "YMAX")
                                                 {
-                                                    AggTechYmax.Add("ALLOTHERS", tempiteam[1]);
+                                                    AggTechYmax.Add("ALLOTHERS", keyValue[1]);
                                                 }
                                             }
                                         }
@@ -607,12 +607,12 @@ namespace RALNOZA.ThreeDChartsPlugin
 
                                     // Rows with fewer than four fields, or with an empty name
                                     // among the first four, are skipped without a message.
-                                    if (YminDesc.Length >= 4 && YminDesc[0].Length > 0 && YminDesc[1].Length > 0
-                                        && YminDesc[2].Length > 0 && YminDesc[3].Length > 0)
+                                    if (rowFields.Length >= 4 && rowFields[0].Length > 0 && rowFields[1].Length > 0
+                                        && rowFields[2].Length > 0 && rowFields[3].Length > 0)
                                     {
                                         // for normal plotting, do not pass file name, let the method generate it
                                         AttempToPlotAndSave(fileOrFolderPath, testNameTextBox.Text,
-                                        YminDesc[0], YminDesc[1], YminDesc[2], YminDesc[3],
+                                        rowFields[0], rowFields[1], rowFields[2], rowFields[3],
                                         suffixStr, Ymin, Ymax, plotDisc);
                                     }
                                 }
@@ -1561,10 +1561,10 @@ namespace RALNOZA.ThreeDChartsPlugin
                 // lists all of them.
                 if (selectedAggressorsWithValue.Count == checkedListBox_Aggressors.CheckedItems.Count)
                 {
-                    string selectedBtFreq = FormatChartNameFromAggressorSelection();
-                    if (!string.IsNullOrEmpty(selectedBtFreq))
+                    string chartName = FormatChartNameFromAggressorSelection();
+                    if (!string.IsNullOrEmpty(chartName))
                     {
-                        DataTable tblDm = FilterAssignDataMinerDatasourceToGraph(selectedBtFreq);
+                        DataTable tblDm = FilterAssignDataMinerDatasourceToGraph(chartName);
 
                         // sort dataset before processing
                         DataTable sortedData = new DataTable();
@@ -2012,14 +2012,14 @@ namespace RALNOZA.ThreeDChartsPlugin
         {
             min = 0;
             max = 0;
-            bool bStarted = true;
+            bool isFirst = true;
             foreach (var f in values)
             {
                 float val = f;
-                if (bStarted)
+                if (isFirst)
                 {
                     min = max = val;
-                    bStarted = false;
+                    isFirst = false;
                 }
                 else if (val < min)
                     min = val;
@@ -2085,7 +2085,7 @@ namespace RALNOZA.ThreeDChartsPlugin
 
                 foreach (DataRow row in dt.Rows)
                 {
-                    float i = 0;
+                    float sum = 0;
                     int count = 0;
                     foreach (DataColumn col in dt.Columns)
                     {
@@ -2095,11 +2095,11 @@ namespace RALNOZA.ThreeDChartsPlugin
                             if (float.TryParse(row[col].ToString(), out result))
                             {
                                 count++;
-                                i += result;
+                                sum += result;
                             }
                         }
                     }
-                    row["AVG_RSSI"] = i / count;
+                    row["AVG_RSSI"] = sum / count;
                 }
             }
         }
