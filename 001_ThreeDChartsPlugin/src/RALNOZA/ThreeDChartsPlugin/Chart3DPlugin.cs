@@ -1167,7 +1167,7 @@ namespace RALNOZA.ThreeDChartsPlugin
                     }
                 }
 
-                //Scenarios for having only non aggressor related data in input file, hence disabling checkBox1
+                //Scenarios for having only non aggressor related data in input file
                 if (((isNewFile) && (selectedParams.Count > 0)) || !isNewFile)
                 {
                     String chartTitle = "";
@@ -2342,7 +2342,7 @@ namespace RALNOZA.ThreeDChartsPlugin
                     if (!allParamValues.ContainsKey("Agg2_State"))
                     {
                         isNewFile = false;
-                        //Scenarios for having only non aggressor related data in input file, hence disabling checkBox1
+                        //Scenarios for having only non aggressor related data in input file
                     }
                     else
                     {
@@ -2403,7 +2403,7 @@ namespace RALNOZA.ThreeDChartsPlugin
                         List<string> yAxisParams = new List<string>();
                         // The names are not trimmed, so the list must have no spaces after commas.
                         yAxisParams.AddRange(yAxisParamcomboBox.Text.Split(','));//use all comma separated Y axis params
-                        //for each param folder file, for each yAxisParam initiate plot and save routine (inside GenerateChart)
+                        //for each param folder file, for each yAxisParam plot (GenerateChart), then save (SaveChart)
                         foreach (string file in folderFiles)
                         {
                             txtStatus.Text = "Processing file: " + file;
@@ -2412,7 +2412,7 @@ namespace RALNOZA.ThreeDChartsPlugin
                                 LoadInputDataFromDataminer(new List<string>() { file });
                                 foreach (string yAxis in yAxisParams)
                                 {
-                                    GenerateChart(file, yAxis, yAxis);//also pass yAxis as chartTitleSuffix, for saving unique file names
+                                    GenerateChart(file, yAxis, yAxis);//GenerateChart ignores chartTitleSuffix; the file name below adds yAxis
                                     string batchOutputFolderPath;
                                     if (outputFolderTextBox.Text == "" || outputFolderTextBox.Text == "OutputFolder")
                                         batchOutputFolderPath = inputFolderTextBox.Text;
