@@ -865,7 +865,7 @@ namespace WindowsFormsApplication2
         private bool Process_Gen8_FoldedSpec_Plot(BsvReader BsvReader)
         {
             List<Line> Single_Series;
-            Line temp;
+            Line energyLine;
             string Last_Delimiter;
 
             List<string> str = BsvReader.ReadNextLine();
@@ -889,45 +889,45 @@ namespace WindowsFormsApplication2
                 // Combined mod-1kHz Signal Energy
                 Double_Series_State Double_Series = GetDoubleSeries(BsvReader);
                 Single_Series = Double_Series.Polyline;
-                temp = Single_Series[0];
-                temp.PolyLine_Name = "Combined mod-1kHz Signal Energy";
-                temp.PolyLine_Color_Index = 0;
-                if (temp.xVals.Count > 0)
+                energyLine = Single_Series[0];
+                energyLine.PolyLine_Name = "Combined mod-1kHz Signal Energy";
+                energyLine.PolyLine_Color_Index = 0;
+                if (energyLine.xVals.Count > 0)
                 {
-                    if (temp.X_Min < PlotState.X_Min)
-                        PlotState.X_Min = temp.X_Min;
+                    if (energyLine.X_Min < PlotState.X_Min)
+                        PlotState.X_Min = energyLine.X_Min;
                     // The X maximum is pinned to 1000 instead of the data maximum because the X
                     // axis is folded modulo 1 kHz. It is pinned only when the data exceeds the
                     // current maximum.
-                    if (temp.X_Max > PlotState.X_Max)
+                    if (energyLine.X_Max > PlotState.X_Max)
                         PlotState.X_Max = 1000;     // fixed to 1000
-                    if (temp.Y_Min < PlotState.Y_Min)
-                        PlotState.Y_Min = temp.Y_Min;
-                    if (temp.Y_Max > PlotState.Y_Max)
-                        PlotState.Y_Max = temp.Y_Max;
+                    if (energyLine.Y_Min < PlotState.Y_Min)
+                        PlotState.Y_Min = energyLine.Y_Min;
+                    if (energyLine.Y_Max > PlotState.Y_Max)
+                        PlotState.Y_Max = energyLine.Y_Max;
                 }
-                Line temp1 = Single_Series[1];
+                Line thresholdLine = Single_Series[1];
                 // ====================================
                 // Detection Threshold
-                if (temp1.xVals.Count > 0)
+                if (thresholdLine.xVals.Count > 0)
                 {
-                    temp1.PolyLine_Name = "Detection Threshold";
-                    temp1.PolyLine_Color_Index = 1;
-                    temp1.DashStyle = true;
-                    if (temp1.X_Min < PlotState.X_Min)
-                        PlotState.X_Min = temp1.X_Min;
-                    if (temp1.X_Max > PlotState.X_Max)
+                    thresholdLine.PolyLine_Name = "Detection Threshold";
+                    thresholdLine.PolyLine_Color_Index = 1;
+                    thresholdLine.DashStyle = true;
+                    if (thresholdLine.X_Min < PlotState.X_Min)
+                        PlotState.X_Min = thresholdLine.X_Min;
+                    if (thresholdLine.X_Max > PlotState.X_Max)
                         PlotState.X_Max = 1000;     // fixed to 1000
-                    if (temp1.Y_Min < PlotState.Y_Min)
-                        PlotState.Y_Min = temp1.Y_Min;
-                    if (temp1.Y_Max > PlotState.Y_Max)
-                        PlotState.Y_Max = temp1.Y_Max;
+                    if (thresholdLine.Y_Min < PlotState.Y_Min)
+                        PlotState.Y_Min = thresholdLine.Y_Min;
+                    if (thresholdLine.Y_Max > PlotState.Y_Max)
+                        PlotState.Y_Max = thresholdLine.Y_Max;
                 }
                 // Both curves are added only as a pair. If either is empty, neither is drawn.
-                if (temp.xVals.Count > 0 && temp1.xVals.Count > 0)
+                if (energyLine.xVals.Count > 0 && thresholdLine.xVals.Count > 0)
                 {
-                    PlotState.PolyLine.Add(temp);
-                    PlotState.PolyLine.Add(temp1);
+                    PlotState.PolyLine.Add(energyLine);
+                    PlotState.PolyLine.Add(thresholdLine);
                 }
                 //==================================================================================
                 Last_Delimiter = Double_Series.Last_Delimiter;
@@ -1381,54 +1381,54 @@ namespace WindowsFormsApplication2
                 if (Last_Delimiter == "4444")
                 {
                     HilightBox_Series_State HilightBox_Series = GetHilightBox(BsvReader);
-                    HilightBox_Series_State HilightBox27MHz_Series = GetHilightBox(BsvReader);
+                    HilightBox_Series_State HilightBoxGLO_Series = GetHilightBox(BsvReader);
 
                     // Initialised so that the validity checks below compile when the optional
                     // boxes are not read. The else branch then marks them invalid explicitly.
-                    HilightBox_Series_State HilightBoxLTE_FDD_Series = new HilightBox_Series_State(); // remove unassigned warning
-                    HilightBox_Series_State HilightBoxLTE_TDD_MF_Series = new HilightBox_Series_State(); // remove unassigned warning
+                    HilightBox_Series_State HilightBoxBDS_Series = new HilightBox_Series_State(); // remove unassigned warning
+                    HilightBox_Series_State HilightBoxGAL_Series = new HilightBox_Series_State(); // remove unassigned warning
                     // Peeks without consuming so the two optional band boxes are read only when
                     // the next line is not a "3333" or "****" delimiter. The peeked line is then
                     // read as the next delimiter further down.
                     string buffer = BsvReader.PeekLine();
                     if (!buffer.StartsWith("3333") && !buffer.StartsWith("****"))
                     {
-                        HilightBoxLTE_FDD_Series = GetHilightBox(BsvReader);
-                        HilightBoxLTE_TDD_MF_Series = GetHilightBox(BsvReader);
+                        HilightBoxBDS_Series = GetHilightBox(BsvReader);
+                        HilightBoxGAL_Series = GetHilightBox(BsvReader);
                     }
                     else
                     {
-                        HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Valid = false;
-                        HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Valid = false;
+                        HilightBoxBDS_Series.HilightBox_Data.HilightBox_Valid = false;
+                        HilightBoxGAL_Series.HilightBox_Data.HilightBox_Valid = false;
                     }
 
                     // An all-zero box (X_Min and X_Max both 0.0) means the band is absent in the
                     // file. It is skipped even when it parsed as valid.
-                    if (HilightBox27MHz_Series.HilightBox_Data.X_Min != 0.0 || HilightBox27MHz_Series.HilightBox_Data.X_Max != 0.0)
+                    if (HilightBoxGLO_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxGLO_Series.HilightBox_Data.X_Max != 0.0)
                     {
-                        if (HilightBox27MHz_Series.HilightBox_Data.HilightBox_Valid == true)
+                        if (HilightBoxGLO_Series.HilightBox_Data.HilightBox_Valid == true)
                         {
-                            HilightBox27MHz_Series.HilightBox_Data.HilightBox_Name = "GLO Band";
-                            HilightBox27MHz_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 128, 255, 255);
-                            PlotState.HilightBoxList.Add(HilightBox27MHz_Series.HilightBox_Data);
+                            HilightBoxGLO_Series.HilightBox_Data.HilightBox_Name = "GLO Band";
+                            HilightBoxGLO_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 128, 255, 255);
+                            PlotState.HilightBoxList.Add(HilightBoxGLO_Series.HilightBox_Data);
                         }
                     }
-                    if (HilightBoxLTE_FDD_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxLTE_FDD_Series.HilightBox_Data.X_Max != 0.0)
+                    if (HilightBoxBDS_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxBDS_Series.HilightBox_Data.X_Max != 0.0)
                     {
-                        if (HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Valid == true)
+                        if (HilightBoxBDS_Series.HilightBox_Data.HilightBox_Valid == true)
                         {
-                            HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Name = "BDS Band";
-                            HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 255, 0, 255);
-                            PlotState.HilightBoxList.Add(HilightBoxLTE_FDD_Series.HilightBox_Data);
+                            HilightBoxBDS_Series.HilightBox_Data.HilightBox_Name = "BDS Band";
+                            HilightBoxBDS_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 255, 0, 255);
+                            PlotState.HilightBoxList.Add(HilightBoxBDS_Series.HilightBox_Data);
                         }
                     }
-                    if (HilightBoxLTE_TDD_MF_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxLTE_TDD_MF_Series.HilightBox_Data.X_Max != 0.0)
+                    if (HilightBoxGAL_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxGAL_Series.HilightBox_Data.X_Max != 0.0)
                     {
-                        if (HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Valid == true)
+                        if (HilightBoxGAL_Series.HilightBox_Data.HilightBox_Valid == true)
                         {
-                            HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Name = "GAL Band";
-                            HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 0, 255, 0);
-                            PlotState.HilightBoxList.Add(HilightBoxLTE_TDD_MF_Series.HilightBox_Data);
+                            HilightBoxGAL_Series.HilightBox_Data.HilightBox_Name = "GAL Band";
+                            HilightBoxGAL_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 0, 255, 0);
+                            PlotState.HilightBoxList.Add(HilightBoxGAL_Series.HilightBox_Data);
                         }
                     }
                     // The hi-lite of GPS is always there.
@@ -1442,9 +1442,9 @@ namespace WindowsFormsApplication2
                     // Instead of simply reading the next line
                     // we need to also check for the existance/non-existance of our hilight bands, we already read ahead (in buffer) for this reason.
                     if (HilightBox_Series.HilightBox_Data.HilightBox_Valid == true &&
-                        HilightBox27MHz_Series.HilightBox_Data.HilightBox_Valid == true &&
-                        HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Valid == true &&
-                        HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Valid == true)
+                        HilightBoxGLO_Series.HilightBox_Data.HilightBox_Valid == true &&
+                        HilightBoxBDS_Series.HilightBox_Data.HilightBox_Valid == true &&
+                        HilightBoxGAL_Series.HilightBox_Data.HilightBox_Valid == true)
                     {
                         str = BsvReader.ReadNextLine();
                         Last_Delimiter = str?[0];
