@@ -115,9 +115,8 @@ namespace WindowsFormsApplication2
             {
                 try
                 {
-                    string str = line;
                     char[] delim = " ".ToCharArray();
-                    string[] y_values = str.Split(delim);
+                    string[] y_values = line.Split(delim);
 
                     if ((y_values != null) && (y_values.Length > 0))  // Always should be a Y value
                         parsedResults = y_values.ToList();
@@ -140,9 +139,8 @@ namespace WindowsFormsApplication2
             {
                 try
                 {
-                    string str = line;
                     char[] delim = " ".ToCharArray();
-                    string[] y_values = str.Split(delim);
+                    string[] y_values = line.Split(delim);
 
                     if ((y_values != null) && (y_values.Length > 0))
                         parsedResults = y_values.ToList();

@@ -1831,9 +1831,7 @@ namespace WindowsFormsApplication2
             chart1.Series[SeriesName].Color = Color.FromArgb(R_Color, G_Color, B_Color);
             if (PlotState.PolyLine[PolyLineIndex].DashStyle == true)
                 chart1.Series[SeriesName].BorderDashStyle = ChartDashStyle.Dash;
-            List<double> temp = PlotState.PolyLine[PolyLineIndex].xVals;
-            List<double> temp2 = PlotState.PolyLine[PolyLineIndex].yVals;
-            chart1.Series[SeriesName].Points.DataBindXY(temp, temp2);
+            chart1.Series[SeriesName].Points.DataBindXY(PlotState.PolyLine[PolyLineIndex].xVals, PlotState.PolyLine[PolyLineIndex].yVals);
             // A line built after a separator marks its first point empty, so the chart does not
             // join it to the previous segment.
             if (PlotState.PolyLine[PolyLineIndex].Insert_Null_Point == true)
@@ -1858,9 +1856,7 @@ namespace WindowsFormsApplication2
             int G_Color = ColorIndexList[1];
             int B_Color = ColorIndexList[2];
             chart1.Series[SeriesName].Color = Color.FromArgb(R_Color, G_Color, B_Color);
-            List<double> temp = PlotState.HistogramList[HistogramIndex].xVals;
-            List<double> temp2 = PlotState.HistogramList[HistogramIndex].yVals;
-            chart1.Series[SeriesName].Points.DataBindXY(temp, temp2);
+            chart1.Series[SeriesName].Points.DataBindXY(PlotState.HistogramList[HistogramIndex].xVals, PlotState.HistogramList[HistogramIndex].yVals);
         }/*void  AddHistogram (int HistogramIndex)*/
 
         private void Add_Annotation(Plot_State_s Plot_State, int Annotation_Index)
@@ -1984,9 +1980,7 @@ namespace WindowsFormsApplication2
             chart1.Series[SeriesName].Color = Color.FromArgb(R_Color, G_Color, B_Color);
             chart1.Series[SeriesName].MarkerStyle = PlotState.PointList[PointList_Index].Marker;
             chart1.Series[SeriesName].MarkerSize = 10;
-            List<double> temp = PlotState.PointList[PointList_Index].xVals;
-            List<double> temp2 = PlotState.PointList[PointList_Index].yVals;
-            chart1.Series[SeriesName].Points.DataBindXY(temp, temp2);
+            chart1.Series[SeriesName].Points.DataBindXY(PlotState.PointList[PointList_Index].xVals, PlotState.PointList[PointList_Index].yVals);
         } /*void  AddPointList (int PointList_Index)*/
 
         private void AddHilightBox(int HilightBoxIndex)
