@@ -891,7 +891,7 @@ namespace WindowsFormsApplication2
                 Single_Series = Double_Series.Polyline;
                 energyLine = Single_Series[0];
                 energyLine.PolyLine_Name = "Combined mod-1kHz Signal Energy";
-                energyLine.PolyLine_Color_Index = 0;
+                energyLine.PolyLine_Color_Index = (int)Colors.Blue;
                 if (energyLine.xVals.Count > 0)
                 {
                     if (energyLine.X_Min < PlotState.X_Min)
@@ -912,7 +912,7 @@ namespace WindowsFormsApplication2
                 if (thresholdLine.xVals.Count > 0)
                 {
                     thresholdLine.PolyLine_Name = "Detection Threshold";
-                    thresholdLine.PolyLine_Color_Index = 1;
+                    thresholdLine.PolyLine_Color_Index = (int)Colors.Red;
                     thresholdLine.DashStyle = true;
                     if (thresholdLine.X_Min < PlotState.X_Min)
                         PlotState.X_Min = thresholdLine.X_Min;
@@ -975,7 +975,7 @@ namespace WindowsFormsApplication2
                 temp = Double_Series.Polyline;
                 polyLine = temp[0];
                 polyLine.PolyLine_Name = "Spectrum";
-                polyLine.PolyLine_Color_Index = 0;
+                polyLine.PolyLine_Color_Index = (int)Colors.Blue;
                 if (polyLine.xVals.Count > 0)
                 {
                     if (polyLine.X_Min < PlotState.X_Min)
@@ -994,7 +994,7 @@ namespace WindowsFormsApplication2
                 if (polyLine.xVals.Count > 0)
                 {
                     polyLine.PolyLine_Name = "Noise Floor";
-                    polyLine.PolyLine_Color_Index = 2;
+                    polyLine.PolyLine_Color_Index = (int)Colors.Green;
                     if (polyLine.X_Min < PlotState.X_Min)
                         PlotState.X_Min = polyLine.X_Min;
                     if (polyLine.X_Max > PlotState.X_Max)
@@ -1024,7 +1024,7 @@ namespace WindowsFormsApplication2
                         {
                             Line tmpLine = Jammer_Series.Polyline[index];
                             tmpLine.PolyLine_Name = "Jammer Spectrum";
-                            tmpLine.PolyLine_Color_Index = 1;
+                            tmpLine.PolyLine_Color_Index = (int)Colors.Red;
                             if (tmpLine.X_Min < PlotState.X_Min)
                                 PlotState.X_Min = tmpLine.X_Min;
                             if (tmpLine.X_Max > PlotState.X_Max)
@@ -1051,7 +1051,7 @@ namespace WindowsFormsApplication2
                             Point_List tmpPoint = Point_List_Series.Point_List[j];
                             if (tmpPoint.xVals.Count > 0)
                             {
-                                tmpPoint.PointList_Color_Index = 1;
+                                tmpPoint.PointList_Color_Index = (int)Colors.Red;
                                 if (tmpPoint.X_Min < PlotState.X_Min)
                                     PlotState.X_Min = tmpPoint.X_Min;
                                 if (tmpPoint.X_Max > PlotState.X_Max)
@@ -1074,7 +1074,7 @@ namespace WindowsFormsApplication2
                     if (polyLine.xVals.Count > 0)
                     {
                         polyLine.PolyLine_Name = "Input Tone";
-                        polyLine.PolyLine_Color_Index = 4;
+                        polyLine.PolyLine_Color_Index = (int)Colors.Black;
                         if (polyLine.X_Min < PlotState.X_Min)
                             PlotState.X_Min = polyLine.X_Min;
                         if (polyLine.X_Max > PlotState.X_Max)
@@ -1096,7 +1096,7 @@ namespace WindowsFormsApplication2
                     {
                         point_list.Add_Marker = true;
                         point_list.Marker = MarkerStyle.Diamond;
-                        point_list.PointList_Color_Index = 4;
+                        point_list.PointList_Color_Index = (int)Colors.Black;
                         if (point_list.X_Min < PlotState.X_Min)
                             PlotState.X_Min = point_list.X_Min;
                         if (point_list.X_Max > PlotState.X_Max)
@@ -1118,7 +1118,7 @@ namespace WindowsFormsApplication2
                         {
                             Line tmpLine = Jammer_Series.Polyline[index];
                             tmpLine.PolyLine_Name = "Multitone Jammer Spectrum";
-                            tmpLine.PolyLine_Color_Index = 3;
+                            tmpLine.PolyLine_Color_Index = (int)Colors.Magenta;
                             if (tmpLine.X_Min < PlotState.X_Min)
                                 PlotState.X_Min = tmpLine.X_Min;
                             if (tmpLine.X_Max > PlotState.X_Max)
@@ -1146,7 +1146,7 @@ namespace WindowsFormsApplication2
                                 Point_List tmpPoint = Point_List_Series.Point_List[j];
                                 if (tmpPoint.xVals.Count > 0)
                                 {
-                                    tmpPoint.PointList_Color_Index = 3;
+                                    tmpPoint.PointList_Color_Index = (int)Colors.Magenta;
                                     if (tmpPoint.X_Min < PlotState.X_Min)
                                         PlotState.X_Min = tmpPoint.X_Min;
                                     if (tmpPoint.X_Max > PlotState.X_Max)
@@ -1248,7 +1248,7 @@ namespace WindowsFormsApplication2
                 Double_Series = Double_Series_Data.Polyline;
                 polyLine1 = Double_Series[0];
                 polyLine1.PolyLine_Name = "Spectrum";
-                polyLine1.PolyLine_Color_Index = 0;
+                polyLine1.PolyLine_Color_Index = (int)Colors.Blue;
                 if (polyLine1.xVals.Count > 0)
                 {
                     if (polyLine1.X_Min < PlotState.X_Min)
@@ -1266,7 +1266,7 @@ namespace WindowsFormsApplication2
                 if (polyLine2.xVals.Count > 0)
                 {
                     polyLine2.PolyLine_Name = "Noise Floor";
-                    polyLine2.PolyLine_Color_Index = 2;
+                    polyLine2.PolyLine_Color_Index = (int)Colors.Green;
                     if (polyLine2.X_Min < PlotState.X_Min)
                         PlotState.X_Min = polyLine2.X_Min;
                     if (polyLine2.X_Max > PlotState.X_Max)
@@ -1296,7 +1296,7 @@ namespace WindowsFormsApplication2
                         {
                             Line tmpLine = Jammer_Series.Polyline[index];
                             tmpLine.PolyLine_Name = "Jammer Spectrum";
-                            tmpLine.PolyLine_Color_Index = 1;
+                            tmpLine.PolyLine_Color_Index = (int)Colors.Red;
                             if (tmpLine.X_Min < PlotState.X_Min)
                                 PlotState.X_Min = tmpLine.X_Min;
                             if (tmpLine.X_Max > PlotState.X_Max)
@@ -1321,7 +1321,7 @@ namespace WindowsFormsApplication2
                             Point_List tmpPoint = Point_List_Series.Point_List[j];
                             if (tmpPoint.xVals.Count > 0)
                             {
-                                tmpPoint.PointList_Color_Index = 1;
+                                tmpPoint.PointList_Color_Index = (int)Colors.Red;
                                 if (tmpPoint.X_Min < PlotState.X_Min)
                                     PlotState.X_Min = tmpPoint.X_Min;
                                 if (tmpPoint.X_Max > PlotState.X_Max)
@@ -1344,7 +1344,7 @@ namespace WindowsFormsApplication2
                     if (tempLine.xVals.Count > 0)
                     {
                         tempLine.PolyLine_Name = "Input Tone";
-                        tempLine.PolyLine_Color_Index = 4;
+                        tempLine.PolyLine_Color_Index = (int)Colors.Black;
                         if (tempLine.X_Min < PlotState.X_Min)
                             PlotState.X_Min = tempLine.X_Min;
                         if (tempLine.X_Max > PlotState.X_Max)
@@ -1366,7 +1366,7 @@ namespace WindowsFormsApplication2
                     {
                         point_list.Add_Marker = true;
                         point_list.Marker = MarkerStyle.Diamond;
-                        point_list.PointList_Color_Index = 4;
+                        point_list.PointList_Color_Index = (int)Colors.Black;
                         if (point_list.X_Min < PlotState.X_Min)
                             PlotState.X_Min = point_list.X_Min;
                         if (point_list.X_Max > PlotState.X_Max)
