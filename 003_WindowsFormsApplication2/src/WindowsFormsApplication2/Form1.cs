@@ -1013,7 +1013,8 @@ namespace WindowsFormsApplication2
                 // ====================================
                 Last_Delimiter = Double_Series.Last_Delimiter;
                 //==================================================================================
-                // At this point the delimiter might be '8888' (EOD for double series), '7777' , or '6666' (begin jammer spectrum)
+                // At this point the delimiter might be '8888' (end of double series; the jammer
+                // spectrum follows), '7777' (jammer power) or '6666' (begin input tone)
                 if (Last_Delimiter == "8888")
                 {
                     Jammer_Series = Get_WBIQ_Jammer_Spectrum_Data(BsvReader);
@@ -1284,7 +1285,8 @@ namespace WindowsFormsApplication2
                 // ====================================
                 string Last_Delimiter = Double_Series_Data.Last_Delimiter;
                 //==================================================================================
-                // At this point the delimiter might be '8888' (EOD for double series), '7777' , or '6666' (begin jammer spectrum)
+                // At this point the delimiter might be '8888' (end of double series; the jammer
+                // spectrum follows), '7777' (jammer power) or '6666' (begin input tone)
                 if (Last_Delimiter == "8888")
                 {
                     Jammer_Series_State Jammer_Series = Get_WBIQ_Jammer_Spectrum_Data(BsvReader);
