@@ -178,11 +178,11 @@ namespace IQCaptureControl
             foreach (var item in folder.GetFiles("*.csv"))
             {
                 fileName = item.Name;
-                string[] test = fileName.Split('_');
+                string[] nameParts = fileName.Split('_');
                 try
                 {
-                    key = test[4] + "-" + test[5];
-                    int seqNo = Int16.Parse(test[6].Remove(0, 3));
+                    key = nameParts[4] + "-" + nameParts[5];
+                    int seqNo = Int16.Parse(nameParts[6].Remove(0, 3));
                         if (!channels.ContainsKey(key))
                         {
                             //create new entry
@@ -205,17 +205,17 @@ namespace IQCaptureControl
                             }
                             //record files name according to sequence
                             perSeq.seqNo = seqNo;
-                            perSeq.RxChainNo = Int16.Parse(test[5].Remove(0, 2));
+                            perSeq.RxChainNo = Int16.Parse(nameParts[5].Remove(0, 2));
                             // The Time, Freq and filtered files of one sequence fill the same
                             // entry, one per file. Any type other than Time or Freq lands in the
                             // filtered slot, and a later file of the same type overwrites an
                             // earlier one.
-                            if (test[1] == "Time")
+                            if (nameParts[1] == "Time")
                             {
                                 perSeq.fileName_Time = item.FullName;
                                 
                             }
-                            else if (test[1] == "Freq")
+                            else if (nameParts[1] == "Freq")
                             {
                                 perSeq.fileName_Freq = item.FullName;
                             }
@@ -281,12 +281,12 @@ namespace IQCaptureControl
                     //SBI51B52_0913_1638 ==> 0913_1638
                     
 
-                    var temp1 = folderName.Split('_');
-                    if (temp1.Length < 2)
+                    var folderParts = folderName.Split('_');
+                    if (folderParts.Length < 2)
                     {
                         return;
                     }
-                    folderName = temp1[temp1.Length - 2] + "_" + temp1[temp1.Length - 1];
+                    folderName = folderParts[folderParts.Length - 2] + "_" + folderParts[folderParts.Length - 1];
 
                     // Only continues when the derived folder name appears in the log path. It
                     // always does unless the path ends in something other than ".xml".
