@@ -289,7 +289,8 @@ namespace IQCaptureControl
                     folderName = folderParts[folderParts.Length - 2] + "_" + folderParts[folderParts.Length - 1];
 
                     // Only continues when the derived folder name appears in the log path. It
-                    // always does unless the path ends in something other than ".xml".
+                    // does unless a ".xml" not at the end sits in the last two '_' fields, as in
+                    // "S1_aa.xml_bb.xml"; a ".txt" log such as "S1_aa_bb.txt" also continues.
                     if (suiteLogFilePath.Contains(folderName))
                     {
                         string parentFolder = new FileInfo(suiteLogFilePath).DirectoryName;
