@@ -865,7 +865,7 @@ namespace WindowsFormsApplication2
         private bool Process_Gen8_FoldedSpec_Plot(BsvReader BsvReader)
         {
             List<Line> Single_Series;
-            Line temp;
+            Line energyLine;
             string Last_Delimiter;
 
             List<string> str = BsvReader.ReadNextLine();
@@ -889,45 +889,45 @@ namespace WindowsFormsApplication2
                 // Combined mod-1kHz Signal Energy
                 Double_Series_State Double_Series = GetDoubleSeries(BsvReader);
                 Single_Series = Double_Series.Polyline;
-                temp = Single_Series[0];
-                temp.PolyLine_Name = "Combined mod-1kHz Signal Energy";
-                temp.PolyLine_Color_Index = 0;
-                if (temp.xVals.Count > 0)
+                energyLine = Single_Series[0];
+                energyLine.PolyLine_Name = "Combined mod-1kHz Signal Energy";
+                energyLine.PolyLine_Color_Index = (int)Colors.Blue;
+                if (energyLine.xVals.Count > 0)
                 {
-                    if (temp.X_Min < PlotState.X_Min)
-                        PlotState.X_Min = temp.X_Min;
+                    if (energyLine.X_Min < PlotState.X_Min)
+                        PlotState.X_Min = energyLine.X_Min;
                     // The X maximum is pinned to 1000 instead of the data maximum because the X
                     // axis is folded modulo 1 kHz. It is pinned only when the data exceeds the
                     // current maximum.
-                    if (temp.X_Max > PlotState.X_Max)
+                    if (energyLine.X_Max > PlotState.X_Max)
                         PlotState.X_Max = 1000;     // fixed to 1000
-                    if (temp.Y_Min < PlotState.Y_Min)
-                        PlotState.Y_Min = temp.Y_Min;
-                    if (temp.Y_Max > PlotState.Y_Max)
-                        PlotState.Y_Max = temp.Y_Max;
+                    if (energyLine.Y_Min < PlotState.Y_Min)
+                        PlotState.Y_Min = energyLine.Y_Min;
+                    if (energyLine.Y_Max > PlotState.Y_Max)
+                        PlotState.Y_Max = energyLine.Y_Max;
                 }
-                Line temp1 = Single_Series[1];
+                Line thresholdLine = Single_Series[1];
                 // ====================================
                 // Detection Threshold
-                if (temp1.xVals.Count > 0)
+                if (thresholdLine.xVals.Count > 0)
                 {
-                    temp1.PolyLine_Name = "Detection Threshold";
-                    temp1.PolyLine_Color_Index = 1;
-                    temp1.DashStyle = true;
-                    if (temp1.X_Min < PlotState.X_Min)
-                        PlotState.X_Min = temp1.X_Min;
-                    if (temp1.X_Max > PlotState.X_Max)
+                    thresholdLine.PolyLine_Name = "Detection Threshold";
+                    thresholdLine.PolyLine_Color_Index = (int)Colors.Red;
+                    thresholdLine.DashStyle = true;
+                    if (thresholdLine.X_Min < PlotState.X_Min)
+                        PlotState.X_Min = thresholdLine.X_Min;
+                    if (thresholdLine.X_Max > PlotState.X_Max)
                         PlotState.X_Max = 1000;     // fixed to 1000
-                    if (temp1.Y_Min < PlotState.Y_Min)
-                        PlotState.Y_Min = temp1.Y_Min;
-                    if (temp1.Y_Max > PlotState.Y_Max)
-                        PlotState.Y_Max = temp1.Y_Max;
+                    if (thresholdLine.Y_Min < PlotState.Y_Min)
+                        PlotState.Y_Min = thresholdLine.Y_Min;
+                    if (thresholdLine.Y_Max > PlotState.Y_Max)
+                        PlotState.Y_Max = thresholdLine.Y_Max;
                 }
                 // Both curves are added only as a pair. If either is empty, neither is drawn.
-                if (temp.xVals.Count > 0 && temp1.xVals.Count > 0)
+                if (energyLine.xVals.Count > 0 && thresholdLine.xVals.Count > 0)
                 {
-                    PlotState.PolyLine.Add(temp);
-                    PlotState.PolyLine.Add(temp1);
+                    PlotState.PolyLine.Add(energyLine);
+                    PlotState.PolyLine.Add(thresholdLine);
                 }
                 //==================================================================================
                 Last_Delimiter = Double_Series.Last_Delimiter;
@@ -975,7 +975,7 @@ namespace WindowsFormsApplication2
                 temp = Double_Series.Polyline;
                 polyLine = temp[0];
                 polyLine.PolyLine_Name = "Spectrum";
-                polyLine.PolyLine_Color_Index = 0;
+                polyLine.PolyLine_Color_Index = (int)Colors.Blue;
                 if (polyLine.xVals.Count > 0)
                 {
                     if (polyLine.X_Min < PlotState.X_Min)
@@ -994,7 +994,7 @@ namespace WindowsFormsApplication2
                 if (polyLine.xVals.Count > 0)
                 {
                     polyLine.PolyLine_Name = "Noise Floor";
-                    polyLine.PolyLine_Color_Index = 2;
+                    polyLine.PolyLine_Color_Index = (int)Colors.Green;
                     if (polyLine.X_Min < PlotState.X_Min)
                         PlotState.X_Min = polyLine.X_Min;
                     if (polyLine.X_Max > PlotState.X_Max)
@@ -1013,7 +1013,8 @@ namespace WindowsFormsApplication2
                 // ====================================
                 Last_Delimiter = Double_Series.Last_Delimiter;
                 //==================================================================================
-                // At this point the delimiter might be '8888' (EOD for double series), '7777' , or '6666' (begin jammer spectrum)
+                // At this point the delimiter might be '8888' (end of double series; the jammer
+                // spectrum follows), '7777' (jammer power) or '6666' (begin input tone)
                 if (Last_Delimiter == "8888")
                 {
                     Jammer_Series = Get_WBIQ_Jammer_Spectrum_Data(BsvReader);
@@ -1024,7 +1025,7 @@ namespace WindowsFormsApplication2
                         {
                             Line tmpLine = Jammer_Series.Polyline[index];
                             tmpLine.PolyLine_Name = "Jammer Spectrum";
-                            tmpLine.PolyLine_Color_Index = 1;
+                            tmpLine.PolyLine_Color_Index = (int)Colors.Red;
                             if (tmpLine.X_Min < PlotState.X_Min)
                                 PlotState.X_Min = tmpLine.X_Min;
                             if (tmpLine.X_Max > PlotState.X_Max)
@@ -1051,7 +1052,7 @@ namespace WindowsFormsApplication2
                             Point_List tmpPoint = Point_List_Series.Point_List[j];
                             if (tmpPoint.xVals.Count > 0)
                             {
-                                tmpPoint.PointList_Color_Index = 1;
+                                tmpPoint.PointList_Color_Index = (int)Colors.Red;
                                 if (tmpPoint.X_Min < PlotState.X_Min)
                                     PlotState.X_Min = tmpPoint.X_Min;
                                 if (tmpPoint.X_Max > PlotState.X_Max)
@@ -1074,7 +1075,7 @@ namespace WindowsFormsApplication2
                     if (polyLine.xVals.Count > 0)
                     {
                         polyLine.PolyLine_Name = "Input Tone";
-                        polyLine.PolyLine_Color_Index = 4;
+                        polyLine.PolyLine_Color_Index = (int)Colors.Black;
                         if (polyLine.X_Min < PlotState.X_Min)
                             PlotState.X_Min = polyLine.X_Min;
                         if (polyLine.X_Max > PlotState.X_Max)
@@ -1096,7 +1097,7 @@ namespace WindowsFormsApplication2
                     {
                         point_list.Add_Marker = true;
                         point_list.Marker = MarkerStyle.Diamond;
-                        point_list.PointList_Color_Index = 4;
+                        point_list.PointList_Color_Index = (int)Colors.Black;
                         if (point_list.X_Min < PlotState.X_Min)
                             PlotState.X_Min = point_list.X_Min;
                         if (point_list.X_Max > PlotState.X_Max)
@@ -1118,7 +1119,7 @@ namespace WindowsFormsApplication2
                         {
                             Line tmpLine = Jammer_Series.Polyline[index];
                             tmpLine.PolyLine_Name = "Multitone Jammer Spectrum";
-                            tmpLine.PolyLine_Color_Index = 3;
+                            tmpLine.PolyLine_Color_Index = (int)Colors.Magenta;
                             if (tmpLine.X_Min < PlotState.X_Min)
                                 PlotState.X_Min = tmpLine.X_Min;
                             if (tmpLine.X_Max > PlotState.X_Max)
@@ -1146,7 +1147,7 @@ namespace WindowsFormsApplication2
                                 Point_List tmpPoint = Point_List_Series.Point_List[j];
                                 if (tmpPoint.xVals.Count > 0)
                                 {
-                                    tmpPoint.PointList_Color_Index = 3;
+                                    tmpPoint.PointList_Color_Index = (int)Colors.Magenta;
                                     if (tmpPoint.X_Min < PlotState.X_Min)
                                         PlotState.X_Min = tmpPoint.X_Min;
                                     if (tmpPoint.X_Max > PlotState.X_Max)
@@ -1248,7 +1249,7 @@ namespace WindowsFormsApplication2
                 Double_Series = Double_Series_Data.Polyline;
                 polyLine1 = Double_Series[0];
                 polyLine1.PolyLine_Name = "Spectrum";
-                polyLine1.PolyLine_Color_Index = 0;
+                polyLine1.PolyLine_Color_Index = (int)Colors.Blue;
                 if (polyLine1.xVals.Count > 0)
                 {
                     if (polyLine1.X_Min < PlotState.X_Min)
@@ -1266,7 +1267,7 @@ namespace WindowsFormsApplication2
                 if (polyLine2.xVals.Count > 0)
                 {
                     polyLine2.PolyLine_Name = "Noise Floor";
-                    polyLine2.PolyLine_Color_Index = 2;
+                    polyLine2.PolyLine_Color_Index = (int)Colors.Green;
                     if (polyLine2.X_Min < PlotState.X_Min)
                         PlotState.X_Min = polyLine2.X_Min;
                     if (polyLine2.X_Max > PlotState.X_Max)
@@ -1284,7 +1285,8 @@ namespace WindowsFormsApplication2
                 // ====================================
                 string Last_Delimiter = Double_Series_Data.Last_Delimiter;
                 //==================================================================================
-                // At this point the delimiter might be '8888' (EOD for double series), '7777' , or '6666' (begin jammer spectrum)
+                // At this point the delimiter might be '8888' (end of double series; the jammer
+                // spectrum follows), '7777' (jammer power) or '6666' (begin input tone)
                 if (Last_Delimiter == "8888")
                 {
                     Jammer_Series_State Jammer_Series = Get_WBIQ_Jammer_Spectrum_Data(BsvReader);
@@ -1296,7 +1298,7 @@ namespace WindowsFormsApplication2
                         {
                             Line tmpLine = Jammer_Series.Polyline[index];
                             tmpLine.PolyLine_Name = "Jammer Spectrum";
-                            tmpLine.PolyLine_Color_Index = 1;
+                            tmpLine.PolyLine_Color_Index = (int)Colors.Red;
                             if (tmpLine.X_Min < PlotState.X_Min)
                                 PlotState.X_Min = tmpLine.X_Min;
                             if (tmpLine.X_Max > PlotState.X_Max)
@@ -1321,7 +1323,7 @@ namespace WindowsFormsApplication2
                             Point_List tmpPoint = Point_List_Series.Point_List[j];
                             if (tmpPoint.xVals.Count > 0)
                             {
-                                tmpPoint.PointList_Color_Index = 1;
+                                tmpPoint.PointList_Color_Index = (int)Colors.Red;
                                 if (tmpPoint.X_Min < PlotState.X_Min)
                                     PlotState.X_Min = tmpPoint.X_Min;
                                 if (tmpPoint.X_Max > PlotState.X_Max)
@@ -1344,7 +1346,7 @@ namespace WindowsFormsApplication2
                     if (tempLine.xVals.Count > 0)
                     {
                         tempLine.PolyLine_Name = "Input Tone";
-                        tempLine.PolyLine_Color_Index = 4;
+                        tempLine.PolyLine_Color_Index = (int)Colors.Black;
                         if (tempLine.X_Min < PlotState.X_Min)
                             PlotState.X_Min = tempLine.X_Min;
                         if (tempLine.X_Max > PlotState.X_Max)
@@ -1366,7 +1368,7 @@ namespace WindowsFormsApplication2
                     {
                         point_list.Add_Marker = true;
                         point_list.Marker = MarkerStyle.Diamond;
-                        point_list.PointList_Color_Index = 4;
+                        point_list.PointList_Color_Index = (int)Colors.Black;
                         if (point_list.X_Min < PlotState.X_Min)
                             PlotState.X_Min = point_list.X_Min;
                         if (point_list.X_Max > PlotState.X_Max)
@@ -1381,54 +1383,54 @@ namespace WindowsFormsApplication2
                 if (Last_Delimiter == "4444")
                 {
                     HilightBox_Series_State HilightBox_Series = GetHilightBox(BsvReader);
-                    HilightBox_Series_State HilightBox27MHz_Series = GetHilightBox(BsvReader);
+                    HilightBox_Series_State HilightBoxGLO_Series = GetHilightBox(BsvReader);
 
                     // Initialised so that the validity checks below compile when the optional
                     // boxes are not read. The else branch then marks them invalid explicitly.
-                    HilightBox_Series_State HilightBoxLTE_FDD_Series = new HilightBox_Series_State(); // remove unassigned warning
-                    HilightBox_Series_State HilightBoxLTE_TDD_MF_Series = new HilightBox_Series_State(); // remove unassigned warning
+                    HilightBox_Series_State HilightBoxBDS_Series = new HilightBox_Series_State(); // remove unassigned warning
+                    HilightBox_Series_State HilightBoxGAL_Series = new HilightBox_Series_State(); // remove unassigned warning
                     // Peeks without consuming so the two optional band boxes are read only when
                     // the next line is not a "3333" or "****" delimiter. The peeked line is then
                     // read as the next delimiter further down.
                     string buffer = BsvReader.PeekLine();
                     if (!buffer.StartsWith("3333") && !buffer.StartsWith("****"))
                     {
-                        HilightBoxLTE_FDD_Series = GetHilightBox(BsvReader);
-                        HilightBoxLTE_TDD_MF_Series = GetHilightBox(BsvReader);
+                        HilightBoxBDS_Series = GetHilightBox(BsvReader);
+                        HilightBoxGAL_Series = GetHilightBox(BsvReader);
                     }
                     else
                     {
-                        HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Valid = false;
-                        HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Valid = false;
+                        HilightBoxBDS_Series.HilightBox_Data.HilightBox_Valid = false;
+                        HilightBoxGAL_Series.HilightBox_Data.HilightBox_Valid = false;
                     }
 
                     // An all-zero box (X_Min and X_Max both 0.0) means the band is absent in the
                     // file. It is skipped even when it parsed as valid.
-                    if (HilightBox27MHz_Series.HilightBox_Data.X_Min != 0.0 || HilightBox27MHz_Series.HilightBox_Data.X_Max != 0.0)
+                    if (HilightBoxGLO_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxGLO_Series.HilightBox_Data.X_Max != 0.0)
                     {
-                        if (HilightBox27MHz_Series.HilightBox_Data.HilightBox_Valid == true)
+                        if (HilightBoxGLO_Series.HilightBox_Data.HilightBox_Valid == true)
                         {
-                            HilightBox27MHz_Series.HilightBox_Data.HilightBox_Name = "GLO Band";
-                            HilightBox27MHz_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 128, 255, 255);
-                            PlotState.HilightBoxList.Add(HilightBox27MHz_Series.HilightBox_Data);
+                            HilightBoxGLO_Series.HilightBox_Data.HilightBox_Name = "GLO Band";
+                            HilightBoxGLO_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 128, 255, 255);
+                            PlotState.HilightBoxList.Add(HilightBoxGLO_Series.HilightBox_Data);
                         }
                     }
-                    if (HilightBoxLTE_FDD_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxLTE_FDD_Series.HilightBox_Data.X_Max != 0.0)
+                    if (HilightBoxBDS_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxBDS_Series.HilightBox_Data.X_Max != 0.0)
                     {
-                        if (HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Valid == true)
+                        if (HilightBoxBDS_Series.HilightBox_Data.HilightBox_Valid == true)
                         {
-                            HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Name = "BDS Band";
-                            HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 255, 0, 255);
-                            PlotState.HilightBoxList.Add(HilightBoxLTE_FDD_Series.HilightBox_Data);
+                            HilightBoxBDS_Series.HilightBox_Data.HilightBox_Name = "BDS Band";
+                            HilightBoxBDS_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 255, 0, 255);
+                            PlotState.HilightBoxList.Add(HilightBoxBDS_Series.HilightBox_Data);
                         }
                     }
-                    if (HilightBoxLTE_TDD_MF_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxLTE_TDD_MF_Series.HilightBox_Data.X_Max != 0.0)
+                    if (HilightBoxGAL_Series.HilightBox_Data.X_Min != 0.0 || HilightBoxGAL_Series.HilightBox_Data.X_Max != 0.0)
                     {
-                        if (HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Valid == true)
+                        if (HilightBoxGAL_Series.HilightBox_Data.HilightBox_Valid == true)
                         {
-                            HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Name = "GAL Band";
-                            HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 0, 255, 0);
-                            PlotState.HilightBoxList.Add(HilightBoxLTE_TDD_MF_Series.HilightBox_Data);
+                            HilightBoxGAL_Series.HilightBox_Data.HilightBox_Name = "GAL Band";
+                            HilightBoxGAL_Series.HilightBox_Data.HilightBox_Color = Color.FromArgb(128, 0, 255, 0);
+                            PlotState.HilightBoxList.Add(HilightBoxGAL_Series.HilightBox_Data);
                         }
                     }
                     // The hi-lite of GPS is always there.
@@ -1442,9 +1444,9 @@ namespace WindowsFormsApplication2
                     // Instead of simply reading the next line
                     // we need to also check for the existance/non-existance of our hilight bands, we already read ahead (in buffer) for this reason.
                     if (HilightBox_Series.HilightBox_Data.HilightBox_Valid == true &&
-                        HilightBox27MHz_Series.HilightBox_Data.HilightBox_Valid == true &&
-                        HilightBoxLTE_FDD_Series.HilightBox_Data.HilightBox_Valid == true &&
-                        HilightBoxLTE_TDD_MF_Series.HilightBox_Data.HilightBox_Valid == true)
+                        HilightBoxGLO_Series.HilightBox_Data.HilightBox_Valid == true &&
+                        HilightBoxBDS_Series.HilightBox_Data.HilightBox_Valid == true &&
+                        HilightBoxGAL_Series.HilightBox_Data.HilightBox_Valid == true)
                     {
                         str = BsvReader.ReadNextLine();
                         Last_Delimiter = str?[0];
@@ -1831,9 +1833,7 @@ namespace WindowsFormsApplication2
             chart1.Series[SeriesName].Color = Color.FromArgb(R_Color, G_Color, B_Color);
             if (PlotState.PolyLine[PolyLineIndex].DashStyle == true)
                 chart1.Series[SeriesName].BorderDashStyle = ChartDashStyle.Dash;
-            List<double> temp = PlotState.PolyLine[PolyLineIndex].xVals;
-            List<double> temp2 = PlotState.PolyLine[PolyLineIndex].yVals;
-            chart1.Series[SeriesName].Points.DataBindXY(temp, temp2);
+            chart1.Series[SeriesName].Points.DataBindXY(PlotState.PolyLine[PolyLineIndex].xVals, PlotState.PolyLine[PolyLineIndex].yVals);
             // A line built after a separator marks its first point empty, so the chart does not
             // join it to the previous segment.
             if (PlotState.PolyLine[PolyLineIndex].Insert_Null_Point == true)
@@ -1858,9 +1858,7 @@ namespace WindowsFormsApplication2
             int G_Color = ColorIndexList[1];
             int B_Color = ColorIndexList[2];
             chart1.Series[SeriesName].Color = Color.FromArgb(R_Color, G_Color, B_Color);
-            List<double> temp = PlotState.HistogramList[HistogramIndex].xVals;
-            List<double> temp2 = PlotState.HistogramList[HistogramIndex].yVals;
-            chart1.Series[SeriesName].Points.DataBindXY(temp, temp2);
+            chart1.Series[SeriesName].Points.DataBindXY(PlotState.HistogramList[HistogramIndex].xVals, PlotState.HistogramList[HistogramIndex].yVals);
         }/*void  AddHistogram (int HistogramIndex)*/
 
         private void Add_Annotation(Plot_State_s Plot_State, int Annotation_Index)
@@ -1984,9 +1982,7 @@ namespace WindowsFormsApplication2
             chart1.Series[SeriesName].Color = Color.FromArgb(R_Color, G_Color, B_Color);
             chart1.Series[SeriesName].MarkerStyle = PlotState.PointList[PointList_Index].Marker;
             chart1.Series[SeriesName].MarkerSize = 10;
-            List<double> temp = PlotState.PointList[PointList_Index].xVals;
-            List<double> temp2 = PlotState.PointList[PointList_Index].yVals;
-            chart1.Series[SeriesName].Points.DataBindXY(temp, temp2);
+            chart1.Series[SeriesName].Points.DataBindXY(PlotState.PointList[PointList_Index].xVals, PlotState.PointList[PointList_Index].yVals);
         } /*void  AddPointList (int PointList_Index)*/
 
         private void AddHilightBox(int HilightBoxIndex)
