@@ -53,9 +53,9 @@ namespace TestPlanPlugin
                     // check does not depend on a mapped drive. If no installer is found, null
                     // flows into GetParsedVersion, which throws, and the catch turns that into a
                     // false result.
-                    String largestNewerDLLVersion = GetPotentialUpdate(DLL_LIST[singleDLL].Replace(@"S:\", @"\\fileserver.example\share\SUITE_SERVER\"));                    
+                    String newestInstallerPath = GetPotentialUpdate(DLL_LIST[singleDLL].Replace(@"S:\", @"\\fileserver.example\share\SUITE_SERVER\"));                    
 
-                    string guessVersionString = GetParsedVersion(Path.GetFileNameWithoutExtension(largestNewerDLLVersion));
+                    string guessVersionString = GetParsedVersion(Path.GetFileNameWithoutExtension(newestInstallerPath));
 
                     if (guessVersionString != null)
                     {
@@ -66,7 +66,7 @@ namespace TestPlanPlugin
                         // The network path has a DLL that's further along than the installed one
                         if (guessVersionDLLVersion > currentDLLVersion)
                         {
-                            updateOutput = largestNewerDLLVersion;
+                            updateOutput = newestInstallerPath;
                             versionString = guessVersionDLLVersion.ToString();                            
                             return true;
                         }

@@ -31,9 +31,9 @@ namespace TestPlanPlugin
             try
             {
                 // ToList copies the items only to count them.
-                int checkedItems = ((ObservableCollection<CheckedListBoxItem>)value).ToList().Count;
+                int itemCount = ((ObservableCollection<CheckedListBoxItem>)value).ToList().Count;
 
-                if (checkedItems == 0)
+                if (itemCount == 0)
                 {
                     return Visibility.Collapsed;
                 }

@@ -44,14 +44,14 @@ namespace TestPlanPlugin
         /// </summary>
         private void CheckBox_TechChecked(object sender, RoutedEventArgs e)
         {
-            var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
+            var checkedItem = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
             // Each item is compared by reference, so only the item bound to the sender keeps its
             // tick. Setting IsChecked to false on the others fires their Unchecked handlers, not
             // this one.
             foreach (var x in SelectionAggTech)
             {
-                if (x != checkbox)
+                if (x != checkedItem)
                 {
                     if (x.IsChecked)
                         x.IsChecked = false;
@@ -69,11 +69,11 @@ namespace TestPlanPlugin
         /// </summary>
         private void CheckBox_Tech2Checked(object sender, RoutedEventArgs e)
         {
-            var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
+            var checkedItem = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
             foreach (var x in SelectionAggTech2)
             {
-                if (x != checkbox)
+                if (x != checkedItem)
                 {
                     if (x.IsChecked)
                         x.IsChecked = false;
@@ -92,11 +92,11 @@ namespace TestPlanPlugin
         /// </summary>
         private void CheckBox_ActiveSlotChecked(object sender, RoutedEventArgs e)
         {
-            var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
+            var checkedItem = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
             foreach (var x in SelectionActiveSlot)
             {
-                if (x != checkbox)
+                if (x != checkedItem)
                 {
                     if (x.IsChecked)
                         x.IsChecked = false;
@@ -106,11 +106,11 @@ namespace TestPlanPlugin
 
         private void CheckBox_AggActiveSlotChecked(object sender, RoutedEventArgs e)
         {
-            var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
+            var checkedItem = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
             foreach (var x in SelectionAggActiveSlot)
             {
-                if (x != checkbox)
+                if (x != checkedItem)
                 {
                     if (x.IsChecked)
                         x.IsChecked = false;
@@ -120,11 +120,11 @@ namespace TestPlanPlugin
 
         private void CheckBox_IDChecked(object sender, RoutedEventArgs e)
         {
-            var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
+            var checkedItem = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
             foreach (var x in SelectionID)
             {
-                if (x != checkbox)
+                if (x != checkedItem)
                 {
                     if (x.IsChecked)
                         x.IsChecked = false;
@@ -134,11 +134,11 @@ namespace TestPlanPlugin
 
         private void CheckBox_AggIDChecked(object sender, RoutedEventArgs e)
         {
-            var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
+            var checkedItem = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
             foreach (var x in SelectionAggID)
             {
-                if (x != checkbox)
+                if (x != checkedItem)
                 {
                     if (x.IsChecked)
                         x.IsChecked = false;
@@ -148,11 +148,11 @@ namespace TestPlanPlugin
 
         private void CheckBox_PollTypeChecked(object sender, RoutedEventArgs e)
         {
-            var checkbox = (CheckedListBoxItem)((CheckBox)sender).DataContext;
+            var checkedItem = (CheckedListBoxItem)((CheckBox)sender).DataContext;
 
             foreach (var x in SelectionPollType)
             {
-                if (x != checkbox)
+                if (x != checkedItem)
                 {
                     if (x.IsChecked)
                         x.IsChecked = false;

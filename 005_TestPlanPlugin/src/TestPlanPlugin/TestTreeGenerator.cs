@@ -392,12 +392,12 @@ namespace TestPlanPlugin
 
                 // Placeholder nodes keep the variables assigned. They are replaced only on the
                 // branches that build the aggressor folders.
-                TestNode standaloneAggTestFolder2 = new TestNode();
-                TestNode standaloneAggTestFolder3 = new TestNode();
-                TestNode SubFolder1 = new TestNode();
-                TestNode mainLoop_SubFolder1 = new TestNode();
-                TestNode mainLoop_SubFolder2 = new TestNode();
-                TestNode ChildLoopfolder = new TestNode();
+                TestNode agg2LoopNode = new TestNode();
+                TestNode agg3LoopNode = new TestNode();
+                TestNode agg2OnOffFolder = new TestNode();
+                TestNode agg3ChanFolder = new TestNode();
+                TestNode agg3OnOffFolder = new TestNode();
+                TestNode agg2ChanFolder = new TestNode();
 
                 string agg3TestName = "";
                 string agg2TestName = "";
@@ -408,7 +408,7 @@ namespace TestPlanPlugin
                 {
                     agg3TestName = TreeOptions.getNameOnNode(testCase.AggTech3); // Aggressor
 
-                    mainLoop_SubFolder2 = testCaseFolderNode.CreateFolder(testCase.AggTech3 + "_Loop_OFF_ON");
+                    agg3OnOffFolder = testCaseFolderNode.CreateFolder(testCase.AggTech3 + "_Loop_OFF_ON");
                     string aggName3 = testCase.AggTech3 + "_Loop_OFF_ON";
 
                     //Add NPT_Agg node
@@ -416,17 +416,17 @@ namespace TestPlanPlugin
                     if (agg3TestName == "MM")
                     {
                         //Add NPT_MMAgg node in Main Agg Folder for MM Aggressor
-                        standaloneAggTestFolder3 = mainLoop_SubFolder2.AddTest("NPT_" + agg3TestName + "Agg", "NPT_" + testCase.AggTech3 + "Agg");
+                        agg3LoopNode = agg3OnOffFolder.AddTest("NPT_" + agg3TestName + "Agg", "NPT_" + testCase.AggTech3 + "Agg");
                     }
 
                     else
                     {
                         //Set Up Agg Test Folder for ON and OFF testing
-                        mainLoop_SubFolder1 = mainLoop_SubFolder2.CreateFolder(testCase.AggTech3 + "_Loop_Chan");
+                        agg3ChanFolder = agg3OnOffFolder.CreateFolder(testCase.AggTech3 + "_Loop_Chan");
                         string Chan_Folder = testCase.AggTech3 + "_Loop_Chan";
 
                         //Add NPT_Agg node
-                        standaloneAggTestFolder3 = mainLoop_SubFolder1.AddTest("NPT_" + agg3TestName + "Agg", "NPT_" + testCase.AggTech3 + "Agg");
+                        agg3LoopNode = agg3ChanFolder.AddTest("NPT_" + agg3TestName + "Agg", "NPT_" + testCase.AggTech3 + "Agg");
 
                         //Change test ID if Agg cannot be placed within a Looping Channel folder
                         if (agg3TestName.Equals("LTE")
@@ -439,7 +439,7 @@ namespace TestPlanPlugin
                             // Cellular aggressor nodes expose their channels as "Aggressor1
                             // Channel List". The connectivity ones below use "Aggressor Channel
                             // List". The loop must target the name the node actually has.
-                            mainLoop_SubFolder1.SetParamLoop("Aggressor1 Channel List", testCase.AggChans3, "NPT_" + testCase.AggTech3 + "Agg", Cur_Test_Chan_SubFolder);
+                            agg3ChanFolder.SetParamLoop("Aggressor1 Channel List", testCase.AggChans3, "NPT_" + testCase.AggTech3 + "Agg", Cur_Test_Chan_SubFolder);
 
                         }
                         else if (agg3TestName.Equals("WLAN")
@@ -450,16 +450,16 @@ namespace TestPlanPlugin
                             string Cur_Test_Chan_SubFolder = testCase.AggTech3.Replace("_", "").Replace(" ", "").Replace("-", "") + "LoopChan";
                             // Techs outside both lists get no channel loop. The channel folder
                             // then runs the aggressor node only once.
-                            mainLoop_SubFolder1.SetParamLoop("Aggressor Channel List", testCase.AggChans3, "NPT_" + testCase.AggTech3 + "Agg", Cur_Test_Chan_SubFolder);
+                            agg3ChanFolder.SetParamLoop("Aggressor Channel List", testCase.AggChans3, "NPT_" + testCase.AggTech3 + "Agg", Cur_Test_Chan_SubFolder);
                         }
                     }
 
-                    SetParams_StandaloneAggNode3(testCase, standaloneAggTestFolder3);
+                    SetParams_StandaloneAggNode3(testCase, agg3LoopNode);
                     string ScriptAgg3_Test_ID = testCase.AggTech3.Replace("_", "").Replace(" ", "").Replace("-", "") + "LoopAction";
                     // The on/off folder loops the Action parameter of this aggressor's node over
                     // "2,1". The script ID made here must be unique per aggressor, so "_", " " and
                     // "-" are stripped from the tech name.
-                    mainLoop_SubFolder2.SetParamLoop("Action", "2,1", "NPT_" + testCase.AggTech3 + "Agg", ScriptAgg3_Test_ID);
+                    agg3OnOffFolder.SetParamLoop("Action", "2,1", "NPT_" + testCase.AggTech3 + "Agg", ScriptAgg3_Test_ID);
                 }
 
                 if (hasAggTech2)
@@ -472,7 +472,7 @@ namespace TestPlanPlugin
                     {
                         if (agg3TestName == "MM")
                         {
-                            SubFolder1 = mainLoop_SubFolder2.CreateFolder(testCase.AggTech2 + "_Loop_OFF_ON");
+                            agg2OnOffFolder = agg3OnOffFolder.CreateFolder(testCase.AggTech2 + "_Loop_OFF_ON");
                         }
                         else
                         {
@@ -481,12 +481,12 @@ namespace TestPlanPlugin
                             // agg3 on/off > agg3 channel > agg2 on/off > agg2 channel > test. An
                             // MM third aggressor has no channel folder, so nesting happens
                             // directly under its on/off folder.
-                            SubFolder1 = mainLoop_SubFolder1.CreateFolder(testCase.AggTech2 + "_Loop_OFF_ON");
+                            agg2OnOffFolder = agg3ChanFolder.CreateFolder(testCase.AggTech2 + "_Loop_OFF_ON");
                         }
                     }
                     else
                     {
-                        SubFolder1 = testCaseFolderNode.CreateFolder(testCase.AggTech2 + "_Loop_OFF_ON");
+                        agg2OnOffFolder = testCaseFolderNode.CreateFolder(testCase.AggTech2 + "_Loop_OFF_ON");
                     }
 
 
@@ -497,18 +497,18 @@ namespace TestPlanPlugin
                     if (agg2TestName == "MM")
                     {
                         //Add NPT_MMAgg node in Main Agg Folder for MM Aggressor
-                        standaloneAggTestFolder2 = SubFolder1.AddTest("NPT_" + agg2TestName + "Agg", "NPT_" + testCase.AggTech2 + "Agg");
+                        agg2LoopNode = agg2OnOffFolder.AddTest("NPT_" + agg2TestName + "Agg", "NPT_" + testCase.AggTech2 + "Agg");
                     }
 
                     else
                     {
 
                         //Set Up Agg Test Folder for ON and OFF testing
-                        ChildLoopfolder = SubFolder1.CreateFolder(testCase.AggTech2 + "_Loop_Chan");
+                        agg2ChanFolder = agg2OnOffFolder.CreateFolder(testCase.AggTech2 + "_Loop_Chan");
                         string Chan_Folder = testCase.AggTech2 + "_Loop_Chan";
 
                         //Add NPT_Agg node
-                        standaloneAggTestFolder2 = ChildLoopfolder.AddTest("NPT_" + agg2TestName + "Agg", "NPT_" + testCase.AggTech2 + "Agg");
+                        agg2LoopNode = agg2ChanFolder.AddTest("NPT_" + agg2TestName + "Agg", "NPT_" + testCase.AggTech2 + "Agg");
 
                         //Check if Aggressor cannot have chan sweeps can be place within the Loop_Chan folder
                         if (agg2TestName.Equals("LTE")
@@ -518,7 +518,7 @@ namespace TestPlanPlugin
                           || agg2TestName.Equals("TDSCDMA"))
                         {
                             string Cur_Test_Chan_SubFolder = testCase.AggTech2.Replace("_", "").Replace(" ", "").Replace("-", "") + "LoopChan";
-                            ChildLoopfolder.SetParamLoop("Aggressor1 Channel List", testCase.AggChans2, "NPT_" + testCase.AggTech2 + "Agg", Cur_Test_Chan_SubFolder);
+                            agg2ChanFolder.SetParamLoop("Aggressor1 Channel List", testCase.AggChans2, "NPT_" + testCase.AggTech2 + "Agg", Cur_Test_Chan_SubFolder);
                         }
                         else if (agg2TestName.Equals("WLAN")
                               || agg2TestName.Equals("BT")
@@ -526,15 +526,15 @@ namespace TestPlanPlugin
                               || agg2TestName.Equals("WiGig"))
                         {
                             string Cur_Test_Chan_SubFolder = testCase.AggTech2.Replace("_", "").Replace(" ", "").Replace("-", "") + "LoopChan";
-                            ChildLoopfolder.SetParamLoop("Aggressor Channel List", testCase.AggChans2, "NPT_" + testCase.AggTech2 + "Agg", Cur_Test_Chan_SubFolder);
+                            agg2ChanFolder.SetParamLoop("Aggressor Channel List", testCase.AggChans2, "NPT_" + testCase.AggTech2 + "Agg", Cur_Test_Chan_SubFolder);
                         }
                         //Do not include any other Agg techs since Loop_Channel is an invalid folder since at least an LTE standalone agg will be on Per On/Off
                     }
-                    SetParams_StandaloneAggNode2(testCase, standaloneAggTestFolder2);
+                    SetParams_StandaloneAggNode2(testCase, agg2LoopNode);
 
                     string ScriptAgg2_Test_ID = testCase.AggTech2.Replace("_", "").Replace(" ", "").Replace("-", "") + "LoopAction";
 
-                    SubFolder1.SetParamLoop("Action", "2,1", "NPT_" + testCase.AggTech2 + "Agg", ScriptAgg2_Test_ID);
+                    agg2OnOffFolder.SetParamLoop("Action", "2,1", "NPT_" + testCase.AggTech2 + "Agg", ScriptAgg2_Test_ID);
                 }
 
                 // Test
@@ -636,11 +636,11 @@ namespace TestPlanPlugin
                 {
                     if (TreeOptions.getNameOnNode(testCase.AggTech2) != "MM")
                     {
-                        testScriptTestNode = ChildLoopfolder.AddTest(testCaseName, testCaseID);
+                        testScriptTestNode = agg2ChanFolder.AddTest(testCaseName, testCaseID);
                     }
                     else
                     {
-                        testScriptTestNode = SubFolder1.AddTest(testCaseName, testCaseID);
+                        testScriptTestNode = agg2OnOffFolder.AddTest(testCaseName, testCaseID);
                     }
                    
                 }
@@ -1642,28 +1642,28 @@ namespace TestPlanPlugin
 
                 // Placeholders as above. They are replaced only when the matching aggressor
                 // exists.
-                TestNode standaloneAggTestFolder = new TestNode();
-                TestNode standaloneAggTestFolder3agg = new TestNode();
+                TestNode agg2OffNode = new TestNode();
+                TestNode agg3OffNode = new TestNode();
 
                 // Cleanup nodes
                 if (hasAggTech2)
                 {
                     // Add the standalone test case for the second agg to the top-level folder
 
-                    standaloneAggTestFolder = testCaseFolderNode.AddTest("NPT_" + TreeOptions.getNameOnNode(testCase.AggTech2) + "Agg", "NPT_" + testCase.AggTech2 + "Agg_OFF");
-                    SetParams_StandaloneAggNode2(testCase, standaloneAggTestFolder);
+                    agg2OffNode = testCaseFolderNode.AddTest("NPT_" + TreeOptions.getNameOnNode(testCase.AggTech2) + "Agg", "NPT_" + testCase.AggTech2 + "Agg_OFF");
+                    SetParams_StandaloneAggNode2(testCase, agg2OffNode);
                     // After the loops, a separate node for the same aggressor is added with Action
                     // 0. It leaves that aggressor in its final state before the test case ends.
-                    standaloneAggTestFolder.SetTestParameter("Action", 0);
+                    agg2OffNode.SetTestParameter("Action", 0);
                 }
 
                 if (hasAggTech3)
                 {
                     // Add the standalone test case for the third agg to the top-level folder
 
-                    standaloneAggTestFolder3agg = testCaseFolderNode.AddTest("NPT_" + TreeOptions.getNameOnNode(testCase.AggTech3) + "Agg", "NPT_" + testCase.AggTech3 + "Agg_OFF");
-                    SetParams_StandaloneAggNode3(testCase, standaloneAggTestFolder3agg);
-                    standaloneAggTestFolder3agg.SetTestParameter("Action", 0);
+                    agg3OffNode = testCaseFolderNode.AddTest("NPT_" + TreeOptions.getNameOnNode(testCase.AggTech3) + "Agg", "NPT_" + testCase.AggTech3 + "Agg_OFF");
+                    SetParams_StandaloneAggNode3(testCase, agg3OffNode);
+                    agg3OffNode.SetTestParameter("Action", 0);
                 }
 
                 if (hasAggTech2 || hasAggTech3)
@@ -1697,8 +1697,8 @@ namespace TestPlanPlugin
                 // finalizer, keyed by the test ID.
                 if (testCaseName.Contains("MultiTechCA"))
                 {
-                    TestNode FinaliznatDataLogging = testCaseFolderNode.AddTest("NPT_MultiTechCA_FinalizeDataLogging", "NPT_MultiTechCA_FinalizeDataLogging");
-                    FinaliznatDataLogging.SetTestParameter("Test ID", testCase.TestID);
+                    TestNode finalizeDataLogging = testCaseFolderNode.AddTest("NPT_MultiTechCA_FinalizeDataLogging", "NPT_MultiTechCA_FinalizeDataLogging");
+                    finalizeDataLogging.SetTestParameter("Test ID", testCase.TestID);
                 }
                 else
                 {

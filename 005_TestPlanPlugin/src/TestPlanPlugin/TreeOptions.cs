@@ -430,11 +430,11 @@ namespace TestPlanPlugin
                 TechInfo AggTechinfo = VictiminTechCompatibleTemp[j];
                 foreach (BandToChans band in techinfo.BandAndChannels)
                 {
-                    string victimClassString = AggTechinfo.Alias;
+                    string aggTechString = AggTechinfo.Alias;
                     string aggBandID = "-1";
                     string victimTechString = techinfo.Alias;
                     string victimBandString = band.Band;
-                    string victimClassBandID = "";
+                    string aggChans = "";
                     string chans = band.Chans;
                     bool TxAllowed = false;
                     // A null TxSupportedOnGUI counts as false. Only an entry that trims to exactly
@@ -449,8 +449,8 @@ namespace TestPlanPlugin
                     {
                         foreach (string bandwidth in band.Bandwidths)
                         {
-                            TestCase testCase = new TestCase(victimClassString, aggBandID, victimTechString,
-                                                             victimBandString, victimClassBandID, chans, bandwidth, "",
+                            TestCase testCase = new TestCase(aggTechString, aggBandID, victimTechString,
+                                                             victimBandString, aggChans, chans, bandwidth, "",
                                                              "", "", "", "", "", true, "", "", "", "", "", "", "", "",
                                                              "", "", "", "", "", "", "", "");
                             testCases.Add(testCase);
@@ -468,8 +468,8 @@ namespace TestPlanPlugin
                     {
                         foreach (string id in techinfo.ConnectivityIDs)
                         {
-                            TestCase testCase = new TestCase(victimClassString, aggBandID, victimTechString,
-                                                             victimBandString, victimClassBandID, chans, "", "", "",
+                            TestCase testCase = new TestCase(aggTechString, aggBandID, victimTechString,
+                                                             victimBandString, aggChans, chans, "", "", "",
                                                              "", id, "", "", true, "", "", "", "", "", "", "", "",
                                                              "", "", "", "", "", "", "", "");
                             testCases.Add(testCase);
@@ -487,8 +487,8 @@ namespace TestPlanPlugin
                     {
                         foreach (string pollType in techinfo.PollTypes)
                         {
-                            TestCase testCase = new TestCase(victimClassString, aggBandID, victimTechString,
-                                                             victimBandString, victimClassBandID, chans, "", "", "",
+                            TestCase testCase = new TestCase(aggTechString, aggBandID, victimTechString,
+                                                             victimBandString, aggChans, chans, "", "", "",
                                                              "", "", "", pollType, true, "", "", "", "", "", "", "", "",
                                                              "", "", "", "", "", "", "", "");
                             testCases.Add(testCase);
@@ -504,8 +504,8 @@ namespace TestPlanPlugin
                     }
                     else
                     {
-                        TestCase testCase = new TestCase(victimClassString, aggBandID, victimTechString,
-                                                         victimBandString, victimClassBandID, chans, "", "", "", "", "",
+                        TestCase testCase = new TestCase(aggTechString, aggBandID, victimTechString,
+                                                         victimBandString, aggChans, chans, "", "", "", "", "",
                                                          "", "", true, "", "", "", "", "", "", "", "",
                                                          "", "", "", "", "", "", "", "");
                         testCases.Add(testCase);
