@@ -409,7 +409,6 @@ namespace TestPlanPlugin
                     agg3TestName = TreeOptions.getNameOnNode(testCase.AggTech3); // Aggressor
 
                     agg3OnOffFolder = testCaseFolderNode.CreateFolder(testCase.AggTech3 + "_Loop_OFF_ON");
-                    string aggName3 = testCase.AggTech3 + "_Loop_OFF_ON";
 
                     //Add NPT_Agg node
 
@@ -423,7 +422,6 @@ namespace TestPlanPlugin
                     {
                         //Set Up Agg Test Folder for ON and OFF testing
                         agg3ChanFolder = agg3OnOffFolder.CreateFolder(testCase.AggTech3 + "_Loop_Chan");
-                        string Chan_Folder = testCase.AggTech3 + "_Loop_Chan";
 
                         //Add NPT_Agg node
                         agg3LoopNode = agg3ChanFolder.AddTest("NPT_" + agg3TestName + "Agg", "NPT_" + testCase.AggTech3 + "Agg");
@@ -490,8 +488,6 @@ namespace TestPlanPlugin
                     }
 
 
-                    string aggName2 = testCase.AggTech2 + "_Loop_OFF_ON";
-
                     // An MM aggressor has no channel list, so its node goes directly in the on/off
                     // folder without a channel loop.
                     if (agg2TestName == "MM")
@@ -505,7 +501,6 @@ namespace TestPlanPlugin
 
                         //Set Up Agg Test Folder for ON and OFF testing
                         agg2ChanFolder = agg2OnOffFolder.CreateFolder(testCase.AggTech2 + "_Loop_Chan");
-                        string Chan_Folder = testCase.AggTech2 + "_Loop_Chan";
 
                         //Add NPT_Agg node
                         agg2LoopNode = agg2ChanFolder.AddTest("NPT_" + agg2TestName + "Agg", "NPT_" + testCase.AggTech2 + "Agg");
