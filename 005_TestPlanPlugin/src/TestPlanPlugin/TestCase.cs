@@ -223,7 +223,7 @@ namespace TestPlanPlugin
         public string NumRBsSCC2 { get; set; }
         public string StartRBSCC2 { get; set; }
         //
-        //----Victim for ULCA SCC2-------------
+        //----Aggressor 2-------------
         //
         public string AggTech2 { get; set; }
         public string AggBand2 { get; set; }
@@ -242,7 +242,7 @@ namespace TestPlanPlugin
         public string ActiveSlot2 { get; set; }
 
         //
-        //----Victim for ULCA SCC3-------------
+        //----Aggressor 3-------------
         //
         public string AggTech3 { get; set; }
         public string AggBand3 { get; set; }
@@ -367,7 +367,7 @@ namespace TestPlanPlugin
             this.SCELL5Band = scell2band;
             this.SCELL5Chans = scell2chans;
 
-            #region Removing first letter
+            #region Removing text up to the first space
             // AggBand is assigned only when the label has a space. Otherwise it stays null here
             // and RemoveNulls turns it into an empty string, so a label like "B7" gives AggBand ""
             // and not "B7".
@@ -471,7 +471,7 @@ namespace TestPlanPlugin
             this.ID2 = connectivity_id2;
             this.PollType2 = polltype2;
             //
-           //---- Victim for SCC 3
+           //---- Aggressor 3
             //
             this.AggTech3 = aggtech3;
             this.AggBandID3 = aggband3;
@@ -681,7 +681,7 @@ namespace TestPlanPlugin
                 ID2 = string.Empty;
             if (PollType2 == null)
                 PollType2 = string.Empty;
-            //victim3
+            //aggressor 3
             if (AggTech3 == null)
                 AggTech3 = string.Empty;
             if (AggBand3 == null)

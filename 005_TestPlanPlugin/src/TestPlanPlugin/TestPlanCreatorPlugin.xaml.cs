@@ -154,8 +154,8 @@ namespace TestPlanPlugin
                 gridSelectionColumnsVic.Visibility = Visibility.Visible;
 
                 // Force DLCA and ULCA to "No" for Self Desense tests
-                this.DLCASelectcomboBox.SelectedIndex = 0;  // "0 DLCA"
-                this.ULCASelectcomboBox.SelectedIndex = 0;  // "0 ULCA"
+                this.DLCASelectcomboBox.SelectedIndex = 0;  // "2DLCA"
+                this.ULCASelectcomboBox.SelectedIndex = 0;  // "NONE"
 
                 ClearAllSelectionBoxes();
 
@@ -192,7 +192,7 @@ namespace TestPlanPlugin
                 ULCALabel.Visibility = Visibility.Collapsed;
                 ULCASelectcomboBox.Visibility = Visibility.Collapsed;
 
-                // set aggregate count to "Not Used" by default
+                // set aggressor count to "Not Used" by default
                 AggCountcomboBox.SelectedIndex = 0;
                 UpdateSelectionBoxes();
             }
@@ -201,8 +201,8 @@ namespace TestPlanPlugin
                 gridSelectionColumnsVic.Visibility = Visibility.Visible;
 
                 // Force DLCA and ULCA to "No" for Self Desense tests
-                this.DLCASelectcomboBox.SelectedIndex = 0;  // "0 DLCA"
-                this.ULCASelectcomboBox.SelectedIndex = 0;  // "0 ULCA"
+                this.DLCASelectcomboBox.SelectedIndex = 0;  // "2DLCA"
+                this.ULCASelectcomboBox.SelectedIndex = 0;  // "NONE"
 
                 ClearAllSelectionBoxes();
 
@@ -237,7 +237,7 @@ namespace TestPlanPlugin
                 ULCALabel.Visibility = Visibility.Collapsed;
                 ULCASelectcomboBox.Visibility = Visibility.Collapsed;
 
-                // set aggregate count to "Not Used" by default
+                // set aggressor count to "Not Used" by default
                 AggCountcomboBox.SelectedIndex = 0;
                 UpdateSelectionBoxes();
             }
@@ -310,8 +310,8 @@ namespace TestPlanPlugin
             {
                 gridSelectionColumnsVic.Visibility = Visibility.Visible;
                 // Force DLCA and ULCA to "No" 
-                this.DLCASelectcomboBox.SelectedIndex = 0;  // "0 DLCA"
-                this.ULCASelectcomboBox.SelectedIndex = 0;  // "0 ULCA"
+                this.DLCASelectcomboBox.SelectedIndex = 0;  // "2DLCA"
+                this.ULCASelectcomboBox.SelectedIndex = 0;  // "NONE"
 
                 ClearAllSelectionBoxes();
 
@@ -344,7 +344,7 @@ namespace TestPlanPlugin
 
         /// <summary>
         /// Maps the ULCA choice to a carrier count string. Any text without "2ULCA" or "3ULCA",
-        /// including "0 ULCA", gives "1". A null SelectedItem throws before reaching the default.
+        /// including "NONE", gives "1". A null SelectedItem throws before reaching the default.
         /// </summary>
         private void ULCA_SelectionChanged(object sender, SelectionChangedEventArgs e)
         {
@@ -359,7 +359,7 @@ namespace TestPlanPlugin
             }
             else
             {
-                ULCACarriers = "1"; // Default to 1 if nothing is selected.
+                ULCACarriers = "1"; // "NONE" or any other text means 1.
             }
 
         }

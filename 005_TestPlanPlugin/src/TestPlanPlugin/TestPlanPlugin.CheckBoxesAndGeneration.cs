@@ -87,7 +87,7 @@ namespace TestPlanPlugin
         }
 
         /// <summary>
-        /// The active slot, aggregate slot, ID, aggregate ID and poll type lists each keep at most
+        /// The active slot, aggressor slot, ID, aggressor ID and poll type lists each keep at most
         /// one ticked item, in the same way as the technology list.
         /// </summary>
         private void CheckBox_ActiveSlotChecked(object sender, RoutedEventArgs e)

@@ -184,7 +184,7 @@ namespace TestPlanPlugin
 
             this.PluginStatus = "Checking for Execution DLL Update";
 
-            //assume the DLL is not up to date from the start (the check is performed after)
+            //assume the DLL is up to date until the check below finds an update
             OutDatedExecutionDLL = false;
 
             version = "Unknown";
@@ -599,7 +599,7 @@ namespace TestPlanPlugin
         }
 
         /// <summary>
-        /// Opens the directory which contains all of the generated csvs.
+        /// Opens the directory which contains the generated test trees (.xtt).
         /// </summary>
         private void buttonOpenTreeFolder_Click(object sender, RoutedEventArgs e)
         {
@@ -721,7 +721,7 @@ namespace TestPlanPlugin
 
         #endregion
 
-        #region ULCA
+        #region DLCA
 
         /// <summary>
         /// Shows/hides the SCELL band selections based on the number of downlink carriers chosen
@@ -754,14 +754,14 @@ namespace TestPlanPlugin
                 // one column.
                 if (this.TestCaseTypeSelectcomboBox.SelectedItem.ToString().Contains("MultiTechCA"))
                 {
-                    //Add the needed column in UiLcaCarrier
+                    //Add the needed columns to grdMultiTechProperties
                     if (grdMultiTechProperties.ColumnDefinitions.Count == 1)
                     {
                         AddCarriers();
                     }
                     else
                     {
-                        //We now need to Remove all carriers and add two carriers anyway.
+                        //We now need to Remove all carriers and add one carrier anyway.
                         while (grdMultiTechProperties.ColumnDefinitions.Count > 1)
                         {
                             // Column 0 is never removed. The loop assumes each RemoveCarriers call
@@ -787,7 +787,7 @@ namespace TestPlanPlugin
                 SelectionSCELL5Band.ToList().ForEach(x => x.IsChecked = false);
                 if (this.TestCaseTypeSelectcomboBox.SelectedItem.ToString().Contains("MultiTechCA"))
                 {
-                    //Add the needed column in UiLcaCarrier
+                    //Add the needed columns to grdMultiTechProperties
                     if (grdMultiTechProperties.ColumnDefinitions.Count == 1)
                     {
                         // Starting at the current count of 1 and adding up to 3 gives two
@@ -799,7 +799,7 @@ namespace TestPlanPlugin
                     }
                     else
                     {
-                        //We now need to Remove all carriers and add three carriers anyway.
+                        //We now need to Remove all carriers and add two carriers anyway.
                         while (grdMultiTechProperties.ColumnDefinitions.Count > 1)
                         {
                             RemoveCarriers();
@@ -825,7 +825,7 @@ namespace TestPlanPlugin
                 SelectionSCELL5Band.ToList().ForEach(x => x.IsChecked = false);
                 if (this.TestCaseTypeSelectcomboBox.SelectedItem.ToString().Contains("MultiTechCA"))
                 {
-                    //Add the needed column in UiLcaCarrier
+                    //Add the needed columns to grdMultiTechProperties
                     if (grdMultiTechProperties.ColumnDefinitions.Count == 1)
                     {
                         for (int i = grdMultiTechProperties.ColumnDefinitions.Count; i < 4; i++)
@@ -835,7 +835,7 @@ namespace TestPlanPlugin
                     }
                     else
                     {
-                        //We now need to Remove all carriers and add four carriers anyway.
+                        //We now need to Remove all carriers and add three carriers anyway.
                         while (grdMultiTechProperties.ColumnDefinitions.Count > 1)
                         {
                             RemoveCarriers();
@@ -860,7 +860,7 @@ namespace TestPlanPlugin
                 SelectionSCELL5Band.ToList().ForEach(x => x.IsChecked = false);
                 if (this.TestCaseTypeSelectcomboBox.SelectedItem.ToString().Contains("MultiTechCA"))
                 {
-                    //Add the needed column in UiLcaCarrier
+                    //Add the needed columns to grdMultiTechProperties
                     if (grdMultiTechProperties.ColumnDefinitions.Count == 1)
                     {
                         for (int i = grdMultiTechProperties.ColumnDefinitions.Count; i < 5; i++)
@@ -870,7 +870,7 @@ namespace TestPlanPlugin
                     }
                     else
                     {
-                        //We now need to Remove all carriers and add five carriers anyway.
+                        //We now need to Remove all carriers and add four carriers anyway.
                         while (grdMultiTechProperties.ColumnDefinitions.Count > 1)
                         {
                             RemoveCarriers();
@@ -894,7 +894,7 @@ namespace TestPlanPlugin
                 this.labelSCELL5Band.Visibility = Visibility.Visible;
                 if (this.TestCaseTypeSelectcomboBox.SelectedItem.ToString().Contains("MultiTechCA"))
                 {
-                    //Add the needed column in UiLcaCarrier
+                    //Add the needed columns to grdMultiTechProperties
                     if (grdMultiTechProperties.ColumnDefinitions.Count == 1)
                     {
                         for (int i = grdMultiTechProperties.ColumnDefinitions.Count; i < 6; i++)
@@ -904,7 +904,7 @@ namespace TestPlanPlugin
                     }
                     else
                     {
-                        //We now need to Remove all carriers and add six carriers anyway.
+                        //We now need to Remove all carriers and add five carriers anyway.
                         while (grdMultiTechProperties.ColumnDefinitions.Count > 1)
                         {
                             RemoveCarriers();
@@ -920,7 +920,7 @@ namespace TestPlanPlugin
             // boxes always reflect the new visibility.
             UpdateSelectionBoxes();
         }
-        #endregion ULCA
+        #endregion DLCA
     
     }
 }

@@ -1031,10 +1031,9 @@ namespace TestPlanPlugin
                     }
                 }
             }
-            // DisplayOrder counts from 1 but grid rows count from 0, so DisplayOrder 3 maps to row
-            // j = 2. This line also reads the last row, so the multi-tech grid must hold at least
-            // one row when the plan is generated. The height is that last row's height plus 256;
-            // for example, a last row of 40 gives 296.
+            // The last row is read below, so the multi-tech grid must hold at least one row when
+            // the plan is generated. The height is that last row's height plus 256; for example, a
+            // last row of 40 gives 296.
             int mRows = grdMultiTechProperties.RowDefinitions.Count;
             double mHeight = grdMultiTechProperties.RowDefinitions[mRows - 1].Height.Value + 256;
             // Convert.ToInt32 throws on empty or non-numeric text, so both RB boxes must hold

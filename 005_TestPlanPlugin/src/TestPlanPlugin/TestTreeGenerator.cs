@@ -658,7 +658,8 @@ namespace TestPlanPlugin
 
                 // Set parameters on test node
 
-                // Add if statement to check if it's a CASCC
+                // Except for MultiTechCA, 5G aggressors and MMW/SUB6 SCELL2 bands, the 3/4/5/6-DLCA
+                // flags choose which DLCA parameters (power, RFM config, victim SCELLs) are set.
                 if (!testCaseName.Contains("MultiTechCA") && !nameOnAggTechNode.Contains("5G")
                     && !testCase.SCELL2BandID.Contains("MMW") && !testCase.SCELL2BandID.Contains("SUB6"))
                 {

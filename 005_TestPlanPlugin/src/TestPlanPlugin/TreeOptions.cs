@@ -6,7 +6,7 @@ namespace TestPlanPlugin
     using System.Linq;
     using System.Xml.Linq;
 
-    //Defines each line that goes in the ProcedureSetupTest.py.
+    //Builds, from the tech XML, the test case lists and the per-tech parameter and band maps.
 
     internal static class TreeOptions
     {
