@@ -4,7 +4,7 @@ namespace EvlaRix
     using System.ComponentModel;
 
     /// <summary>
-    /// A model to hold XML file path in Name for each filepath
+    /// List entry for an XML test-case file: path in FilePath, shown name in FileName.
     /// </summary>
     /// 
     public class listBoxitemXML : INotifyPropertyChanged

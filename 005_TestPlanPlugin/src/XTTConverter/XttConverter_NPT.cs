@@ -202,9 +202,9 @@ namespace XTTConverter
                                     }
                                 }
 
-                                // Carrier and SCC blocks are only kept when their count parameter
-                                // comes earlier in the list. A block that appears before its count
-                                // is dropped because the count is still 0.
+                                // Carrier 2-3 and SCC blocks are only kept when their count
+                                // parameter comes earlier in the list. A block that appears before
+                                // its count is dropped because the count is still 0.
                                 int carrierCount = 0;
                                 int aggcarrierCount = 0;
 
@@ -241,7 +241,8 @@ namespace XTTConverter
                                                     var parameter2 = new Parameter("", "");
                                                     parameter2.Name = p.Name;
 
-                                                    // remove 'Aggressor ' from na0ameti
+                                                    // remove the 'Aggressor1 '/'Aggressor ' prefix from
+                                                    // the name
                                                     parameter2.Name = parameter2.Name.Replace("Aggressor1 ", "");
                                                     parameter2.Name = parameter2.Name.Replace("aggressor1 ", "");
                                                     parameter2.Name = parameter2.Name.Replace("Aggressor ", "");
@@ -373,7 +374,8 @@ namespace XTTConverter
                                 }
                                 else throw new Exception("error hive test name format not recognized : " + t2.HiveProperties.RealName);
 
-                                // add parameter groups only if coexsitence test not self desense.
+                                // The aggressor group is added only for coexistence tests; the
+                                // victim group always.
 
                                 if (aggressors.Index != 0)
                                 {
