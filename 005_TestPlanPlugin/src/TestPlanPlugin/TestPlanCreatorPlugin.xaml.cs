@@ -153,7 +153,7 @@ namespace TestPlanPlugin
             {
                 gridSelectionColumnsVic.Visibility = Visibility.Visible;
 
-                // Force DLCA and ULCA to "No" for Self Desense tests
+                // Reset DLCA and ULCA to their first entries for Self Desense tests
                 this.DLCASelectcomboBox.SelectedIndex = 0;  // "2DLCA"
                 this.ULCASelectcomboBox.SelectedIndex = 0;  // "NONE"
 
@@ -200,7 +200,7 @@ namespace TestPlanPlugin
             {
                 gridSelectionColumnsVic.Visibility = Visibility.Visible;
 
-                // Force DLCA and ULCA to "No" for Self Desense tests
+                // Reset DLCA and ULCA to their first entries for Self Desense tests
                 this.DLCASelectcomboBox.SelectedIndex = 0;  // "2DLCA"
                 this.ULCASelectcomboBox.SelectedIndex = 0;  // "NONE"
 
@@ -309,7 +309,7 @@ namespace TestPlanPlugin
             else
             {
                 gridSelectionColumnsVic.Visibility = Visibility.Visible;
-                // Force DLCA and ULCA to "No" 
+                // Reset DLCA and ULCA to their first entries
                 this.DLCASelectcomboBox.SelectedIndex = 0;  // "2DLCA"
                 this.ULCASelectcomboBox.SelectedIndex = 0;  // "NONE"
 
