@@ -214,10 +214,10 @@ Partial Public Class Super2d3dGraph
         Dim tc1 As Color
         Dim sf As New StringFormat()
         Dim seriesDelta As Single
-        Dim lOpen As Single
-        Dim lClose As Single
-        Dim lLow As Single
-        Dim lhigh As Single
+        Dim sngHigh As Single
+        Dim sngLow As Single
+        Dim sngOpen As Single
+        Dim sngClose As Single
 
         If m_lngNumX = 0 Then
             Exit Sub
@@ -260,19 +260,19 @@ Partial Public Class Super2d3dGraph
                             m_CalculateColorRampFromColor(System.Windows.Forms.ControlPaint.Dark(Me.m_arrSeriesColor(c), 0.2!), bc, tc, bc1, tc1, True)
                         End If
 
-                        lOpen = (oVal(0) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                        lClose = (oVal(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                        lLow = (oVal(2) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                        lhigh = (oVal(3) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                        sngHigh = (oVal(0) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                        sngLow = (oVal(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                        sngOpen = (oVal(2) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                        sngClose = (oVal(3) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
                         'Draw the bar
-                        If lLow > lhigh Then
+                        If sngOpen > sngClose Then
                             ' The body spans the third and fourth values, whichever is larger.
                             ' Equal values get a 1 px body so it still shows.
-                            rect1 = New Rectangle(CInt(seriesDelta), L - lLow, CInt(w), CInt(lLow - lhigh))
+                            rect1 = New Rectangle(CInt(seriesDelta), L - sngOpen, CInt(w), CInt(sngOpen - sngClose))
                         Else
                             'this happens when there is no change in price
-                            If lLow = lhigh Then lhigh = lhigh + 1
-                            rect1 = New Rectangle(CInt(seriesDelta), L - lhigh, CInt(w), CInt(lhigh - lLow))
+                            If sngOpen = sngClose Then sngClose = sngClose + 1
+                            rect1 = New Rectangle(CInt(seriesDelta), L - sngClose, CInt(w), CInt(sngClose - sngOpen))
                         End If
                         m_DrawRectShadow(rect1, bc, tc)
 
@@ -310,23 +310,23 @@ Partial Public Class Super2d3dGraph
                         m_CalculateColorRampFromColor(System.Windows.Forms.ControlPaint.Dark(Me.m_arrSeriesColor(c), 0.2!), bc, tc, bc1, tc1, True)
                     End If
 
-                    lOpen = (oVal(0) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                    lClose = (oVal(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                    lLow = (oVal(2) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                    lhigh = (oVal(3) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                    sngHigh = (oVal(0) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                    sngLow = (oVal(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                    sngOpen = (oVal(2) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                    sngClose = (oVal(3) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
                     'Draw the bar
-                    If lLow > lhigh Then
-                        rect1 = New Rectangle(CInt(seriesDelta), L - lLow, CInt(w), CInt(lLow - lhigh))
+                    If sngOpen > sngClose Then
+                        rect1 = New Rectangle(CInt(seriesDelta), L - sngOpen, CInt(w), CInt(sngOpen - sngClose))
                     Else
                         'this happens when there is no change in price
-                        If lLow = lhigh Then lhigh = lhigh + 1
+                        If sngOpen = sngClose Then sngClose = sngClose + 1
 
-                        rect1 = New Rectangle(CInt(seriesDelta), L - lhigh, CInt(w), CInt(lhigh - lLow))
+                        rect1 = New Rectangle(CInt(seriesDelta), L - sngClose, CInt(w), CInt(sngClose - sngOpen))
                     End If
                     ' The line between the first two values is drawn before the body is filled, so
                     ' the fill covers the part inside the body and only the ends that stick out
                     ' above or below stay visible.
-                    _g.DrawLine(New Pen(Color.Black, 2!), CSng(rect1.Left + rect1.Width / 2), L - lClose, CSng(rect1.Left + rect1.Width / 2), L - lOpen)
+                    _g.DrawLine(New Pen(Color.Black, 2!), CSng(rect1.Left + rect1.Width / 2), L - sngLow, CSng(rect1.Left + rect1.Width / 2), L - sngHigh)
                     _g.FillRectangle(New LinearGradientBrush(rect1, tc, bc, LinearGradientMode.Vertical), rect1)
                     _g.DrawRectangle(m_arrSeriesBorderStyle(c), rect1)
                     If m_blnShowValues Or m_blnHotSpots Then
@@ -344,12 +344,12 @@ Partial Public Class Super2d3dGraph
                         Else
                             If oVal(3) < oVal(2) Then
                                 X3 = rect1.Left + rect1.Width / 2
-                                Y3 = L - lClose + 10
-                                vc = New ValueCaption(c, X, X3, Y3, oVal(3) - oVal(2), rect1.Left + rect1.Width / 2, L - lLow)
+                                Y3 = L - sngLow + 10
+                                vc = New ValueCaption(c, X, X3, Y3, oVal(3) - oVal(2), rect1.Left + rect1.Width / 2, L - sngOpen)
                             Else
                                 X3 = rect1.Left + rect1.Width / 2
-                                Y3 = L - lhigh - 10
-                                vc = New ValueCaption(c, X, X3, Y3, oVal(3) - oVal(2), rect1.Left + rect1.Width / 2, L - lLow)
+                                Y3 = L - sngClose - 10
+                                vc = New ValueCaption(c, X, X3, Y3, oVal(3) - oVal(2), rect1.Left + rect1.Width / 2, L - sngOpen)
                             End If
                         End If
                         vc.AddZoneRectangle(rect1)
@@ -395,9 +395,9 @@ Partial Public Class Super2d3dGraph
         Dim sf As New StringFormat()
         Dim seriesDelta As Single
         Dim lOpen As Long
-        Dim lClose As Long
-        Dim lLow As Long
-        Dim lhigh As Long
+        Dim lngLow As Long
+        Dim lngHigh As Long
+        Dim lngClose As Long
 
         If m_lngNumX = 0 Then
             Exit Sub
@@ -430,21 +430,21 @@ Partial Public Class Super2d3dGraph
                     End If
 
                     ' These points are Long, so each is rounded to a whole pixel before drawing.
-                    lLow = (oVal(0) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                    lClose = (oVal(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
-                    lhigh = (oVal(2) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                    lngHigh = (oVal(0) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                    lngLow = (oVal(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
+                    lngClose = (oVal(2) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
                     'Draw the bar
 
-                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), seriesDelta + w / 2, L - lLow, seriesDelta + w / 2, L - lClose)
+                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), seriesDelta + w / 2, L - lngHigh, seriesDelta + w / 2, L - lngLow)
                     ' The tick runs right from the stem centre to w / 1.5, so it is w / 6 long.
                     ' For example, w = 18 gives a 3 px tick.
-                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), seriesDelta + w / 2, L - lhigh, CSng(seriesDelta + w / 1.5), L - lhigh)
+                    _g.DrawLine(New Pen(m_arrSeriesColor(c), 2!), seriesDelta + w / 2, L - lngClose, CSng(seriesDelta + w / 1.5), L - lngClose)
 
                     If m_blnShowValues Or m_blnHotSpots Then
                         ' The caption shows the third value 10 px below the first value's point
                         ' and is anchored at the third value's point. Unlike the other charts, no
                         ' zone rectangle is added.
-                        m_vcc.AddCaption(New ValueCaption(c, X, seriesDelta + w / 2, L - lLow + 10, oVal(2), seriesDelta + w / 2, L - lhigh))
+                        m_vcc.AddCaption(New ValueCaption(c, X, seriesDelta + w / 2, L - lngHigh + 10, oVal(2), seriesDelta + w / 2, L - lngClose))
                     End If
                     X = X + 1
                     seriesDelta = seriesDelta + X2

@@ -434,10 +434,10 @@ Partial Public Class Super2d3dGraph
         Dim sglPrev As Single
         Dim lngTextHeight As Integer
         Dim i, j As Long
-        Dim k As Long
+        Dim lngHeight As Long
         Dim y As Long
         Dim x As Single
-        Dim f As Long
+        Dim lngPrevHeight As Long
         Dim vco As ValueCaption
         Dim intNumSerie As Long
         Dim sngPointWidth As Single
@@ -461,21 +461,21 @@ Partial Public Class Super2d3dGraph
             sglPrev = x
             ' Long.MinValue marks that no point has been drawn yet in this series, so the first
             ' point gets no connecting line.
-            f = Long.MinValue
+            lngPrevHeight = Long.MinValue
             j = 0
             ' for each col of serie
             For Each o As Object In m_arrSeries(i)
                 Try
                     ' Null items draw nothing, but j still advances below, so the gap keeps its
-                    ' column. The next point connects back to the last non-null one because f and
-                    ' sglPrev are kept.
+                    ' column. The next point connects back to the last non-null one because
+                    ' lngPrevHeight and sglPrev are kept.
                     If o IsNot Nothing Then
                         x = CSng(r.Left + sngPointWidth / 2 + j * (r.Width / m_lngNumX))
-                        ' k is the point's height in pixels above the middle baseline y. y - k
-                        ' therefore equals r.Bottom - (value - min) / range * height.
-                        k = CLng(((o - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height) - (m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height))
-                        If (f <> Long.MinValue) Then
-                            _g.DrawLine(m_arrSeriesLineStyle(i), sglPrev, CSng(y - f), x, CSng(y - k))
+                        ' lngHeight is the point's height in pixels above the middle baseline y.
+                        ' y - lngHeight therefore equals r.Bottom - (value - min) / range * height.
+                        lngHeight = CLng(((o - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height) - (m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height))
+                        If (lngPrevHeight <> Long.MinValue) Then
+                            _g.DrawLine(m_arrSeriesLineStyle(i), sglPrev, CSng(y - lngPrevHeight), x, CSng(y - lngHeight))
                         End If
                         sglPrev = x
 
@@ -487,15 +487,15 @@ Partial Public Class Super2d3dGraph
                             ' A rising point, or the first one, gets its caption above. A falling
                             ' or level point gets it below, cleared by the point size, half the
                             ' text height and 5 px.
-                            If (f < k) Then
-                                vco = New ValueCaption(i, j, x, CSng(y - k - m_PointSize - (lngTextHeight / 2) - 5), CStr(o), x, CSng(y - k))
+                            If (lngPrevHeight < lngHeight) Then
+                                vco = New ValueCaption(i, j, x, CSng(y - lngHeight - m_PointSize - (lngTextHeight / 2) - 5), CStr(o), x, CSng(y - lngHeight))
                             Else
-                                vco = New ValueCaption(i, j, x, CSng(y - k + m_PointSize + (lngTextHeight / 2) + 5), CStr(o), x, CSng(y - k))
+                                vco = New ValueCaption(i, j, x, CSng(y - lngHeight + m_PointSize + (lngTextHeight / 2) + 5), CStr(o), x, CSng(y - lngHeight))
                             End If
                             m_vcc.AddCaption(vco)
                         End If
 
-                        f = k
+                        lngPrevHeight = lngHeight
                     End If
                     j += 1
 
@@ -516,8 +516,8 @@ Partial Public Class Super2d3dGraph
                 For Each o As Object In m_arrSeries(i)
                     Try
                         If o IsNot Nothing Then
-                            k = CLng(((o - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height) - (m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height))
-                            m_DrawPoint(x, CSng(y - k), i)
+                            lngHeight = CLng(((o - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height) - (m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height))
+                            m_DrawPoint(x, CSng(y - lngHeight), i)
                         End If
                         x += sngPointWidth
                     Catch

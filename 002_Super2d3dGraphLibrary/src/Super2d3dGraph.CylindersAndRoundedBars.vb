@@ -21,8 +21,8 @@ Partial Public Class Super2d3dGraph
         Dim lngX As Long
         Dim lngWidth As Single
         Dim rNextPos As RectangleF
-        Dim lngNumX As Long
-        Dim lngValue As Long
+        Dim lngLastSeries As Long
+        Dim lngSeries As Long
         Dim lngCount As Integer
         Dim sngSeparationXstep As Single
         Dim sngSeparationYstep As Single
@@ -33,8 +33,8 @@ Partial Public Class Super2d3dGraph
             Exit Sub
         End If
 
-        ' This is the highest series index, so there are lngNumX + 1 series.
-        lngNumX = UBound(m_arrSeries)
+        ' This is the highest series index, so there are lngLastSeries + 1 series.
+        lngLastSeries = UBound(m_arrSeries)
 
         ' Width of each bar
         lngWidthValue = CLng((r.Width - m_sngSlantX) / (m_lngNumX - 1))
@@ -47,28 +47,28 @@ Partial Public Class Super2d3dGraph
         xStringFormat.FormatFlags = StringFormatFlags.NoWrap
 
 
-        sngSeparationXstep = m_sngSlantX / (lngNumX + 1)
-        sngSeparationYstep = m_sngSlantY / (lngNumX + 1)
+        sngSeparationXstep = m_sngSlantX / (lngLastSeries + 1)
+        sngSeparationYstep = m_sngSlantY / (lngLastSeries + 1)
 
 
         ' Series go from the highest index down to 0. Series n is shifted furthest up and right
         ' into the depth and series 0 sits at the front, so front series paint over the ones
         ' behind them.
-        For lngValue = lngNumX To 0 Step -1
+        For lngSeries = lngLastSeries To 0 Step -1
 
 
             lngX = r.Left
             lngX = CLng(lngX + m_sngSlantX)
             ' The depth offset is slantX / (n + 1) per step. With slantX 30 and two series (n =
             ' 1), series 1 starts 15 px right of r.Left and series 0 starts at r.Left.
-            lngX = CLng(lngX - ((lngNumX - lngValue + 1) * (m_sngSlantX) / (lngNumX + 1)))
+            lngX = CLng(lngX - ((lngLastSeries - lngSeries + 1) * (m_sngSlantX) / (lngLastSeries + 1)))
             ' This is the baseline, where the height is zero. The usable height leaves out slantY
             ' for the depth. The baseline value is m_dblSeriesMinY + m_dblSeriesMiddleY, and
             ' m_dblSeriesRangeY must be non-zero.
             lngY = CLng(r.Bottom - m_sngSlantY - m_dblSeriesMiddleY / m_dblSeriesRangeY * (r.Height - m_sngSlantY))
             ' This is the matching shift down: series 0 gets the full slantY and series n only
             ' slantY / (n + 1).
-            lngY = CLng(lngY + ((lngNumX - lngValue + 1) * (m_sngSlantY) / (lngNumX + 1)))
+            lngY = CLng(lngY + ((lngLastSeries - lngSeries + 1) * (m_sngSlantY) / (lngLastSeries + 1)))
 
             ' -1 means there is no earlier point in this series yet. The first item only gets a
             ' 1-pixel rect that anchors its caption.
@@ -78,10 +78,10 @@ Partial Public Class Super2d3dGraph
             lngCount = 1
 
             ' For each item in the list
-            For Each objItem In m_arrSeries(CInt(lngValue))
+            For Each objItem In m_arrSeries(CInt(lngSeries))
                 Try
                     If Not objItem Is Nothing Then
-                        m_CalculateColorRampFromItem(lngValue, lngCount - 1, lngColor1, lngColorD1, lngColor2, lngColorD2, False, 0.2!)
+                        m_CalculateColorRampFromItem(lngSeries, lngCount - 1, lngColor1, lngColorD1, lngColor2, lngColorD2, False, 0.2!)
                         ' Pixel height above the baseline (positive) or below it (negative). With
                         ' min -50, range 150, middle 50, usable height 300 and value 100, this
                         ' gives 300 - 100 = 200 px.
@@ -118,7 +118,7 @@ Partial Public Class Super2d3dGraph
                                 singleY2 = r.Bottom - 25
                             End If
 
-                            vcc = New ValueCaption(lngValue, lngCount - 1, rNextPos.Right, singleY2, CStr(objItem), rNextPos.Right, singleY)
+                            vcc = New ValueCaption(lngSeries, lngCount - 1, rNextPos.Right, singleY2, CStr(objItem), rNextPos.Right, singleY)
                             m_vcc.AddCaption(vcc)
 
 
@@ -159,20 +159,20 @@ Partial Public Class Super2d3dGraph
 
         Dim xStringFormat As New StringFormat
 
-        Dim lngNumX As Long
+        Dim lngLastSeries As Long
         Dim lngCount As Integer
 
         If m_lngNumX = 0 Then
             Exit Sub
         End If
 
-        lngNumX = UBound(m_arrSeries)
+        lngLastSeries = UBound(m_arrSeries)
 
         ' Slot width per X position. Every series' bar for that position sits inside this slot.
         lngWidth = CSng(r.Width / m_lngNumX)
 
         ' Width of each bar
-        sngWidth = m_sngCalcThickness(lngWidth / (lngNumX + 1))
+        sngWidth = m_sngCalcThickness(lngWidth / (lngLastSeries + 1))
 
         ' Middle point
         lngY = CLng(r.Bottom - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height)
@@ -185,7 +185,7 @@ Partial Public Class Super2d3dGraph
         ' neighboring bar.
         If m_blnShadow Then
             ' Each value
-            For lngIndex = 0 To lngNumX
+            For lngIndex = 0 To lngLastSeries
                 ' Series lngIndex is offset by lngIndex bar widths, after a left margin of 1/8 of
                 ' the slot.
                 lngX = r.Left + (sngWidth * lngIndex) + (lngWidth * 0.125)
@@ -225,7 +225,7 @@ Partial Public Class Super2d3dGraph
             Next
         End If
 
-        For lngIndex = 0 To lngNumX
+        For lngIndex = 0 To lngLastSeries
             lngX = r.Left + (sngWidth * lngIndex) + (lngWidth * 0.125)
             lngCount = 0
             ' For each item in the list
@@ -305,7 +305,7 @@ Partial Public Class Super2d3dGraph
 
         Dim xStringFormat As New StringFormat
 
-        Dim lngNumX As Long
+        Dim lngLastSeries As Long
         Dim lngCount As Integer
 
 
@@ -313,12 +313,12 @@ Partial Public Class Super2d3dGraph
             Exit Sub
         End If
 
-        lngNumX = UBound(m_arrSeries)
+        lngLastSeries = UBound(m_arrSeries)
 
         lngWidth = CSng(r.Width / m_lngNumX)
 
         ' Width of each bar
-        sngWidth = CSng(lngWidth * (0.75 / (lngNumX + 1)))
+        sngWidth = CSng(lngWidth * (0.75 / (lngLastSeries + 1)))
 
         ' Middle point
         lngY = CLng(r.Bottom - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height)
@@ -329,7 +329,7 @@ Partial Public Class Super2d3dGraph
 
 
         ' For each item in the list
-        For lngIndex = 0 To lngNumX
+        For lngIndex = 0 To lngLastSeries
             lngX = r.Left + (sngWidth * lngIndex) + (lngWidth * 0.125)
             lngCount = 0
 
@@ -400,7 +400,7 @@ Partial Public Class Super2d3dGraph
 
         Dim xStringFormat As New StringFormat
 
-        Dim lngNumX As Integer
+        Dim intLastSeries As Integer
         Dim lngCount As Integer
         Dim lngStep As Integer
 
@@ -408,13 +408,13 @@ Partial Public Class Super2d3dGraph
             Exit Sub
         End If
 
-        lngNumX = UBound(m_arrSeries)
+        intLastSeries = UBound(m_arrSeries)
 
         ' Width of each bar
         lngWidthValue = CLng((r.Width - m_sngSlantX) / m_lngNumX)
         sngWidth = m_sngCalcThickness(m_sngSlantX)
         ' The depth of one series step is the slant split evenly among the n + 1 series.
-        sngHeight = m_sngSlantY / (lngNumX + 1)
+        sngHeight = m_sngSlantY / (intLastSeries + 1)
 
         m_DrawGrid3d_Start(r, lngWidthValue, True)
 
@@ -426,13 +426,13 @@ Partial Public Class Super2d3dGraph
         ' above it. The grid end is drawn between the passes, so it lies over the negative bars
         ' and under the positive ones.
         For lngStep = 0 To 1
-            For lngIndex = lngNumX To 0 Step -1
+            For lngIndex = intLastSeries To 0 Step -1
                 lngX = r.Left
                 lngX = CLng(lngX + m_sngSlantX)
-                lngX = CLng(lngX - ((lngNumX - lngIndex + 1) * (m_sngSlantX) / (lngNumX + 1)))
+                lngX = CLng(lngX - ((intLastSeries - lngIndex + 1) * (m_sngSlantX) / (intLastSeries + 1)))
                 ' Uses the accumulated series with their own min, range and middle.
                 lngY = CLng(r.Bottom - m_sngSlantY - m_dblSeriesMiddleYAcum / m_dblSeriesRangeYAcum * (r.Height - m_sngSlantY))
-                lngY = CLng(lngY + ((lngNumX - lngIndex + 1) * (m_sngSlantY) / (lngNumX + 1)))
+                lngY = CLng(lngY + ((intLastSeries - lngIndex + 1) * (m_sngSlantY) / (intLastSeries + 1)))
 
                 lngCount = 0
 
@@ -512,19 +512,19 @@ Partial Public Class Super2d3dGraph
 
         Dim xStringFormat As New StringFormat
 
-        Dim lngNumX As Long
+        Dim lngLastSeries As Long
         Dim lngCount As Integer
 
         If m_lngNumX = 0 Then
             Exit Sub
         End If
 
-        lngNumX = UBound(m_arrSeries)
+        lngLastSeries = UBound(m_arrSeries)
 
         lngWidth = CSng(r.Width / m_lngNumX)
 
         ' Width of each bar
-        sngWidth = CSng(lngWidth * (0.75 / (lngNumX + 1)))
+        sngWidth = CSng(lngWidth * (0.75 / (lngLastSeries + 1)))
 
         ' Middle point
         lngY = CLng(r.Bottom - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height)
@@ -535,7 +535,7 @@ Partial Public Class Super2d3dGraph
 
         If m_blnShadow Then
             ' Each value
-            For lngIndex = 0 To lngNumX
+            For lngIndex = 0 To lngLastSeries
                 lngX = r.Left + (sngWidth * lngIndex) + (lngWidth * 0.125)
                 lngCount = 0
 
@@ -570,7 +570,7 @@ Partial Public Class Super2d3dGraph
             Next
         End If
 
-        For lngIndex = 0 To lngNumX
+        For lngIndex = 0 To lngLastSeries
             lngX = r.Left + (sngWidth * lngIndex) + (lngWidth * 0.125)
             lngCount = 0
 

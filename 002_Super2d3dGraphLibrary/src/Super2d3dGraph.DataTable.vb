@@ -52,7 +52,7 @@ Partial Public Class Super2d3dGraph
         Dim CellWidth As Single, TableWidth As Single
         Dim CellHeight As Long
         Dim x0 As Single
-        Dim y0 As Single
+        Dim sngTableLeft As Single
         Dim lngY0 As Long
         Dim rectInside As RectangleF
         Dim rr As RoundedRectangle
@@ -142,8 +142,8 @@ Partial Public Class Super2d3dGraph
         If x0 < m_intMarginLeft Then
             x0 = m_intMarginLeft
         End If
-        ' y0 holds the table's left x, not a y. Every later row and column resets x0 from it.
-        y0 = x0
+        ' Every later row and column resets x0 from sngTableLeft.
+        sngTableLeft = x0
 
 
         'shadow
@@ -153,7 +153,7 @@ Partial Public Class Super2d3dGraph
         rectInside3 = Rectangle.FromLTRB(x0, lngY0, x0 + TableWidth, r.Bottom)
         _g.FillRectangle(New SolidBrush(m_DataTableBackColor), rectInside3)
 
-        x0 = y0
+        x0 = sngTableLeft
         If m_blnShowDividersX Then
 
             If m_blnShowLegendInDatatable Then
@@ -172,12 +172,12 @@ Partial Public Class Super2d3dGraph
 
         If blnShowLegend Then
 
-            x0 = y0
+            x0 = sngTableLeft
             If m_blnShowLegendInDatatable Then
                 x0 += 15 + intLegendKeyWidth + CellHeight
             End If
 
-            rectLegend = New Rectangle(y0, lngY0, TableWidth, CellHeight)
+            rectLegend = New Rectangle(sngTableLeft, lngY0, TableWidth, CellHeight)
             _g.DrawRectangle(New Pen(Color.Black), rectLegend)
 
             ' The loop stops at whichever runs out first: the legend names or the visible columns.
@@ -207,10 +207,10 @@ Partial Public Class Super2d3dGraph
             ChartThis = m_Charts.Item(k)
 
             For k2 = 0 To UBound(ChartThis.Series)
-                rectLegend = New Rectangle(y0, lngY0, TableWidth, CellHeight)
+                rectLegend = New Rectangle(sngTableLeft, lngY0, TableWidth, CellHeight)
                 _g.DrawRectangle(New Pen(Color.Black), rectLegend)
                 If m_blnShowLegendInDatatable Then
-                    rectInside1 = New Rectangle(y0 + 5, lngY0 + 5, CellHeight - 10, CellHeight - 10)
+                    rectInside1 = New Rectangle(sngTableLeft + 5, lngY0 + 5, CellHeight - 10, CellHeight - 10)
                     _g.FillRectangle(ChartThis.SeriesFillStyle(k2), rectInside1)
                     _g.DrawRectangle(New Pen(ChartThis.SeriesColor(k2), 2), rectInside1)
                     'TESTO
@@ -218,9 +218,9 @@ Partial Public Class Super2d3dGraph
                     If k2 < ChartThis.SeriesLegend.Length Then
                         _g.DrawString(ChartThis.SeriesLegend(k2), m_DataTableFont, New SolidBrush(m_DataTableColor), rectInside, s)
                     End If
-                    x0 = y0 + 15 + intLegendKeyWidth + CellHeight
+                    x0 = sngTableLeft + 15 + intLegendKeyWidth + CellHeight
                 Else
-                    x0 = y0
+                    x0 = sngTableLeft
                 End If
                 For i = m_DataTableStartIndex_CurrentValue To m_DataTableLastIndex_CurrentValue
                     ' A series shorter than the visible range leaves its cells blank. x0 still
@@ -284,7 +284,7 @@ Partial Public Class Super2d3dGraph
         Next k
         If m_DataTableAdditionalRowTitle <> "" Then
 
-            x0 = y0
+            x0 = sngTableLeft
             rectLegend = New Rectangle(x0, lngY0, TableWidth, CellHeight)
             _g.DrawRectangle(New Pen(Color.Black), rectLegend)
 
@@ -294,9 +294,9 @@ Partial Public Class Super2d3dGraph
                 rectInside = New RectangleF(rectInside1.Left + CellHeight, lngY0, r.Width, CellHeight)
 
                 _g.DrawString(m_DataTableAdditionalRowTitle, m_DataTableFont, New SolidBrush(m_DataTableColor), rectInside, s)
-                x0 = y0 + 15 + intLegendKeyWidth + CellHeight
+                x0 = sngTableLeft + 15 + intLegendKeyWidth + CellHeight
             Else
-                x0 = y0
+                x0 = sngTableLeft
             End If
 
             ' The title row is drawn even while animating, but its values are drawn only when not
@@ -348,7 +348,7 @@ Partial Public Class Super2d3dGraph
         Dim aF As StringFormat
         Dim strValue As String
         Dim y1 As Single
-        Dim y0 As Single
+        Dim sngTableLeft As Single
 
 
         ' In the Gantt table the name column is sized from the items' text width.
@@ -403,7 +403,7 @@ Partial Public Class Super2d3dGraph
                 x0 = m_intMarginLeft
             End If
 
-            y0 = x0
+            sngTableLeft = x0
 
             ' The shadow and background cover exactly the header plus k2 item rows, not the whole
             ' of r.
@@ -416,7 +416,7 @@ Partial Public Class Super2d3dGraph
             _g.FillRectangle(New SolidBrush(m_DataTableBackColor), rectInside)
 
             ' seleziona x = 0
-            x0 = y0
+            x0 = sngTableLeft
 
             If m_blnShowDividersX Then
                 x0 += 15 + intLegendKeyWidth + CellHeight
@@ -428,11 +428,11 @@ Partial Public Class Super2d3dGraph
                 Next i
             End If
 
-            x0 = y0
+            x0 = sngTableLeft
             ' precedenza colonna items se non è pie
             x0 += 15 + intLegendKeyWidth + CellHeight
 
-            rectInside = New Rectangle(y0, lngY0, TableWidth, CellHeight)
+            rectInside = New Rectangle(sngTableLeft, lngY0, TableWidth, CellHeight)
             _g.DrawRectangle(New Pen(Color.Black), rectInside)
 
 
@@ -451,13 +451,13 @@ Partial Public Class Super2d3dGraph
             For j = 1 To m_arrItemsLegend.Length ' la prima è sempre il nome riga
                 ' Row j sits j cells below the header, and its border is drawn 1 px lower.
                 lngY0 = y1 + j * CellHeight
-                rectInside = New Rectangle(y0, lngY0 + 1, TableWidth, CellHeight)
+                rectInside = New Rectangle(sngTableLeft, lngY0 + 1, TableWidth, CellHeight)
                 _g.DrawRectangle(New Pen(Color.Black), rectInside)
 
                 ' disegna il nome
                 rectCell = New RectangleF(rectInside.Left + 5, lngY0, r.Width, CellHeight)
                 _g.DrawString(m_arrItemsLegend(j - 1), m_DataTableFont, New SolidBrush(m_DataTableColor), rectCell, s)
-                x0 = y0 + 15 + intLegendKeyWidth + CellHeight
+                x0 = sngTableLeft + 15 + intLegendKeyWidth + CellHeight
 
                 rectCell = New RectangleF(x0, lngY0, lngDeltaX, CellHeight)
                 ' Each item of the first series is an array holding the start date at 0, the end

@@ -22,7 +22,7 @@ Partial Public Class Super2d3dGraph
       Dim sngStartingAngle As Single
       Dim intSerie As Int32
       Dim sngSweep As Single
-      Dim lngY1 As Single
+      Dim sngMidAngleRad As Single
       Dim lngY2 As Single
       Dim recRect As Rectangle
       Dim recBottom As Rectangle
@@ -130,8 +130,8 @@ Partial Public Class Super2d3dGraph
                           ' half the sweep because sweeps run backwards.
                           If (UBound(m_arrItemsHighlight) >= lngItem AndAlso m_arrItemsHighlight(CInt(lngItem)) <> "") Then
                               ' Highlight the element
-                              lngY1 = CSng(((sngStartingAngle - sngSweep / 2) * Math.PI) / 180)
-                              recRect.Offset(CInt(Math.Cos(lngY1) * recRect.Width * 0.1), CInt(Math.Sin(lngY1) * recRect.Height * 0.1))
+                              sngMidAngleRad = CSng(((sngStartingAngle - sngSweep / 2) * Math.PI) / 180)
+                              recRect.Offset(CInt(Math.Cos(sngMidAngleRad) * recRect.Width * 0.1), CInt(Math.Sin(sngMidAngleRad) * recRect.Height * 0.1))
                           End If
 
 
@@ -143,8 +143,8 @@ Partial Public Class Super2d3dGraph
 
                           If (UBound(m_arrItemsHighlight) >= lngItem AndAlso m_arrItemsHighlight(CInt(lngItem)) <> "") Then
                               ' Highlight the element
-                              lngY1 = CSng(((sngStartingAngle - sngSweep / 2) * Math.PI) / 180)
-                              recRect.Offset(CInt(Math.Cos(lngY1) * recRect.Width * 0.1), CInt(Math.Sin(lngY1) * recRect.Height * 0.1))
+                              sngMidAngleRad = CSng(((sngStartingAngle - sngSweep / 2) * Math.PI) / 180)
+                              recRect.Offset(CInt(Math.Cos(sngMidAngleRad) * recRect.Width * 0.1), CInt(Math.Sin(sngMidAngleRad) * recRect.Height * 0.1))
                           End If
 
                           ' The hole is centred in recRect at m_intHoleSize percent of its size.
@@ -409,7 +409,7 @@ Partial Public Class Super2d3dGraph
       Dim sngOffX As Single
       Dim sngOffY As Single
       Dim sngBarThickness As Single
-      Dim lngX As Single
+      Dim sngItemValue As Single
       Dim rect As System.Drawing.RectangleF
       Dim stringformatFormat As New System.Drawing.StringFormat
 
@@ -441,18 +441,18 @@ Partial Public Class Super2d3dGraph
 
                       m_CalculateColorRampFromItem(intSeries, i, b, d, c, e)
 
-                      lngX = CSng(m_arrSeries(intSeries)(i))
+                      sngItemValue = CSng(m_arrSeries(intSeries)(i))
                       ' Heights use magnitudes scaled to the largest accumulated total. A value
                       ' of 50 against a total of 200 in 400 pixels gives 100 pixels.
-                      lngY1 = CSng(Math.Abs(lngX / m_dblSeriesMaxYAcum * (r.Height - m_sngSlantY)))
+                      lngY1 = CSng(Math.Abs(sngItemValue / m_dblSeriesMaxYAcum * (r.Height - m_sngSlantY)))
                       If (lngY1 = 0) Then lngY1 = 1
                       rect = New System.Drawing.RectangleF(lngX1, lngY2 - lngY1, sngBarThickness, lngY1)
                       Dim bb As New Rectangle3dRenderer(Me._g, rect, sngOffX, sngOffY, r, b, d)
                       If (m_blnShowValues Or m_blnHotSpots) Then
                           If (lngY1 < 0) Then
-                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - lngY1 + 10, lngX.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top - lngY1))
+                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - lngY1 + 10, sngItemValue.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top - lngY1))
                           Else
-                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - 10, lngX.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top))
+                              m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - 10, sngItemValue.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top))
                           End If
                       End If
                       ' lngY2 is the top of the stack so far, so each segment starts where the
@@ -480,7 +480,7 @@ Partial Public Class Super2d3dGraph
       Dim intLastSeries As Integer
       Dim sngColWidth As Single
       Dim i As Integer
-      Dim lngX As Single
+      Dim sngStackTop As Single
       Dim lngY As Single
       Dim sngBottom As Single
       Dim sngOffX As Single
@@ -514,7 +514,7 @@ Partial Public Class Super2d3dGraph
       ' Columns are m_sngCalcThickness wide and centred in their slot of width sngColWidth.
       lngX2 = r.Left + sngColWidth / 2 - m_sngCalcThickness(sngColWidth) / 2
       For i = 0 To CInt(m_lngNumX - 1)
-          lngX = sngBottom
+          sngStackTop = sngBottom
           For intSeries = 0 To intLastSeries
               Try
                   If (Not m_arrSeries(intSeries)(i) Is Nothing) Then
@@ -524,7 +524,7 @@ Partial Public Class Super2d3dGraph
                       lngValue = CSng(m_arrSeries(intSeries)(i))
                       lngY = CSng(Math.Abs(lngValue / m_dblSeriesMaxYAcum * (r.Height - m_sngSlantY)))
                       If (lngY = 0) Then lngY = 1
-                      rect = New System.Drawing.RectangleF(lngX2, lngX - lngY, m_sngCalcThickness(sngColWidth), lngY)
+                      rect = New System.Drawing.RectangleF(lngX2, sngStackTop - lngY, m_sngCalcThickness(sngColWidth), lngY)
                       Dim bb As New Rectangle3dRenderer(Me._g, rect, sngOffX, sngOffY, r, b, d)
                       If (m_blnShowValues Or m_blnHotSpots) Then
                           If (lngY < 0) Then
@@ -533,8 +533,8 @@ Partial Public Class Super2d3dGraph
                               m_vcc.AddCaption(New ValueCaption(intSeries, i, rect.Left + rect.Width / 2, rect.Top - 10, lngValue.ToString(m_strValuesFormat), rect.Left + rect.Width / 2, rect.Top))
                           End If
                       End If
-                      ' lngX holds the running top of the column, not an x coordinate.
-                      lngX -= lngY
+                      ' The next segment starts where this one ended.
+                      sngStackTop -= lngY
                   End If
               Catch ex As Exception
               End Try

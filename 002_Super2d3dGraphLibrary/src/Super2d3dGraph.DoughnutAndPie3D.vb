@@ -28,7 +28,7 @@ Partial Public Class Super2d3dGraph
 
         Dim sf As New StringFormat
         Dim rectbig As Rectangle
-        Dim rectbigoriginal As Rectangle
+        Dim rectShadow As Rectangle
         Dim rectInner As Rectangle
         Dim rectOriginal As Rectangle
         Dim objT As Object
@@ -63,7 +63,7 @@ Partial Public Class Super2d3dGraph
 
 
         ' The shadow is the same circle shifted 5 px right and 5 px up.
-        rectbigoriginal = New Rectangle(rectbig.Left + 5, rectbig.Top - 5, rectbig.Width, rectbig.Height)
+        rectShadow = New Rectangle(rectbig.Left + 5, rectbig.Top - 5, rectbig.Width, rectbig.Height)
 
         ' Width of the widest possible caption. It decides inside placement and how far smart
         ' placement moves captions off the circle.
@@ -95,28 +95,28 @@ Partial Public Class Super2d3dGraph
                     ' A slice takes a share of 360 degrees by absolute value, so negative
                     ' values count by their size.
                     sngExtentAngle = (Abs(objT) * 360.0F / m_dblSeriesRangeSumY(0))
-                    rectOriginal = rectbigoriginal
+                    rectOriginal = rectShadow
                     If UBound(m_arrItemsHighlight) >= iPie Then
                         If m_arrItemsHighlight(iPie) <> "" Then
                             'displace selected items
                             Dim blHalfAngle As Single = (sngStartAngle + sngExtentAngle / 2) * PI / 180
                             ' Push the slice out along its bisector by 10% of the circle's
                             ' width and height.
-                            rectbigoriginal.Offset(CInt(Cos(blHalfAngle) * rectbigoriginal.Width * 0.1), CInt(Sin(blHalfAngle) * rectbigoriginal.Height * 0.1))
+                            rectShadow.Offset(CInt(Cos(blHalfAngle) * rectShadow.Width * 0.1), CInt(Sin(blHalfAngle) * rectShadow.Height * 0.1))
                         End If
                     End If
                     Dim gp As New GraphicsPath
-                    gp.AddArc(rectbigoriginal, sngStartAngle, sngExtentAngle)
+                    gp.AddArc(rectShadow, sngStartAngle, sngExtentAngle)
 
                     'nested smallest circle
-                    rectInner = New Rectangle(CInt(rectbigoriginal.Left + rectbigoriginal.Width / 2 - m_intHoleSize), CInt(rectbigoriginal.Top + rectbigoriginal.Height / 2 - m_intHoleSize), m_intHoleSize * 2, m_intHoleSize * 2)
+                    rectInner = New Rectangle(CInt(rectShadow.Left + rectShadow.Width / 2 - m_intHoleSize), CInt(rectShadow.Top + rectShadow.Height / 2 - m_intHoleSize), m_intHoleSize * 2, m_intHoleSize * 2)
                     ' The inner arc runs backwards from the end angle, so outer and inner arcs
                     ' join into one ring segment when the figure is closed.
                     gp.AddArc(rectInner, sngStartAngle + sngExtentAngle, -sngExtentAngle)
                     gp.CloseFigure()
-                    _g.FillPath(New LinearGradientBrush(rectbigoriginal, clrCenter1, clrCenter2, LinearGradientMode.Vertical), gp)
+                    _g.FillPath(New LinearGradientBrush(rectShadow, clrCenter1, clrCenter2, LinearGradientMode.Vertical), gp)
                     ' Restore the unshifted circle before the next slice.
-                    rectbigoriginal = rectOriginal
+                    rectShadow = rectOriginal
 
                     'increment angle
                     sngStartAngle += sngExtentAngle
@@ -251,7 +251,7 @@ Partial Public Class Super2d3dGraph
         Dim sf As New StringFormat
         Dim gp As New GraphicsPath
         Dim MainIndex As Int64
-        Dim iPie As Int32
+        Dim intLayer As Int32
         Dim iOuter As Integer
         Dim sngStartAngle As Single
         Dim sngExtentAngle As Single
@@ -289,8 +289,8 @@ Partial Public Class Super2d3dGraph
                                                     CInt(r.Height - m_sngSlantY - (m_intDepth * iOuter)))
             ' Layers are painted from the lowest offset (m_intDepth pixels down) up to offset
             ' 0, so each higher layer covers the one below and the top face is drawn last.
-            ' Here iPie is the layer offset in pixels, and MainIndex is the slice index.
-            For iPie = m_intDepth To 0 Step -1
+            ' Here intLayer is the layer offset in pixels, and MainIndex is the slice index.
+            For intLayer = m_intDepth To 0 Step -1
                 MainIndex = 0
                 ' GDI+ angles run clockwise from the x axis, so 90 is the bottom of the
                 ' ellipse. Slices are laid out with negative sweeps, counter-clockwise from
@@ -301,12 +301,12 @@ Partial Public Class Super2d3dGraph
                         If MainIndex <= UBound(m_arrSeriesColor) Then
                             ' Only layers nearer the top than a quarter of SlantY get a
                             ' reduced ramp factor. It falls linearly to 0 at the top face. For
-                            ' example, SlantY 40 and iPie 5 give 0.2 - 0.2*5/10 = 0.1. With
+                            ' example, SlantY 40 and intLayer 5 give 0.2 - 0.2*5/10 = 0.1. With
                             ' SlantY 0 this branch is never taken, so the division is never
                             ' reached.
-                            If iPie < m_sngSlantY * 0.25 Then
+                            If intLayer < m_sngSlantY * 0.25 Then
                                 'Calculate colors for the back (light), makes the pies more realistic.
-                                m_CalculateColorRampFromItem(iOuter, MainIndex, clrBack1, clrCenter1, clrBack2, clrCenter2, False, 0.2 - 0.2 * (m_sngSlantY * 0.25 - iPie) / (m_sngSlantY * 0.25))
+                                m_CalculateColorRampFromItem(iOuter, MainIndex, clrBack1, clrCenter1, clrBack2, clrCenter2, False, 0.2 - 0.2 * (m_sngSlantY * 0.25 - intLayer) / (m_sngSlantY * 0.25))
                             Else
                                 m_CalculateColorRampFromItem(iOuter, MainIndex, clrBack1, clrCenter1, clrBack2, clrCenter2, False, 0.2)
                             End If
@@ -325,7 +325,7 @@ Partial Public Class Super2d3dGraph
                         gp.AddArc(rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
                         ' Same ellipse shifted down by the layer offset to form this layer of
                         ' the side wall.
-                        rectOriginal = New Rectangle(rectanglebigOuter3d.Left, rectanglebigOuter3d.Top + iPie, rectanglebigOuter3d.Width, rectanglebigOuter3d.Height)
+                        rectOriginal = New Rectangle(rectanglebigOuter3d.Left, rectanglebigOuter3d.Top + intLayer, rectanglebigOuter3d.Width, rectanglebigOuter3d.Height)
                         If UBound(m_arrItemsHighlight) >= MainIndex AndAlso m_arrItemsHighlight(MainIndex) <> "" Then
                             'displace selected items
                             Dim blHalfAngle As Single = (sngStartAngle - sngExtentAngle / 2) * PI / 180
@@ -333,7 +333,7 @@ Partial Public Class Super2d3dGraph
                         End If
                         ' Side layers use the second colour pair and the top face uses the
                         ' first.
-                        If iPie > 0 Then
+                        If intLayer > 0 Then
                             _g.FillPie(New LinearGradientBrush(rectOriginal, clrBack2, clrCenter2, LinearGradientMode.Vertical), rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
                         Else
                             _g.FillPie(New LinearGradientBrush(rectOriginal, clrBack1, clrCenter1, LinearGradientMode.Vertical), rectOriginal, sngStartAngleOriginal, -sngExtentAngle)
@@ -342,7 +342,7 @@ Partial Public Class Super2d3dGraph
                         ' Captions, border and hot spot are added only on the top face. When
                         ' m_intDepth is 0 the top face is also the first layer, so none are
                         ' added.
-                        If iPie <> m_intDepth AndAlso iPie = 0 AndAlso (m_blnShowValues Or m_blnHotSpots) Then
+                        If intLayer <> m_intDepth AndAlso intLayer = 0 AndAlso (m_blnShowValues Or m_blnHotSpots) Then
                             ' A transparent border pen means no outline is drawn.
                             If Not m_PieBorderStyle.Color = Color.Transparent Then
                                 _g.DrawPie(m_PieBorderStyle, rectOriginal, sngStartAngleOriginal, -sngExtentAngle)

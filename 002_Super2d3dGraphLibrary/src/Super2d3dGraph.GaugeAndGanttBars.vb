@@ -258,29 +258,29 @@ Partial Public Class Super2d3dGraph
                 ' The pen is cloned so that recolouring it for the 1 px offset needle shadow
                 ' leaves the shared style unchanged.
                 Dim gsNeedleStyle As Pen = m_GaugeNeedleStyle(seriesIndex).Clone
-                Dim gsSeriesIndex As Integer = -1
+                Dim gsItemIndex As Integer = -1
                 'We create a shadow effect on the needle
                 gsNeedleStyle.Color = m_GaugeBackStyle(seriesIndex).Color
 
                 While gsData.MoveNext
                     Dim xx1, yy1, xx2, yy2 As Integer
-                    Dim tickValue As Single
-                    gsSeriesIndex += 1
+                    Dim needleAngle As Single
+                    gsItemIndex += 1
                     ' Same mapping as the ticks. With min 0 and range 100, a value of 50 gives
                     ' 3π/4 + 3π/4 = 3π/2, so the needle points straight up. Values outside
                     ' min..min+range are not clamped and point past the scale ends.
-                    tickValue = 3 * Math.PI / 4 + (gsData.Current - m_GaugesMin(seriesIndex)) * (3 / 2 * Math.PI) / (m_GaugesRange(seriesIndex))
+                    needleAngle = 3 * Math.PI / 4 + (gsData.Current - m_GaugesMin(seriesIndex)) * (3 / 2 * Math.PI) / (m_GaugesRange(seriesIndex))
 
-                    xx1 = CType(r.Left + r.Width / 2 + Math.Cos(tickValue) * (r.Width / 2) * m_GaugeCentralCircleRadius(seriesIndex), Integer)
-                    yy1 = CType(r.Top + r.Height / 2 + Math.Sin(tickValue) * (r.Height / 2) * m_GaugeCentralCircleRadius(seriesIndex), Integer)
-                    xx2 = CType(r.Left + r.Width / 2 + Math.Cos(tickValue) * (r.Width / 2) * 0.8, Integer)
-                    yy2 = CType(r.Top + r.Height / 2 + Math.Sin(tickValue) * (r.Height / 2) * 0.8, Integer)
+                    xx1 = CType(r.Left + r.Width / 2 + Math.Cos(needleAngle) * (r.Width / 2) * m_GaugeCentralCircleRadius(seriesIndex), Integer)
+                    yy1 = CType(r.Top + r.Height / 2 + Math.Sin(needleAngle) * (r.Height / 2) * m_GaugeCentralCircleRadius(seriesIndex), Integer)
+                    xx2 = CType(r.Left + r.Width / 2 + Math.Cos(needleAngle) * (r.Width / 2) * 0.8, Integer)
+                    yy2 = CType(r.Top + r.Height / 2 + Math.Sin(needleAngle) * (r.Height / 2) * 0.8, Integer)
                     _g.DrawLine(gsNeedleStyle, xx1 + 1, yy1 + 1, xx2 + 1, yy2 + 1)
                     _g.DrawLine(m_GaugeNeedleStyle(seriesIndex), xx1, yy1, xx2, yy2)
                     'We declare the hotspots
                     If m_blnHotSpots Then
                         ' The caption is anchored at the needle tip.
-                        m_vcc.AddCaption(New ValueCaption(seriesIndex, gsSeriesIndex, xx2, yy2, gsData.Current))
+                        m_vcc.AddCaption(New ValueCaption(seriesIndex, gsItemIndex, xx2, yy2, gsData.Current))
                     End If
 
                 End While

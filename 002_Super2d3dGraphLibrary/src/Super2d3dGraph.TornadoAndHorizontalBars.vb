@@ -37,7 +37,7 @@ Partial Public Class Super2d3dGraph
         Dim colorStart As Color, colorEnd As Color
         Dim ColorStartDark As Color, colorEndDark As Color
 
-        Dim dblColorEnd As Double
+        Dim dblBarLength As Double
         Dim rectLabelMeasure As SizeF
         Dim intZoneWidth As Integer
         Dim intZoneHeight As Integer
@@ -240,19 +240,19 @@ Partial Public Class Super2d3dGraph
                             m_CalculateColorRampFromItem(lngX, intNumItems, colorEnd, colorEndDark, colorStart, ColorStartDark, True, 0.2F)
 
                             'Calculates the width to be drawn.
-                            dblColorEnd = sngItemValue / m_dblSeriesMaxY * (r.Width / 2)
-                            ' dblColorEnd is the signed bar length, with m_dblSeriesMaxY spanning
+                            dblBarLength = sngItemValue / m_dblSeriesMaxY * (r.Width / 2)
+                            ' The bar length is signed, with m_dblSeriesMaxY spanning
                             ' half the width. With a maximum of 100 and r.Width 400, a series 0
                             ' value of 50 becomes -100 px. Math.Abs drops the data's own sign, so
                             ' only the series index decides the side.
-                            If dblColorEnd < 0 Then
+                            If dblBarLength < 0 Then
                                 'Generates the rectangle for bars from rigth to left.
-                                rectElement = New Rectangle(CInt(lngXAxisX + dblColorEnd), CInt(sngCurrentX), -dblColorEnd, sngThickness)
+                                rectElement = New Rectangle(CInt(lngXAxisX + dblBarLength), CInt(sngCurrentX), -dblBarLength, sngThickness)
                                 m_DrawRectShadow(rectElement, colorEnd, colorEndDark)
                             Else
                                 'Generates the rectangle AND paints the bars from left to rigth.
-                                If dblColorEnd = 0 Then dblColorEnd = 1
-                                rectElement = New Rectangle(lngXAxisX, sngCurrentX, dblColorEnd, sngThickness)
+                                If dblBarLength = 0 Then dblBarLength = 1
+                                rectElement = New Rectangle(lngXAxisX, sngCurrentX, dblBarLength, sngThickness)
                                 m_DrawRectShadow(rectElement, colorEndDark, colorEnd)
                             End If
                         End If
@@ -292,11 +292,11 @@ Partial Public Class Super2d3dGraph
                         m_CalculateColorRampFromItem(lngX, intNumItems, colorEnd, colorEndDark, colorStart, ColorStartDark, True, 0.2F)
 
                         'Calculate the width to be drawn
-                        dblColorEnd = sngItemValue / m_dblSeriesMaxY * (r.Width / 2)
+                        dblBarLength = sngItemValue / m_dblSeriesMaxY * (r.Width / 2)
 
-                        If dblColorEnd < 0 Then
+                        If dblBarLength < 0 Then
                             'Generate the rectangle for bars from rigth to left
-                            rectElement = New Rectangle(CInt(lngXAxisX + dblColorEnd), CInt(sngCurrentX), -dblColorEnd, sngThickness)
+                            rectElement = New Rectangle(CInt(lngXAxisX + dblBarLength), CInt(sngCurrentX), -dblBarLength, sngThickness)
                             ' The dark colour always sits at the outer tip: at the left end of
                             ' left-pointing bars and at the right end of right-pointing ones. The
                             ' shadow calls swap their colours the same way.
@@ -305,10 +305,10 @@ Partial Public Class Super2d3dGraph
                             End Using
                         Else
                             'Generate the rectangle AND paint the bars from left to rigth
-                            If dblColorEnd = 0 Then dblColorEnd = 1
+                            If dblBarLength = 0 Then dblBarLength = 1
                             ' A zero value is widened to 1 px so the bar, its border and its hover
                             ' zone still exist.
-                            rectElement = New Rectangle(lngXAxisX, sngCurrentX, dblColorEnd, sngThickness)
+                            rectElement = New Rectangle(lngXAxisX, sngCurrentX, dblBarLength, sngThickness)
                             Using brushBar As New LinearGradientBrush(rectElement, colorEnd, colorEndDark, LinearGradientMode.Horizontal)
                                 _g.FillRectangle(brushBar, rectElement)
                             End Using
@@ -318,11 +318,11 @@ Partial Public Class Super2d3dGraph
                         ' Either flag records the same caption, and the bar rectangle becomes its
                         ' hover zone.
                         If m_blnShowValues Or m_blnHotSpots Then
-                            If dblColorEnd < 0 Then
+                            If dblBarLength < 0 Then
                                 ' The caption text is the raw item, so series 0 shows its original
                                 ' value, not the negated length. It sits 10 px left of a
                                 ' left-pointing bar or 25 px right of a right-pointing one.
-                                vcCaption = New ValueCaption(lngX, intNumItems, rectElement.Left - 10, CSng(rectElement.Top + rectElement.Height / 2), CType(objItem, String), rectElement.Left - dblColorEnd, CSng(rectElement.Top + rectElement.Height / 2))
+                                vcCaption = New ValueCaption(lngX, intNumItems, rectElement.Left - 10, CSng(rectElement.Top + rectElement.Height / 2), CType(objItem, String), rectElement.Left - dblBarLength, CSng(rectElement.Top + rectElement.Height / 2))
                             Else
                                 vcCaption = New ValueCaption(lngX, intNumItems, rectElement.Right + 25, CSng(rectElement.Top + rectElement.Height / 2), CType(objItem, String), rectElement.Right, CSng(rectElement.Top + rectElement.Height / 2))
                             End If

@@ -112,12 +112,12 @@ Partial Public Class Super2d3dGraph
         Dim ptfCurrent As PointF
         Dim fltX, fltY, fltZ As Single
         Dim enumSerie As IEnumerator
-        Dim fltSerie, fltItem As Integer ' Serie  value index
+        Dim intSerie, intItem As Integer ' Serie  value index
 
         m_DrawGridXYZ_Start(r, False, blnDraw)
-        For fltSerie = 0 To UBound(m_arrSeries)
-            fltItem = 0
-            enumSerie = m_arrSeries(fltSerie).GetEnumerator
+        For intSerie = 0 To UBound(m_arrSeries)
+            intItem = 0
+            enumSerie = m_arrSeries(intSerie).GetEnumerator
 
             While enumSerie.MoveNext
                 Try
@@ -144,18 +144,18 @@ Partial Public Class Super2d3dGraph
                     ptfCurrent = Me.m_transformToXY(r, fltZ, fltY, fltX)
 
                     If blnDraw Then
-                        m_DrawPoint(ptfCurrent, fltSerie)
+                        m_DrawPoint(ptfCurrent, intSerie)
                         If m_blnShowValues Or m_blnHotSpots Then
                             ' The caption sits 15 pixels above the point. Its text is x:y:z, each
                             ' part formatted with m_strValuesFormat; with "0.0", that gives
                             ' 1.0:2.5:3.0.
-                            m_vcc.AddCaption(New ValueCaption(fltSerie, fltItem, ptfCurrent.X, ptfCurrent.Y - 15, CDbl(enumSerie.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent.X, ptfCurrent.Y, 0, 0))
+                            m_vcc.AddCaption(New ValueCaption(intSerie, intItem, ptfCurrent.X, ptfCurrent.Y - 15, CDbl(enumSerie.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent.X, ptfCurrent.Y, 0, 0))
                         End If
                     End If
 
                     ' An item that throws is swallowed before this increment, so caption indices
                     ' count only points that converted.
-                    fltItem += 1
+                    intItem += 1
 
                 Catch ex As Exception
 
@@ -174,12 +174,12 @@ Partial Public Class Super2d3dGraph
         Dim ptfCurrent, ptfLast As PointF
         Dim fltX, fltY, fltZ As Single
         Dim enumSerie As IEnumerator
-        Dim fltSerie, fltItem As Integer ' Serie  value index
+        Dim intSerie, intItem As Integer ' Serie  value index
 
         m_DrawGridXYZ_Start(r, False, blnDraw)
-        For fltSerie = 0 To UBound(m_arrSeries)
-            fltItem = 0
-            enumSerie = m_arrSeries(fltSerie).GetEnumerator
+        For intSerie = 0 To UBound(m_arrSeries)
+            intItem = 0
+            enumSerie = m_arrSeries(intSerie).GetEnumerator
 
             While enumSerie.MoveNext
                 Try
@@ -199,18 +199,18 @@ Partial Public Class Super2d3dGraph
                     If blnDraw Then
                         ' The first point of each series only sets ptfLast. A line needs a
                         ' previous point.
-                        If fltItem > 0 Then
-                            _g.DrawLine(SeriesLineStyle(fltSerie), ptfLast.X, ptfLast.Y, ptfCurrent.X, ptfCurrent.Y)
+                        If intItem > 0 Then
+                            _g.DrawLine(SeriesLineStyle(intSerie), ptfLast.X, ptfLast.Y, ptfCurrent.X, ptfCurrent.Y)
                         End If
                         If m_blnShowValues Or m_blnHotSpots Then
-                            m_vcc.AddCaption(New ValueCaption(fltSerie, fltItem, ptfCurrent.X, ptfCurrent.Y - 15, CDbl(enumSerie.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent.X, ptfCurrent.Y, 0, 0))
+                            m_vcc.AddCaption(New ValueCaption(intSerie, intItem, ptfCurrent.X, ptfCurrent.Y - 15, CDbl(enumSerie.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent.X, ptfCurrent.Y, 0, 0))
                         End If
                         ' ptfLast is updated only in the drawing pass. The non-drawing pass leaves
                         ' it untouched.
                         ptfLast = ptfCurrent
                     End If
 
-                    fltItem += 1
+                    intItem += 1
 
                 Catch ex As Exception
 
@@ -229,14 +229,14 @@ Partial Public Class Super2d3dGraph
         Dim ptfCurrent1, ptfCurrent2, ptfLast1, ptfLast2 As PointF
         Dim fltX1, fltY1, fltZ1, fltX2, fltY2, fltZ2 As Single
         Dim enumSerie1, enumSerie2 As IEnumerator
-        Dim fltSerie, fltItem As Integer ' Serie and value index
+        Dim intSerie, intItem As Integer ' Serie and value index
         m_DrawGridXYZ_Start(r, False, blnDraw)
         ' At least two series are needed. A single series draws no mesh lines and adds no
         ' captions.
-        For fltSerie = 0 To UBound(m_arrSeries) - 1
-            fltItem = 0
-            enumSerie1 = m_arrSeries(fltSerie).GetEnumerator
-            enumSerie2 = m_arrSeries(fltSerie + 1).GetEnumerator
+        For intSerie = 0 To UBound(m_arrSeries) - 1
+            intItem = 0
+            enumSerie1 = m_arrSeries(intSerie).GetEnumerator
+            enumSerie2 = m_arrSeries(intSerie + 1).GetEnumerator
             ' And, not AndAlso, advances both enumerators on every pass. The loop stops at the end
             ' of the shorter series.
             While enumSerie1.MoveNext And enumSerie2.MoveNext
@@ -263,35 +263,35 @@ Partial Public Class Super2d3dGraph
                     ptfCurrent2 = Me.m_transformToXY(r, fltZ2, fltY2, fltX2)
 
                     If blnDraw Then
-                        If fltItem > 0 Then
-                            If fltItem = 1 Then
+                        If intItem > 0 Then
+                            If intItem = 1 Then
                                 ' The rung between the two item-0 points is drawn once, when item
                                 ' 1 arrives, because ptfLast1 and ptfLast2 are only set from item
                                 ' 1 on.
-                                _g.DrawLine(SeriesLineStyle(fltSerie), ptfLast1.X, ptfLast1.Y, ptfLast2.X, ptfLast2.Y)
+                                _g.DrawLine(SeriesLineStyle(intSerie), ptfLast1.X, ptfLast1.Y, ptfLast2.X, ptfLast2.Y)
                             End If
-                            _g.DrawLine(SeriesLineStyle(fltSerie), ptfLast2.X, ptfLast2.Y, ptfCurrent2.X, ptfCurrent2.Y)
-                            _g.DrawLine(SeriesLineStyle(fltSerie), ptfCurrent2.X, ptfCurrent2.Y, ptfCurrent1.X, ptfCurrent1.Y)
-                            If fltSerie = 0 Then
+                            _g.DrawLine(SeriesLineStyle(intSerie), ptfLast2.X, ptfLast2.Y, ptfCurrent2.X, ptfCurrent2.Y)
+                            _g.DrawLine(SeriesLineStyle(intSerie), ptfCurrent2.X, ptfCurrent2.Y, ptfCurrent1.X, ptfCurrent1.Y)
+                            If intSerie = 0 Then
                                 ' Series 0's own edge is drawn here. For later pairs, that series
                                 ' was already drawn as the second series of the previous pair.
-                                _g.DrawLine(SeriesLineStyle(fltSerie), ptfCurrent1.X, ptfCurrent1.Y, ptfLast1.X, ptfLast1.Y)
+                                _g.DrawLine(SeriesLineStyle(intSerie), ptfCurrent1.X, ptfCurrent1.Y, ptfLast1.X, ptfLast1.Y)
                             End If
                         End If
 
                         If m_blnShowValues Or m_blnHotSpots Then
-                            m_vcc.AddCaption(New ValueCaption(fltSerie, fltItem, ptfCurrent1.X, ptfCurrent1.Y - 15, CDbl(enumSerie1.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie1.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie1.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent1.X, ptfCurrent1.Y, 0, 0))
+                            m_vcc.AddCaption(New ValueCaption(intSerie, intItem, ptfCurrent1.X, ptfCurrent1.Y - 15, CDbl(enumSerie1.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie1.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie1.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent1.X, ptfCurrent1.Y, 0, 0))
                             ' Captions for the last series are added only in the final pair. Every
                             ' other series is captioned as the first series of some pair.
-                            If fltSerie = UBound(m_arrSeries) - 1 Then
-                                m_vcc.AddCaption(New ValueCaption(fltSerie + 1, fltItem, ptfCurrent2.X, ptfCurrent2.Y - 15, CDbl(enumSerie2.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie2.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie2.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent2.X, ptfCurrent2.Y, 0, 0))
+                            If intSerie = UBound(m_arrSeries) - 1 Then
+                                m_vcc.AddCaption(New ValueCaption(intSerie + 1, intItem, ptfCurrent2.X, ptfCurrent2.Y - 15, CDbl(enumSerie2.Current(0)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie2.Current(1)).ToString(m_strValuesFormat) & ":" & CDbl(enumSerie2.Current(2)).ToString(m_strValuesFormat), 0, ptfCurrent2.X, ptfCurrent2.Y, 0, 0))
                             End If
                         End If
                         ptfLast1 = ptfCurrent1
                         ptfLast2 = ptfCurrent2
                     End If
 
-                    fltItem += 1
+                    intItem += 1
 
                 Catch ex As Exception
 

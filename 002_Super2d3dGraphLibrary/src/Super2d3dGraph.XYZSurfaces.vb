@@ -296,7 +296,7 @@ Partial Public Class Super2d3dGraph
         Dim enumSeries As System.Collections.IEnumerator
 
         Dim val0 As Single
-        Dim oXYZ0, oXYZ1, oXYZ00 As System.Drawing.PointF
+        Dim oXYZ0, oXYZ1, oXYZ2 As System.Drawing.PointF
         Dim valx0, valy0, valz0 As Single
         Dim color As System.Drawing.Color
         Dim v0, v1, v2 As vector
@@ -348,7 +348,7 @@ Partial Public Class Super2d3dGraph
                 valy0 = (enumSeries.Current(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height + m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height
                 valz0 = (enumSeries.Current(2) - m_dblSeriesMinZ) / m_dblSeriesRangeZ * r.Width - m_dblSeriesMiddleZ / m_dblSeriesRangeZ * r.Width + m_dblSeriesMiddleZ / m_dblSeriesRangeZ * r.Width
                 If m_XAxisReverse = False Then valx0 = r.Width - valx0
-                oXYZ00 = m_transformToXY(r, valz0, valy0, valx0)
+                oXYZ2 = m_transformToXY(r, valz0, valy0, valx0)
                 v2 = m_transformVector(valz0, valy0, valx0)
 
                 Dim clr As System.Drawing.Color
@@ -378,7 +378,7 @@ Partial Public Class Super2d3dGraph
                 If vn.z < 0 Then
                     nCount += 1
                     arrTriangles(nCount) = Nothing
-                    arrTriangles(nCount).p0 = oXYZ0 : arrTriangles(nCount).p1 = oXYZ1 : arrTriangles(nCount).p2 = oXYZ00
+                    arrTriangles(nCount).p0 = oXYZ0 : arrTriangles(nCount).p1 = oXYZ1 : arrTriangles(nCount).p2 = oXYZ2
                     arrTriangles(nCount).z = (v0.z + v1.z + v2.z) / 3
                     arrTriangles(nCount).color = clr
                     ' The caption text holds the third point's values but sits at the first point.

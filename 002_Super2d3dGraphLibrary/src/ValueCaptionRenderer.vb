@@ -146,7 +146,7 @@ Public Class ValueCaptionRenderer
         Dim colCalc As Collection
         Dim w, h As Single
         Dim blnHorizontalTextToggle As Boolean
-        Dim blnVerticalTextToggle As Boolean
+        Dim blnOverlapFound As Boolean
         Dim px As Single = 0
         Dim c1, c2 As Color
         Dim rndSq As RoundedRectangle
@@ -173,7 +173,7 @@ Public Class ValueCaptionRenderer
                 colCalc = New Collection
                 ' Becomes True when any overlap is found, so the loop ends after the first pass
                 ' that finds none.
-                blnVerticalTextToggle = False
+                blnOverlapFound = False
                 intTimes += 1
                 ' Snapshot of the positions this pass starts from. These are what get saved if the
                 ' pass proves best.
@@ -208,7 +208,7 @@ Public Class ValueCaptionRenderer
                             r = m_intCollide(vc, vc2, chart.ValuesFormat, f, 0)
                             If r <> 0 Then
                                 intOverlaps = intOverlaps + 1
-                                blnVerticalTextToggle = True
+                                blnOverlapFound = True
 
                                 ' First choice is to move this label down if it is heading down
                                 ' and the move is collision free. Second choice is to move the
@@ -284,7 +284,7 @@ Public Class ValueCaptionRenderer
                         m_colVC.Item(j).Y_BestSoFar = m_colVC.Item(j).Y_Old
                     Next
                 End If
-            Loop While blnVerticalTextToggle And intTimes < 50
+            Loop While blnOverlapFound And intTimes < 50
             ' Restores the best layout found, not the last one.
             For j = 1 To m_colVC.Count
                 m_colVC.Item(j).X = m_colVC.Item(j).X_BestSoFar
