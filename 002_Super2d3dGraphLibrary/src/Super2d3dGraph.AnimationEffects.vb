@@ -47,12 +47,6 @@ Partial Public Class Super2d3dGraph
 
 		Const TOTAL_STEPPED As Integer = 100
 
-		Dim acumSlantX As Single
-		Dim acumSlantY As Single
-
-		acumSlantX = m_sngSlantX
-		acumSlantY = m_sngSlantY
-
 		m_caption = Nothing
 
 		m_blnAnimating = True

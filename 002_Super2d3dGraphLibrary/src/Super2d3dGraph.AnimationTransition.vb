@@ -23,10 +23,6 @@ Partial Public Class Super2d3dGraph
 
     '''<exclude />
     Private Sub m_AnimateTo(ByVal style As STYLEANIMATION, ByVal intStep As Single, ByVal targetSeriesData() As ArrayList)
-        Dim sngHSLX, sngHSLY As Single
-        sngHSLX = m_sngSlantX
-        sngHSLY = m_sngSlantY
-
         m_caption = Nothing
 
         ' m_blnAnimating stays True for all frames and is cleared only after the target data

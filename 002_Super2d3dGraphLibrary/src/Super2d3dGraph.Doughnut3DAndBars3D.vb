@@ -23,15 +23,10 @@ Partial Public Class Super2d3dGraph
       Dim intSerie As Int32
       Dim sngSweep As Single
       Dim sngMidAngleRad As Single
-      Dim lngY2 As Single
       Dim recRect As Rectangle
       Dim recBottom As Rectangle
       Dim subPath As Drawing2D.GraphicsPath
       Dim rr As Rectangle
-      Dim lngX1 As Integer
-      Dim lngX2 As Integer
-      Dim lngY1B As Integer
-      Dim lngY2B As Integer
       Dim sngX As Single
       Dim sngY As Single
       Dim xx As Double
@@ -113,7 +108,6 @@ Partial Public Class Super2d3dGraph
                       ' Sweep is the item's share of the series total in degrees, with negatives
                       ' counted by their size. A value of 25 in a total of 100 gives 90 degrees.
                       sngSweep = CSng(Math.Abs(enume.Current) * 360! / m_dblSeriesRangeSumY(intSerie))
-                      lngY2 = sngStartingAngle
 
                       ' Slices under one degree are not drawn and get no caption. The angle
                       ' still advances below, so later slices keep their place.
@@ -135,7 +129,7 @@ Partial Public Class Super2d3dGraph
                           End If
 
 
-                          graphicspath.AddArc(recRect, lngY2, -sngSweep)
+                          graphicspath.AddArc(recRect, sngStartingAngle, -sngSweep)
 
                           ' Rebuilt from recBottom so the highlight offset is applied once, not
                           ' on top of the earlier one.
@@ -156,20 +150,9 @@ Partial Public Class Super2d3dGraph
                           ' The hole arc runs forward from the slice end to its start, and the
                           ' outer arc runs back. The closed figure is then one ring segment
                           ' rather than a pie wedge.
-                          subPath.AddArc(rr, lngY2 - sngSweep, sngSweep)
-                          If subPath.PointCount > 0 Then
-                              lngX1 = CInt(subPath.PathPoints(0).X)
-                              lngY1B = CInt(subPath.PathPoints(0).Y)
-                              lngX2 = CInt(subPath.PathPoints(subPath.PointCount - 1).X)
-                              lngY2B = CInt(subPath.PathPoints(subPath.PointCount - 1).Y)
-                          Else
-                              lngX1 = 0
-                              lngY1B = 0
-                              lngX2 = 0
-                              lngY2B = 0
-                          End If
+                          subPath.AddArc(rr, sngStartingAngle - sngSweep, sngSweep)
 
-                          subPath.AddArc(recRect, lngY2, -sngSweep)
+                          subPath.AddArc(recRect, sngStartingAngle, -sngSweep)
 
                           subPath.CloseFigure()
 

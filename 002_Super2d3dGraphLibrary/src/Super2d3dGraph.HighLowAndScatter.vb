@@ -44,7 +44,6 @@ Partial Public Class Super2d3dGraph
         'we now need to find the y coordinate to draw the high bar from
         sngBaseY = CSng(r.Bottom - (m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height))
 
-        Dim greenPen As New Pen(Color.Black, 2)
         'draw the lows first
         For x = 0 To lngNumY
             ' The 12.5% left margin plus the 75% of bars leaves a 12.5% gap on the right of each

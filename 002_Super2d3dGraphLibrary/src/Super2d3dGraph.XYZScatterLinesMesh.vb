@@ -67,7 +67,6 @@ Partial Public Class Super2d3dGraph
         End If
 
         If m_blnShowValues Then
-            Dim tmp As STYLECAPTIONLOCATION = m_ValuesLocationStyle
             ' The first argument is False only for the listed 2D and 3D line, point, spline and
             ' area styles.
             m_vcc.Render(Not (m_lngStyle = STYLE2D3D.STYLE2D_LINE) And Not (m_lngStyle = STYLE2D3D.STYLE2D_POINT) And Not (m_lngStyle = STYLE2D3D.STYLE2D_SPLINE) And Not (m_lngStyle = STYLE2D3D.STYLE3D_LINE) And Not (m_lngStyle = STYLE2D3D.STYLE3D_SPLINE) And Not (m_lngStyle = STYLE2D3D.STYLE3D_SPLINE_AREA) And Not (m_lngStyle = STYLE2D3D.STYLE3D_SPLINE_STACKED_AREA), r, m_ItemsSelected, Me)
