@@ -339,7 +339,7 @@ Partial Public Class Super2d3dGraph
                                 m_lngStyle <> STYLE2D3D.STYLE3D_PIE And _
                                 m_lngStyle <> STYLE2D3D.STYLE2D_DOUGHNUT And _
                                 m_lngStyle <> STYLE2D3D.STYLE3D_DOUGHNUT And _
-                                m_lngStyle <= 119 And _
+                                m_lngStyle <= STYLE2D3D.STYLE2D_RIBBON And _
                                 m_lngStyle <> STYLE2D3D.STYLE2D_XY_DATETIME And _
                                 m_lngStyle <> STYLE2D3D.STYLE2D_XY_LINE_DATETIME And m_lngStyle <> STYLE2D3D.STYLE2D_XY Then
                                 ' For these line-type styles a new caption is built at the mouse
