@@ -257,7 +257,7 @@ Partial Public Class Super2d3dGraph
                             End If
                         End If
 
-                    Catch BoundaryException As System.Exception
+                    Catch ex As System.Exception
                     Finally
                         intNumItems = intNumItems + 1
                         sngCurrentX = sngCurrentX + dblXAxisTick
@@ -334,7 +334,7 @@ Partial Public Class Super2d3dGraph
 
                     End If
 
-                Catch BoundaryException As System.Exception
+                Catch ex As System.Exception
                 Finally
                     ' An item that throws still advances here, so later items keep their own rows
                     ' and indices. A Nothing item also advances and leaves its row empty.
@@ -558,7 +558,7 @@ Partial Public Class Super2d3dGraph
 
                         End If
 
-                    Catch BoundaryException As System.Exception
+                    Catch ex As System.Exception
                     Finally
                         intNumItems = intNumItems + 1
                         sngCurrentX = sngCurrentX + dblXAxisTick
@@ -624,7 +624,7 @@ Partial Public Class Super2d3dGraph
                         End If
                     End If
 
-                Catch BoundaryException As System.Exception
+                Catch ex As System.Exception
                 Finally
                     intNumItems = intNumItems + 1
                     sngCurrentX = sngCurrentX + dblXAxisTick
