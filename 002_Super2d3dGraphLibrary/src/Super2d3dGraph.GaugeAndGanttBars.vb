@@ -338,7 +338,8 @@ Partial Public Class Super2d3dGraph
                     ' fraction.
                     For j As Integer = 0 To UBound(data) Step 3
                         Me.m_CalculateColorRampFromItem(i, ganttItemPos, clrTop, clrBottom, clrTopShadow, clrBottomShadow, True, 0.2F)
-                        'This is what we call the loadFactor (between 0 et 1): that is, the distance between two series on a same item (that overlaps)
+                        ' xx1 is the top of this item's row; every item of every series has its own
+                        ' row.
                         xx1 = r.Top + seriesPos * ganttHeight
                         'We calculate positions coherent with the beginning and end time
                         valueA = CType((data(j).Ticks - m_XAxisMinDateTime.Ticks) / ganttTicks * r.Width + r.Left, Single) 'save value to variable for speed

@@ -615,7 +615,7 @@ Partial Public Class Super2d3dGraph
 #Region "Common options for Axis"
 
     ''' <summary>
-    ''' Gets or sets if the labels are vertical.
+    ''' Gets or sets if the labels are turned 45 degrees.
     ''' </summary>
     Public Property YAxisLabelsRotated() As Boolean
         Get
@@ -629,7 +629,7 @@ Partial Public Class Super2d3dGraph
     End Property
 
     ''' <summary>
-    ''' Gets or sets if the labels are vertical.
+    ''' Gets or sets if the labels are turned 45 degrees.
     ''' </summary>
     Public Property XAxisLabelsRotated() As Boolean
         Get

@@ -318,7 +318,7 @@ Partial Public Class Super2d3dGraph: Inherits System.Windows.Forms.UserControl
                                 rectLegend = New Rectangle(rect.Right, rect.Top, intLegENW, intLegENH)
                                 Me.m_DrawLegendVertical(rectLegend)
                             Case STYLEALIGNMENT.STYLEALIGNMENT_TOP_CENTER
-                                'move the graphic rectangle down m_intLegendHeight
+                                ' Builds the legend rectangle across the full image width, at y = 40.
                                 rectLegend = New Rectangle(0, 40, ImageWidthPoints, intLegENH)
                                 Me.m_DrawLegendHorizontal(rectLegend)
                         End Select
