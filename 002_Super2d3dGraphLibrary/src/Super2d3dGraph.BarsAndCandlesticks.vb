@@ -394,7 +394,6 @@ Partial Public Class Super2d3dGraph
         Dim tc1 As Color
         Dim sf As New StringFormat()
         Dim seriesDelta As Single
-        Dim lOpen As Long
         Dim lngLow As Long
         Dim lngHigh As Long
         Dim lngClose As Long
