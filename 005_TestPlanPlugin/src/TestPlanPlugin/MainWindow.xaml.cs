@@ -350,9 +350,8 @@ namespace TestPlanPlugin
         /// </summary>
         public ObservableCollection<TestCase> CurrentCases
         {
-            // The CollectionChanged handler is attached only when the getter creates the
-            // collection itself. A collection assigned through the setter does not get
-            // currentCases_CollectionChanged.
+            // The CollectionChanged handler is attached when the getter creates the collection
+            // itself and when a collection is assigned through the setter.
             get
             {
                 if (currentCases == null)
@@ -378,9 +377,10 @@ namespace TestPlanPlugin
                     else
                     {
                         // A collection assigned here, such as one returned by LoadTestPlan,
-                        // replaces the old one without moving the handler, and the old collection
+                        // replaces the old one and gets the handler too; the old collection
                         // keeps its subscription.
                         currentCases = value;
+                        currentCases.CollectionChanged += currentCases_CollectionChanged;
                         OnPropertyChanged("CurrentCases");
                     }
                 }
@@ -1197,7 +1197,7 @@ namespace TestPlanPlugin
             System.Windows.MessageBox.Show("Please select proper values for the fields \"Select Device Type\" and \"MSM8998/9x55 or later\" before loading the testplan.");
             string fileName = selectFile();
             // The path is lowercased before loading. The result replaces CurrentCases through the
-            // setter, so the new collection does not get the CollectionChanged handler.
+            // setter, which attaches the CollectionChanged handler to the new collection.
             if (fileName != null) CurrentCases = XMLHandler.LoadTestPlan(fileName.ToLower());
         }
 
