@@ -24,11 +24,11 @@ Public Class SettingsFactory
 
 
   ''' <summary>
-  ''' This emits a VB date literal #M/D/YYYY# (a new DateTime in C#) and drops the time of day.
+  ''' This emits a VB date literal #M/d/yyyy H:mm:ss# (a new DateTime in C#), to the second.
   ''' </summary>
   Private Function m_WriteDateTime(ByVal d As DateTime) As String
-    If lang = CODE_LANGUAGE.CSHARP Then Return "new DateTime(" & d.Year & ", " & d.Month & ", " & d.Day & ")"
-    Return "#" & d.Month & "/" & d.Day & "/" & d.Year & "#"
+    If lang = CODE_LANGUAGE.CSHARP Then Return "new DateTime(" & d.Year & ", " & d.Month & ", " & d.Day & ", " & d.Hour & ", " & d.Minute & ", " & d.Second & ")"
+    Return "#" & d.ToString("M/d/yyyy H:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#"
   End Function
 
   Private Function m_WriteNumber(ByVal s As Object) As String

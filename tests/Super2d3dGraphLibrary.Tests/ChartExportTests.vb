@@ -151,9 +151,12 @@ Partial Public Class ChartTests
         chart.Thickness = 0.35
         chart.Style = STYLE2D3D.STYLE2D_XY_DATETIME
         chart.SampleData()
+        chart.XAxisScaleMinimumDateTime = New DateTime(2027, 3, 13, 14, 5, 9)
         Dim code As String = chart.Settings().GetCode(CODE_LANGUAGE.CSHARP)
         Assert.Contains("sf.AddDateTimeValue(new DateTime(", code)
+        Assert.Contains("chart.XAxisScaleMinimumDateTime =new DateTime(2027, 3, 13, 14, 5, 9);", code)
         Assert.Contains(".Add", chart.Settings().GetCode(CODE_LANGUAGE.VBNET))
+        Assert.Contains(".XAxisScaleMinimumDateTime =#3/13/2027 14:05:09#", chart.Settings().GetCode(CODE_LANGUAGE.VBNET))
         ' X/Y line points are written as points, and the code rebuilds them.
         Dim sf As New SeriesFactory
         sf.AddPoint(1.5, 2) : sf.AddPoint(3, -4)
