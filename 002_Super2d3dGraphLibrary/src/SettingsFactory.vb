@@ -102,7 +102,7 @@ Public Class SettingsFactory
           If (lang = CODE_LANGUAGE.VBNET) Then
             code = code & "" & newKW & " ArrayList()"
           Else
-            code = code & "" & newKW & " ArrayList[]"
+            code = code & "" & newKW & " ArrayList()"
           End If
         Next
       Else
@@ -128,12 +128,12 @@ Public Class SettingsFactory
           If (lang = CODE_LANGUAGE.VBNET) Then
             code = code & "  ." & name & "(" & idx - 1 & ") = " & newKW & " ArrayList()" & term & vbCrLf
           Else
-            code = code & "chart." & name & "[" & idx - 1 & "] = " & newKW & " ArrayList[]" & term & vbCrLf
+            code = code & "chart." & name & "[" & idx - 1 & "] = " & newKW & " ArrayList()" & term & vbCrLf
           End If
           If item Is Nothing Then
             m_SaveSetting("", Nothing, Nothing, name)
           Else
-            m_SaveSetting("", item.GetType, obj(idx - 1), name & "(" & (idx - 1) & ")")
+            m_SaveSetting("", item.GetType, obj(idx - 1), name & IIf(lang = CODE_LANGUAGE.VBNET, "(" & (idx - 1) & ")", "[" & (idx - 1) & "]"))
           End If
         Next
       End If

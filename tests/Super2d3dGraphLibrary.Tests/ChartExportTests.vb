@@ -152,9 +152,11 @@ Partial Public Class ChartTests
         chart.Style = STYLE2D3D.STYLE2D_XY_DATETIME
         chart.SampleData()
         chart.XAxisScaleMinimumDateTime = New DateTime(2027, 3, 13, 14, 5, 9)
+        chart.ItemColors = New ArrayList() {New ArrayList(New Color() {Color.Red})}
         Dim code As String = chart.Settings().GetCode(CODE_LANGUAGE.CSHARP)
         Assert.Contains("sf.AddDateTimeValue(new DateTime(", code)
         Assert.Contains("chart.XAxisScaleMinimumDateTime =new DateTime(2027, 3, 13, 14, 5, 9);", code)
+        Assert.Contains("chart.ItemColors[0].Add(Color.FromArgb(-65536));", code)
         Assert.Contains(".Add", chart.Settings().GetCode(CODE_LANGUAGE.VBNET))
         Assert.Contains(".XAxisScaleMinimumDateTime =#3/13/2027 14:05:09#", chart.Settings().GetCode(CODE_LANGUAGE.VBNET))
         ' X/Y line points are written as points, and the code rebuilds them.
