@@ -483,6 +483,9 @@ Public Class SettingsFactory
         Case "Rectangle"
           Return New System.Drawing.Rectangle(CInt(left), CInt(top), CInt(width), CInt(height))
 
+        Case "Size"
+          Return New System.Drawing.Size(CInt(width), CInt(height))
+
         Case "Font"
           Return New System.Drawing.Font(family, size)
 

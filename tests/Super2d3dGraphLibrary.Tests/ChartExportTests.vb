@@ -140,6 +140,10 @@ Partial Public Class ChartTests
         target.Settings().Apply(source.Settings().GetSettings(False), False)
         Assert.Equal(New Double() {3, -4}, target.Series(0)(1))
         Assert.Equal(STYLE2D3D.STYLE2D_XY, target.Style)
+        ' A saved Size is read back as a Size.
+        Dim apply As Reflection.MethodInfo = GetType(SettingsFactory).GetMethod("m_Apply", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        apply.Invoke(target.Settings(), New Object() {"<settings><Size type=""Size"" width=""300"" height=""200"" /></settings>", False})
+        Assert.Equal(New Size(300, 200), target.Size)
     End Sub
 
     <Fact>
