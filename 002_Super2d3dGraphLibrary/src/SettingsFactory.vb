@@ -165,7 +165,7 @@ Public Class SettingsFactory
       Select Case type.Name
         Case "Pen"
           pen = CType(obj, Pen)
-          s = s & " type=""" & type.Name & """ color=""" & pen.Color.ToArgb & """ width=""" & pen.Width & """"
+          s = s & " type=""" & type.Name & """ color=""" & pen.Color.ToArgb & """ width=""" & pen.Width.ToString(Globalization.CultureInfo.InvariantCulture) & """"
           code = code & "" & newKW & " Pen(Color.FromArgb(" & pen.Color.ToArgb & "), " & m_WriteNumber(pen.Width) & "F)"
 
         Case "Font"
@@ -393,11 +393,13 @@ Public Class SettingsFactory
       attr = xr.GetAttribute("family")
       If Not attr Is Nothing Then family = CType(attr, String)
       attr = xr.GetAttribute("size")
-      If Not attr Is Nothing Then size = CType(attr, Single)
+      If Not attr Is Nothing Then size = Val(attr)
       attr = xr.GetAttribute("color")
       If Not attr Is Nothing Then color = System.Drawing.Color.FromArgb(CType(attr, Integer))
       attr = xr.GetAttribute("width")
-      If Not attr Is Nothing Then width = CType(attr, Single)
+      ' Val reads a period as the decimal mark under any culture. Pen widths in older settings
+      ' saved under a decimal-comma culture hold a comma, which is read as a period.
+      If Not attr Is Nothing Then width = Val(CStr(attr).Replace(",", "."))
       attr = xr.GetAttribute("height")
       If Not attr Is Nothing Then height = CType(attr, Single)
       attr = xr.GetAttribute("top")

@@ -147,6 +147,25 @@ Partial Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub SettingsReadTheSameUnderADecimalCommaCulture()
+        Dim chart As New Super2d3dGraph
+        chart.AutoRefresh = False
+        chart.TitleFont = New Font(FontFamily.GenericSerif, 8.25F)
+        chart.SeriesLineStyle = New Pen() {New Pen(Color.Red, 1.5F)}
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+            Dim settings As String = chart.Settings().GetSettings()
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            chart.SettingsFromString = settings
+            Assert.Equal(8.25F, chart.TitleFont.Size)
+            Assert.Equal(1.5F, chart.SeriesLineStyle(0).Width)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GeneratedCSharpCompilesAgainstTheLibrary()
         Dim chart As New Super2d3dGraph
         chart.AutoRefresh = False
