@@ -683,7 +683,9 @@ Public Class SettingsFactory
     m_Collect(discardData)
 
     ae = Encoding.GetEncoding("ISO-8859-1")
-    b = ae.GetBytes(s)
+    ' Characters outside ISO-8859-1 are written as XML character references, which the reader
+    ' turns back into the characters.
+    b = ae.GetBytes(RegularExpressions.Regex.Replace(s, "[\uD800-\uDBFF][\uDC00-\uDFFF]|[^\x00-\xFF]", Function(m) "&#" & Char.ConvertToUtf32(m.Value, 0) & ";"))
     Return Convert.ToBase64String(CompressByte(b))
   End Function
 

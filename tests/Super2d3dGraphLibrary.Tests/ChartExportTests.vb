@@ -121,7 +121,7 @@ Partial Public Class ChartTests
         Dim source As New Super2d3dGraph
         source.AutoRefresh = False
         source.SampleChart(3)
-        source.Title = "Año"
+        source.Title = "Año € 😀"
         source.TitleFont = New Font(FontFamily.GenericSerif, 15)
         ' A chart holding the same data takes the look and keeps its data.
         Dim target As New Super2d3dGraph
@@ -131,6 +131,7 @@ Partial Public Class ChartTests
         target.SettingsFromString = source.Settings().GetSettings()
         Assert.Equal(source.Settings().GetSettings(), target.Settings().GetSettings())
         Assert.Equal(FontFamily.GenericSerif.Name, target.TitleFont.Name)
+        Assert.Equal("Año € 😀", target.Title)
         Assert.Same(data, target.Series)
         ' With the data: X/Y points come back as points.
         Dim sf As New SeriesFactory
