@@ -24,11 +24,11 @@ Public Class SettingsFactory
 
 
   ''' <summary>
-  ''' This emits a VB date literal #M/D/YYYY# (a new DateTime in C#) and drops the time of day.
+  ''' This emits a VB date literal #M/d/yyyy H:mm:ss# (a new DateTime in C#), to the second.
   ''' </summary>
   Private Function m_WriteDateTime(ByVal d As DateTime) As String
-    If lang = CODE_LANGUAGE.CSHARP Then Return "new DateTime(" & d.Year & ", " & d.Month & ", " & d.Day & ")"
-    Return "#" & d.Month & "/" & d.Day & "/" & d.Year & "#"
+    If lang = CODE_LANGUAGE.CSHARP Then Return "new DateTime(" & d.Year & ", " & d.Month & ", " & d.Day & ", " & d.Hour & ", " & d.Minute & ", " & d.Second & ")"
+    Return "#" & d.ToString("M/d/yyyy H:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#"
   End Function
 
   Private Function m_WriteNumber(ByVal s As Object) As String
@@ -102,7 +102,7 @@ Public Class SettingsFactory
           If (lang = CODE_LANGUAGE.VBNET) Then
             code = code & "" & newKW & " ArrayList()"
           Else
-            code = code & "" & newKW & " ArrayList[]"
+            code = code & "" & newKW & " ArrayList()"
           End If
         Next
       Else
@@ -128,12 +128,12 @@ Public Class SettingsFactory
           If (lang = CODE_LANGUAGE.VBNET) Then
             code = code & "  ." & name & "(" & idx - 1 & ") = " & newKW & " ArrayList()" & term & vbCrLf
           Else
-            code = code & "chart." & name & "[" & idx - 1 & "] = " & newKW & " ArrayList[]" & term & vbCrLf
+            code = code & "chart." & name & "[" & idx - 1 & "] = " & newKW & " ArrayList()" & term & vbCrLf
           End If
           If item Is Nothing Then
             m_SaveSetting("", Nothing, Nothing, name)
           Else
-            m_SaveSetting("", item.GetType, obj(idx - 1), name & "(" & (idx - 1) & ")")
+            m_SaveSetting("", item.GetType, obj(idx - 1), name & IIf(lang = CODE_LANGUAGE.VBNET, "(" & (idx - 1) & ")", "[" & (idx - 1) & "]"))
           End If
         Next
       End If
@@ -165,7 +165,7 @@ Public Class SettingsFactory
       Select Case type.Name
         Case "Pen"
           pen = CType(obj, Pen)
-          s = s & " type=""" & type.Name & """ color=""" & pen.Color.ToArgb & """ width=""" & pen.Width & """"
+          s = s & " type=""" & type.Name & """ color=""" & pen.Color.ToArgb & """ width=""" & pen.Width.ToString(Globalization.CultureInfo.InvariantCulture) & """"
           code = code & "" & newKW & " Pen(Color.FromArgb(" & pen.Color.ToArgb & "), " & m_WriteNumber(pen.Width) & "F)"
 
         Case "Font"
@@ -393,11 +393,13 @@ Public Class SettingsFactory
       attr = xr.GetAttribute("family")
       If Not attr Is Nothing Then family = CType(attr, String)
       attr = xr.GetAttribute("size")
-      If Not attr Is Nothing Then size = CType(attr, Single)
+      If Not attr Is Nothing Then size = Val(attr)
       attr = xr.GetAttribute("color")
       If Not attr Is Nothing Then color = System.Drawing.Color.FromArgb(CType(attr, Integer))
       attr = xr.GetAttribute("width")
-      If Not attr Is Nothing Then width = CType(attr, Single)
+      ' Val reads a period as the decimal mark under any culture. Pen widths in older settings
+      ' saved under a decimal-comma culture hold a comma, which is read as a period.
+      If Not attr Is Nothing Then width = Val(CStr(attr).Replace(",", "."))
       attr = xr.GetAttribute("height")
       If Not attr Is Nothing Then height = CType(attr, Single)
       attr = xr.GetAttribute("top")
@@ -482,6 +484,9 @@ Public Class SettingsFactory
 
         Case "Rectangle"
           Return New System.Drawing.Rectangle(CInt(left), CInt(top), CInt(width), CInt(height))
+
+        Case "Size"
+          Return New System.Drawing.Size(CInt(width), CInt(height))
 
         Case "Font"
           Return New System.Drawing.Font(family, size)
@@ -678,7 +683,9 @@ Public Class SettingsFactory
     m_Collect(discardData)
 
     ae = Encoding.GetEncoding("ISO-8859-1")
-    b = ae.GetBytes(s)
+    ' Characters outside ISO-8859-1 are written as XML character references, which the reader
+    ' turns back into the characters.
+    b = ae.GetBytes(RegularExpressions.Regex.Replace(s, "[\uD800-\uDBFF][\uDC00-\uDFFF]|[^\x00-\xFF]", Function(m) "&#" & Char.ConvertToUtf32(m.Value, 0) & ";"))
     Return Convert.ToBase64String(CompressByte(b))
   End Function
 

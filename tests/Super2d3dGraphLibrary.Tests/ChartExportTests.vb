@@ -121,7 +121,7 @@ Partial Public Class ChartTests
         Dim source As New Super2d3dGraph
         source.AutoRefresh = False
         source.SampleChart(3)
-        source.Title = "Año"
+        source.Title = "Año € 😀"
         source.TitleFont = New Font(FontFamily.GenericSerif, 15)
         ' A chart holding the same data takes the look and keeps its data.
         Dim target As New Super2d3dGraph
@@ -131,6 +131,7 @@ Partial Public Class ChartTests
         target.SettingsFromString = source.Settings().GetSettings()
         Assert.Equal(source.Settings().GetSettings(), target.Settings().GetSettings())
         Assert.Equal(FontFamily.GenericSerif.Name, target.TitleFont.Name)
+        Assert.Equal("Año € 😀", target.Title)
         Assert.Same(data, target.Series)
         ' With the data: X/Y points come back as points.
         Dim sf As New SeriesFactory
@@ -140,6 +141,29 @@ Partial Public Class ChartTests
         target.Settings().Apply(source.Settings().GetSettings(False), False)
         Assert.Equal(New Double() {3, -4}, target.Series(0)(1))
         Assert.Equal(STYLE2D3D.STYLE2D_XY, target.Style)
+        ' A saved Size is read back as a Size.
+        Dim apply As Reflection.MethodInfo = GetType(SettingsFactory).GetMethod("m_Apply", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        apply.Invoke(target.Settings(), New Object() {"<settings><Size type=""Size"" width=""300"" height=""200"" /></settings>", False})
+        Assert.Equal(New Size(300, 200), target.Size)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsReadTheSameUnderADecimalCommaCulture()
+        Dim chart As New Super2d3dGraph
+        chart.AutoRefresh = False
+        chart.TitleFont = New Font(FontFamily.GenericSerif, 8.25F)
+        chart.SeriesLineStyle = New Pen() {New Pen(Color.Red, 1.5F)}
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+            Dim settings As String = chart.Settings().GetSettings()
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            chart.SettingsFromString = settings
+            Assert.Equal(8.25F, chart.TitleFont.Size)
+            Assert.Equal(1.5F, chart.SeriesLineStyle(0).Width)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
@@ -151,9 +175,14 @@ Partial Public Class ChartTests
         chart.Thickness = 0.35
         chart.Style = STYLE2D3D.STYLE2D_XY_DATETIME
         chart.SampleData()
+        chart.XAxisScaleMinimumDateTime = New DateTime(2027, 3, 13, 14, 5, 9)
+        chart.ItemColors = New ArrayList() {New ArrayList(New Color() {Color.Red})}
         Dim code As String = chart.Settings().GetCode(CODE_LANGUAGE.CSHARP)
         Assert.Contains("sf.AddDateTimeValue(new DateTime(", code)
+        Assert.Contains("chart.XAxisScaleMinimumDateTime =new DateTime(2027, 3, 13, 14, 5, 9);", code)
+        Assert.Contains("chart.ItemColors[0].Add(Color.FromArgb(-65536));", code)
         Assert.Contains(".Add", chart.Settings().GetCode(CODE_LANGUAGE.VBNET))
+        Assert.Contains(".XAxisScaleMinimumDateTime =#3/13/2027 14:05:09#", chart.Settings().GetCode(CODE_LANGUAGE.VBNET))
         ' X/Y line points are written as points, and the code rebuilds them.
         Dim sf As New SeriesFactory
         sf.AddPoint(1.5, 2) : sf.AddPoint(3, -4)
