@@ -210,12 +210,18 @@ namespace ThreeDChartsPlugin.Tests
         {
             Field<CheckBox>("cbEnableAutoPlot").Checked = false;
             Field<CheckBox>("cbOpenFolderAfterSave").Checked = true;
+            // The host reads and sets the open-folder state, here from the control's own thread.
+            bool open;
+            chart.GetAutoFolderOpenState(out open);
+            Assert.True(open);
 
             using (Chart3DPlugin next = new Chart3DPlugin())
             {
                 Assert.False(Field<CheckBox>("cbEnableAutoPlot", next).Checked);
                 Assert.True(Field<CheckBox>("cbOpenFolderAfterSave", next).Checked);
             }
+            chart.AutoFolderOpenState(false);
+            Assert.False(Field<CheckBox>("cbOpenFolderAfterSave").Checked);
             // With auto plot off, FinalizeDataLogging plots nothing.
             chart.AutoGenerateChart(log, null, null, true, true);
             Assert.Empty(Pngs(scratch));

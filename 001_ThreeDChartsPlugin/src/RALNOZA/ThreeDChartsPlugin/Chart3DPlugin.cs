@@ -171,6 +171,8 @@ namespace RALNOZA.ThreeDChartsPlugin
                         retValue = true;
                 }));
             }
+            else
+                retValue = cbOpenFolderAfterSave.Checked;
             Enabled = retValue;
 
         }
@@ -184,6 +186,8 @@ namespace RALNOZA.ThreeDChartsPlugin
                     cbOpenFolderAfterSave.Checked = Enable;
                 }));
             }
+            else
+                cbOpenFolderAfterSave.Checked = Enable;
         }
 
         /// <summary>
