@@ -121,6 +121,13 @@ namespace ThreeDChartsPlugin.Tests
             TrackBar state = Field<Panel>("PanelAggressors").Controls.OfType<TrackBar>().Single();
             state.Value = 1;
             Assert.Equal("-102.2", Cell("1710", "1930"));
+
+            // The reference scan has no Agg2_State values: its trackbar keeps 0..10 and moving it
+            // changes nothing.
+            Configure("Vic_RefRxAGC");
+            Tick("Agg2_State");
+            Click("generateChartButton_Click");
+            Field<Panel>("PanelAggressors").Controls.OfType<TrackBar>().Single().Value = 3;
         }
 
         [Fact]

@@ -1544,7 +1544,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             TrackBar obj = (TrackBar)sender;
             string selectedLabelValue = string.Empty;
 
-            if (obj != null && obj.Tag != null)
+            if (obj != null && obj.Tag != null && ((Tuple<Label, string[]>)obj.Tag).Item2 != null)
             {
                 Tuple<Label, string[]> labelDetails = (Tuple<Label, string[]>)obj.Tag;
                 Label label = labelDetails.Item1;
