@@ -86,6 +86,11 @@ namespace WindowsFormsApplication2.Tests
             Assert.True(Shows(pixels, 0, 0, 255), "line");
             Assert.True(Shows(pixels, 255, 0, 0), "points");
             Assert.True(Shows(pixels, 0, 255, 0), "histogram");
+
+            // A row of five fields ends the line; reading goes on at the next section.
+            pixels = Plot("-B", string.Format(Basic, "").Replace("2 10\n", "2 10 0 0 0\n"), "out");
+            Assert.True(Shows(pixels, 255, 0, 0), "points after the five-field row");
+            Assert.True(Shows(pixels, 0, 255, 0), "histogram after the five-field row");
         }
 
         [Fact]

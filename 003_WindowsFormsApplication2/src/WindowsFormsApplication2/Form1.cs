@@ -1490,7 +1490,7 @@ namespace WindowsFormsApplication2
             PlotState.Jammer_PolyLines = new List<Line>();
 
             // The loop runs until end of file. Each branch consumes lines and leaves the next
-            // section delimiter in Last_Delimiter.
+            // section delimiter in Last_Delimiter; a line that starts no section is skipped.
             while (!BsvReader.ReachedEndOfFile())
             {
                 // A "***" line that also matches "*** <number>" is a point-series header, not a
@@ -1571,6 +1571,8 @@ namespace WindowsFormsApplication2
                         PlotState.Annotations.Add(Annotation_Series.Annotation);
                     Last_Delimiter = Annotation_Series.Last_Delimiter;
                 }
+                else
+                    Last_Delimiter = BsvReader.ReadLine();
             } // -- end of while WHILE (!EoF)
             return true;
         } /*Process_Basic_Plot*/
