@@ -1870,9 +1870,9 @@ namespace WindowsFormsApplication2
                 Annotation tmp_Annotation = Plot_State.Annotations[Annotation_Index];
                 int Annotation_Line_Counter = 0;
 
-                // Every annotation uses the series name "Annotation". A second annotation would
-                // add a duplicate series name to chart1.
-                string seriesName = "Annotation";
+                // The first annotation's series is named "Annotation", later ones "Annotation 2",
+                // "Annotation 3" and so on, as chart1 needs distinct series names.
+                string seriesName = Annotation_Index == 0 ? "Annotation" : "Annotation " + (Annotation_Index + 1);
                 Series SeriesTemp = new Series();
                 SeriesTemp.Name = seriesName;
                 SeriesTemp.ChartType = SeriesChartType.Point;
