@@ -50,6 +50,7 @@ namespace WindowsFormsApplication2.Tests
             Assert.Equal("next line", reader.PeekLine());
             Assert.Equal(new[] { "next", "line" }, reader.ReadNextLine());
             Assert.Equal("next line", reader.LastLineRead());
+            Assert.Equal("last", reader.PeekLine());
             Assert.Equal("last", reader.ReadLine());
             Assert.True(reader.ReachedEndOfFile());
             Assert.Null(reader.ReadNextLine());
