@@ -121,6 +121,13 @@ namespace ThreeDChartsPlugin.Tests
             TrackBar state = Field<Panel>("PanelAggressors").Controls.OfType<TrackBar>().Single();
             state.Value = 1;
             Assert.Equal("-102.2", Cell("1710", "1930"));
+
+            // The reference scan has no Agg2_State values: its trackbar keeps 0..10 and moving it
+            // changes nothing.
+            Configure("Vic_RefRxAGC");
+            Tick("Agg2_State");
+            Click("generateChartButton_Click");
+            Field<Panel>("PanelAggressors").Controls.OfType<TrackBar>().Single().Value = 3;
         }
 
         [Fact]
@@ -210,12 +217,18 @@ namespace ThreeDChartsPlugin.Tests
         {
             Field<CheckBox>("cbEnableAutoPlot").Checked = false;
             Field<CheckBox>("cbOpenFolderAfterSave").Checked = true;
+            // The host reads and sets the open-folder state, here from the control's own thread.
+            bool open;
+            chart.GetAutoFolderOpenState(out open);
+            Assert.True(open);
 
             using (Chart3DPlugin next = new Chart3DPlugin())
             {
                 Assert.False(Field<CheckBox>("cbEnableAutoPlot", next).Checked);
                 Assert.True(Field<CheckBox>("cbOpenFolderAfterSave", next).Checked);
             }
+            chart.AutoFolderOpenState(false);
+            Assert.False(Field<CheckBox>("cbOpenFolderAfterSave").Checked);
             // With auto plot off, FinalizeDataLogging plots nothing.
             chart.AutoGenerateChart(log, null, null, true, true);
             Assert.Empty(Pngs(scratch));

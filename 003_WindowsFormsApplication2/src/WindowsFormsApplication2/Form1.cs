@@ -1490,7 +1490,7 @@ namespace WindowsFormsApplication2
             PlotState.Jammer_PolyLines = new List<Line>();
 
             // The loop runs until end of file. Each branch consumes lines and leaves the next
-            // section delimiter in Last_Delimiter.
+            // section delimiter in Last_Delimiter; a line that starts no section is skipped.
             while (!BsvReader.ReachedEndOfFile())
             {
                 // A "***" line that also matches "*** <number>" is a point-series header, not a
@@ -1571,6 +1571,8 @@ namespace WindowsFormsApplication2
                         PlotState.Annotations.Add(Annotation_Series.Annotation);
                     Last_Delimiter = Annotation_Series.Last_Delimiter;
                 }
+                else
+                    Last_Delimiter = BsvReader.ReadLine();
             } // -- end of while WHILE (!EoF)
             return true;
         } /*Process_Basic_Plot*/
@@ -1868,9 +1870,9 @@ namespace WindowsFormsApplication2
                 Annotation tmp_Annotation = Plot_State.Annotations[Annotation_Index];
                 int Annotation_Line_Counter = 0;
 
-                // Every annotation uses the series name "Annotation". A second annotation would
-                // add a duplicate series name to chart1.
-                string seriesName = "Annotation";
+                // The first annotation's series is named "Annotation", later ones "Annotation 2",
+                // "Annotation 3" and so on, as chart1 needs distinct series names.
+                string seriesName = Annotation_Index == 0 ? "Annotation" : "Annotation " + (Annotation_Index + 1);
                 Series SeriesTemp = new Series();
                 SeriesTemp.Name = seriesName;
                 SeriesTemp.ChartType = SeriesChartType.Point;

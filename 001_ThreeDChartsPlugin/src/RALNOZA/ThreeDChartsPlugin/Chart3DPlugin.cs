@@ -171,6 +171,8 @@ namespace RALNOZA.ThreeDChartsPlugin
                         retValue = true;
                 }));
             }
+            else
+                retValue = cbOpenFolderAfterSave.Checked;
             Enabled = retValue;
 
         }
@@ -184,6 +186,8 @@ namespace RALNOZA.ThreeDChartsPlugin
                     cbOpenFolderAfterSave.Checked = Enable;
                 }));
             }
+            else
+                cbOpenFolderAfterSave.Checked = Enable;
         }
 
         /// <summary>
@@ -1540,7 +1544,7 @@ namespace RALNOZA.ThreeDChartsPlugin
             TrackBar obj = (TrackBar)sender;
             string selectedLabelValue = string.Empty;
 
-            if (obj != null && obj.Tag != null)
+            if (obj != null && obj.Tag != null && ((Tuple<Label, string[]>)obj.Tag).Item2 != null)
             {
                 Tuple<Label, string[]> labelDetails = (Tuple<Label, string[]>)obj.Tag;
                 Label label = labelDetails.Item1;
