@@ -330,14 +330,14 @@ Partial Public Class Super2d3dGraph
 
 		If m_arrSeries IsNot Nothing Then
 			If m_GridBackgroundImage IsNot Nothing Then
-				' Alpha is scaled by the value / 100. For example, 30 draws the image at 30%
+				' Alpha is scaled by 1 - value / 100. For example, 30 draws the image at 70%
 				' opacity. A value of 0 or less draws the image unchanged.
 				If m_GridBackgroundImageTransparency > 0 Then
 					arrMatrix = New Single()() { _
 						New Single() {1, 0, 0, 0, 0}, _
 						New Single() {0, 1, 0, 0, 0}, _
 						New Single() {0, 0, 1, 0, 0}, _
-						New Single() {0, 0, 0, m_GridBackgroundImageTransparency / 100, 0}, _
+						New Single() {0, 0, 0, 1 - m_GridBackgroundImageTransparency / 100, 0}, _
 						New Single() {0, 0, 0, 0, 1}}
 					cmTransparency = New ColorMatrix(arrMatrix)
 					iaTransparency = New ImageAttributes

@@ -41,12 +41,12 @@ Partial Public Class Super2d3dGraph
             m_vcc = New ValueCaptionRenderer(_g, False, m_dblShowValuesMin, m_dblShowValuesMax)
             If Not m_GridBackgroundImage Is Nothing Then
                 If m_GridBackgroundImageTransparency > 0 Then
-                    ' The matrix scales only alpha. A value of 40 keeps 40% of each pixel's alpha,
-                    ' so larger values draw the image more opaque.
+                    ' The matrix scales only alpha. A value of 40 keeps 60% of each pixel's alpha,
+                    ' so larger values draw the image more transparent.
                     Dim ptsArray()() As Single = {New Single() {1, 0, 0, 0, 0}, _
                     New Single() {0, 1, 0, 0, 0}, _
                     New Single() {0, 0, 1, 0, 0}, _
-                    New Single() {0, 0, 0, m_GridBackgroundImageTransparency / 100, 0}, _
+                    New Single() {0, 0, 0, 1 - m_GridBackgroundImageTransparency / 100, 0}, _
                   New Single() {0, 0, 0, 0, 1}}
                     Dim clrMatrix As New ColorMatrix(ptsArray)
                     Dim imgAttributes As New ImageAttributes

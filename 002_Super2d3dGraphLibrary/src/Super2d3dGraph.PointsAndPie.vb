@@ -395,12 +395,12 @@ Partial Public Class Super2d3dGraph
                 Dim matTransparency As ColorMatrix
                 Dim iaTransparency As ImageAttributes
 
-                ' Only the alpha row is scaled. Because "/" is floating division, 40 gives 0.4, so
-                ' the value acts as an opacity percentage.
+                ' Only the alpha row is scaled. Because "/" is floating division, 40 gives 0.6, so
+                ' the value acts as a transparency percentage.
                 Dim l_expColorMatrix As Single()() = {New Single() {1, 0, 0, 0, 0}, _
                                    New Single() {0, 1, 0, 0, 0}, _
                                    New Single() {0, 0, 1, 0, 0}, _
-                                   New Single() {0, 0, 0, m_GridBackgroundImageTransparency / 100, 0}, _
+                                   New Single() {0, 0, 0, 1 - m_GridBackgroundImageTransparency / 100, 0}, _
                                    New Single() {0, 0, 0, 0, 1}}
                 matTransparency = New ColorMatrix(l_expColorMatrix)
                 iaTransparency = New ImageAttributes

@@ -223,7 +223,7 @@ Partial Public Class Super2d3dGraph
         If m_GridBackgroundImageTransparency > 0 Then
             Dim ia As New ImageAttributes
             Dim cm As New ColorMatrix
-            cm.Matrix33 = m_GridBackgroundImageTransparency / 100
+            cm.Matrix33 = 1 - m_GridBackgroundImageTransparency / 100
             ia.SetColorMatrix(cm, ColorMatrixFlag.Default, ColorAdjustType.Bitmap)
             _g.g.DrawImage(m_GridBackgroundImage, r, 0, 0, m_GridBackgroundImage.Width, m_GridBackgroundImage.Height, GraphicsUnit.Pixel, ia)
         Else

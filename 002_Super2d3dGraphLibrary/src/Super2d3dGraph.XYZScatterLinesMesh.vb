@@ -32,10 +32,10 @@ Partial Public Class Super2d3dGraph
                     Dim ptsArray()() As Single
 
                     ' Row four, column four of the matrix scales each pixel's alpha by
-                    ' m_GridBackgroundImageTransparency / 100. For example, 40 multiplies alpha by
-                    ' 0.4, and 100 leaves it unchanged. A value of 0 or below skips the matrix and
+                    ' 1 - m_GridBackgroundImageTransparency / 100. For example, 40 multiplies alpha by
+                    ' 0.6, and 100 makes it clear. A value of 0 or below skips the matrix and
                     ' draws the image as it is.
-                    ptsArray = New Single(4)() {New Single() {1, 0, 0, 0, 0}, New Single() {0, 1, 0, 0, 0}, New Single() {0, 0, 1, 0, 0}, New Single() {0, 0, 0, CType(m_GridBackgroundImageTransparency / 100, Single), 0}, New Single() {0, 0, 0, 0, 1}}
+                    ptsArray = New Single(4)() {New Single() {1, 0, 0, 0, 0}, New Single() {0, 1, 0, 0, 0}, New Single() {0, 0, 1, 0, 0}, New Single() {0, 0, 0, CType(1 - m_GridBackgroundImageTransparency / 100, Single), 0}, New Single() {0, 0, 0, 0, 1}}
 
 
                     objColorMatrix = New ColorMatrix(ptsArray)

@@ -72,6 +72,7 @@ Public Class ChartTests
     <InlineData(STYLE2D3D.STYLE2D_BAR)>
     <InlineData(STYLE2D3D.STYLE2D_HORIZONTAL_BAR)>
     <InlineData(STYLE2D3D.STYLE3D_COLUMN)>
+    <InlineData(STYLE2D3D.STYLE2D_RADAR)>
     Public Sub GridBackgroundImageShowsOverTheWalls(ByVal style As STYLE2D3D)
         Dim chart As Super2d3dGraph = Draw(style, Values(10.0, 30.0, 20.0, 40.0))
         chart.WallStyle = STYLEWALLS.STYLEWALLS_VISIBLE
@@ -81,6 +82,10 @@ Public Class ChartTests
         chart.GridBackgroundImage = image
         chart.RefreshChart()
         Assert.True(CountPixels(chart.Image, AddressOf IsBlue) > 1000)
+        ' At 90% transparency the image only tints what lies under it.
+        chart.GridBackgroundImageTransparency = 90
+        chart.RefreshChart()
+        Assert.True(CountPixels(chart.Image, AddressOf IsBlue) < 100)
     End Sub
 
     <Fact>
