@@ -37,7 +37,7 @@ Partial Public Class Super2d3dGraph
         lngLastSeries = UBound(m_arrSeries)
 
         ' Width of each bar
-        lngWidthValue = CLng((r.Width - m_sngSlantX) / (m_lngNumX - 1))
+        lngWidthValue = CLng((r.Width - m_sngSlantX) / Math.Max(m_lngNumX - 1, 1))
 
         m_DrawGrid3d_Start(r, lngWidthValue, False)
 

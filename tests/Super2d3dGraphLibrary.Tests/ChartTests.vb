@@ -89,6 +89,12 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub ThreeDLineOfOnePointDraws()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_LINE, Values(10.0))
+        Assert.Single(Captions(chart))
+    End Sub
+
+    <Fact>
     Public Sub ThreeDColumnLabelsStandUnderTheirColumns()
         Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_COLUMN, Values(10.0, 30.0, 20.0, 40.0))
         Dim svg As String = chart.CreateSVG(True)
