@@ -269,7 +269,7 @@ Partial Public Class Super2d3dGraph
                             End If
                             If dblValueTemp > m_GaugesMax(y) Then dblValueTemp = m_GaugesMax(y)
                         Case SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
-                            If dblValueTemp > m_GaugesMax(y) Then dblValueTemp = m_GaugesMax(y)
+                            If dblValueTemp > m_GaugesScaleMaximum(y) Then dblValueTemp = m_GaugesScaleMaximum(y)
 
                     End Select
 

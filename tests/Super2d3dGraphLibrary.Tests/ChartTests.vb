@@ -171,6 +171,12 @@ Public Class ChartTests
         chart = Draw(STYLE2D3D.STYLE2D_XY_LINE_DATETIME, sf.Series(0))
         chart.YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
         Assert.Equal(0.0, CDbl(Field(chart, "m_dblSeriesMinY")))
+        ' A min-zero gauge reaches its largest value below the gauge maximum.
+        chart = Draw(STYLE2D3D.STYLE2D_GAUGE, Values(10.0, 30.0, 20.0))
+        chart.GaugesScaleMode = New SCALEMODE() {SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO}
+        chart.GaugesScaleMaximum = New Single() {100}
+        chart.Series = New ArrayList() {Values(10.0, 30.0, 20.0)}
+        Assert.Equal(New Double() {30.0}, CType(Field(chart, "m_GaugesMax"), Double()))
     End Sub
 
     Private Shared Function Captions(ByVal chart As Super2d3dGraph) As ValueCaption()
