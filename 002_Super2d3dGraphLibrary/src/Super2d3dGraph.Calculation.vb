@@ -348,7 +348,7 @@ Partial Public Class Super2d3dGraph
 
                         For s = 1 To intSeriesCount
                             If m_arrSeries(s - 1)(i - 1) IsNot Nothing Then
-                                If s = 1 Or dblTmp < Math.Abs(m_arrSeries(s - 1)(i - 1)) Then
+                                If dblTmp = Double.MinValue Or Math.Abs(dblTmp) < Math.Abs(m_arrSeries(s - 1)(i - 1)) Then
                                     dblTmp = m_arrSeries(s - 1)(i - 1)
                                 End If
                             End If

@@ -179,6 +179,14 @@ Public Class ChartTests
         Assert.Equal(New Double() {30.0}, CType(Field(chart, "m_GaugesMax"), Double()))
     End Sub
 
+    <Fact>
+    Public Sub TopLineTakesTheLargestValueWhateverItsSign()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_BAR, Values(-50.0, 5.0), 2)
+        chart.Series = New ArrayList() {Values(-50.0, 5.0, Nothing), Values(20.0, -8.0, 3.0)}
+        chart.Calculation = CALCULATION.CALCULATION_TOP_LINE
+        Assert.Equal(New Double() {-50.0, -8.0, 3.0}, CType(Field(chart, "m_arrCalculation"), Double()))
+    End Sub
+
     Private Shared Function Captions(ByVal chart As Super2d3dGraph) As ValueCaption()
         Dim all As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
         Return all.Cast(Of ValueCaption)().ToArray()
