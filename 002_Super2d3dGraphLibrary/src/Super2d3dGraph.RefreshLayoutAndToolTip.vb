@@ -221,7 +221,7 @@ Partial Public Class Super2d3dGraph: Inherits System.Windows.Forms.UserControl
                         ' Top-centre moves the plot down by the legend height plus a 25 pt gap.
                         Case STYLEALIGNMENT.STYLEALIGNMENT_TOP_CENTER
                             'move the graphic rectangle down m_intLegendHeight
-                            rect = New Rectangle(rect.Left, rect.Top + Me.m_intLegendHeight + 25, rect.Width, rect.Height - Me.m_intLegendHeight)
+                            rect = New Rectangle(rect.Left, rect.Top + Me.m_intLegendHeight + 25, rect.Width, rect.Height - Me.m_intLegendHeight - 25)
                         Case STYLEALIGNMENT.STYLEALIGNMENT_BOTTOM_CENTER
                             'RECTLEG is to the bottom of rect
                             'rectLeg takes all of the old rect originally passed to

@@ -187,6 +187,16 @@ Public Class ChartTests
         Assert.Equal(New Double() {-50.0, -8.0, 3.0}, CType(Field(chart, "m_arrCalculation"), Double()))
     End Sub
 
+    <Fact>
+    Public Sub TopCentreLegendKeepsThePlotAboveTheBottom()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_BAR, Values(10.0, 30.0, 20.0))
+        Dim bottom As Integer = chart.ChartInnerRectangle.Bottom
+        chart.ShowLegend = True
+        chart.LegendAlignment = STYLEALIGNMENT.STYLEALIGNMENT_TOP_CENTER
+        chart.RefreshChart()
+        Assert.True(chart.ChartInnerRectangle.Bottom <= bottom, chart.ChartInnerRectangle.Bottom & " below " & bottom)
+    End Sub
+
     Private Shared Function Captions(ByVal chart As Super2d3dGraph) As ValueCaption()
         Dim all As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
         Return all.Cast(Of ValueCaption)().ToArray()
