@@ -362,7 +362,7 @@ Partial Public Class Super2d3dGraph
                                     ' Maps the caption's X pixel linearly onto the fixed date
                                     ' range. With Left 50 and Width 400, X = 250 gives the minimum
                                     ' plus half the range.
-                                    Dim dblDate As Single = (lngMinDate + (g.m_caption.X - Me.m_rectChart.Left) * lngDeltaDate / Me.m_rectChart.Width)
+                                    Dim dblDate As Double = (lngMinDate + CDbl(g.m_caption.X - Me.m_rectChart.Left) * lngDeltaDate / Me.m_rectChart.Width)
                                     Dim dat As Date = New Date(dblDate)
                                     Dim strDate As String = dat.ToString(Me.m_HotSpotDateTimeFormat)
                                     g.m_caption.Caption = strDate & ": " & g.m_caption.ValueNumeric.ToString(m_HotSpotNumericFormat)

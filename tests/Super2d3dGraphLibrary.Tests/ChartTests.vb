@@ -218,6 +218,27 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub HoverOnAFixedDateTimeScaleNamesTheDateUnderThePointer()
+        Dim sf As New SeriesFactory
+        sf.AddDateTimeValue(#1/1/2024#, 10) : sf.AddDateTimeValue(#1/5/2024#, 30) : sf.AddDateTimeValue(#1/9/2024#, 20)
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_XY_LINE_DATETIME, sf.Series(0))
+        chart.XAxisScaleMinimumDateTime = #1/1/2024#
+        chart.XAxisScaleMaximumDateTime = #1/10/2024#
+        chart.XAxisScaleMode = SCALEMODE.SCALEMODE_FIXED_DATETIME
+        chart.HotSpotDateTimeFormat = "yyyy-MM-dd HH:mm:ss"
+        chart.RefreshChart()
+        Dim vc As ValueCaption = Captions(chart)(1)
+        Dim e As New MouseEventArgs(MouseButtons.None, 0, CInt(vc.X_HotSpot), CInt(vc.Y_HotSpot), 0)
+        GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chart, New Object() {e})
+        ' The caption names the date at its own place on the scale.
+        Dim shown As ValueCaption = CType(Field(chart, "m_caption"), ValueCaption)
+        Dim r As Rectangle = chart.ChartInnerRectangle
+        Dim expected As Date = #1/1/2024#.AddDays(9 * (shown.X - r.Left) / r.Width)
+        Dim named As Date = Date.ParseExact(shown.Caption.Split(New String() {": "}, StringSplitOptions.None)(0), "yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+        Assert.InRange((named - expected).TotalSeconds, -1, 1)
+    End Sub
+
+    <Fact>
     Public Sub DoughnutCaptionsShowTheShareOfTheirOwnRing()
         Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_DOUGHNUT, Values(10.0, 30.0), 2)
         chart.Series = New ArrayList() {Values(10.0, 30.0), Values(1.0, 1.0)}
