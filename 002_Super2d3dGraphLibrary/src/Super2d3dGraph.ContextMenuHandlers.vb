@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.Security.Permissions
+Imports System.Globalization
 Imports Super2d3dGraphLibrary.Super2d3dGraphAPI
 Imports Super2d3dGraphLibrary.Properties
 #If Not OPENSOURCE Then
@@ -82,20 +83,21 @@ Partial Public Class Super2d3dGraph
         ' Any language other than LANG_ENGLISH gets the Spanish prompts. The same two-way split is
         ' used in every dialog below.
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for X-axis", XAxisScaleMinimum & "," & XAxisScaleMaximum)
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for X-axis", XAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & XAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
         Else
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo: -500,1500):", "Especificar escala para eje X", XAxisScaleMinimum & "," & XAxisScaleMaximum)
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo: -500,1500):", "Especificar escala para eje X", XAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & XAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
         End If
-        ' The only check is that a comma is present. "-500,1500" splits into "-500" and "1500".
-        ' Parts after the second are ignored. An empty or non-numeric part makes CSng throw,
-        ' because nothing catches the error here.
+        ' "-500,1500" splits into "-500" and "1500". Parts after the second are ignored. An
+        ' empty or non-numeric part leaves the scale unchanged.
         If strInput.IndexOf(",") >= 0 Then
             Dim strParts() As String
             strParts = strInput.Split(","c)
-            ' CSng follows the current culture, unlike Val, so the decimal separator the user
-            ' types must match the system settings.
-            XAxisScaleMinimum = CSng(strParts(0))
-            XAxisScaleMaximum = CSng(strParts(1))
+            ' The limits are shown and read with a period as the decimal point whatever the
+            ' culture, so the comma only separates them.
+            Dim sngMinimum, sngMaximum As Single
+            If Not Single.TryParse(strParts(0), NumberStyles.Float, CultureInfo.InvariantCulture, sngMinimum) OrElse Not Single.TryParse(strParts(1), NumberStyles.Float, CultureInfo.InvariantCulture, sngMaximum) Then Exit Sub
+            XAxisScaleMinimum = sngMinimum
+            XAxisScaleMaximum = sngMaximum
             ' The mode is switched to fixed only after both limits are assigned, so the fixed
             ' scale uses the range just entered.
             XAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
@@ -128,15 +130,17 @@ Partial Public Class Super2d3dGraph
     Private Sub ContextMenu_YAxisScaleFixed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strInput As String
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Y-axis", YAxisScaleMinimum & "," & YAxisScaleMaximum)
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Y-axis", YAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & YAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
         Else
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Y", YAxisScaleMinimum & "," & YAxisScaleMaximum)
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Y", YAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & YAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
         End If
         If strInput.IndexOf(",") >= 0 Then
             Dim strParts() As String
             strParts = strInput.Split(","c)
-            YAxisScaleMinimum = CSng(strParts(0))
-            YAxisScaleMaximum = CSng(strParts(1))
+            Dim sngMinimum, sngMaximum As Single
+            If Not Single.TryParse(strParts(0), NumberStyles.Float, CultureInfo.InvariantCulture, sngMinimum) OrElse Not Single.TryParse(strParts(1), NumberStyles.Float, CultureInfo.InvariantCulture, sngMaximum) Then Exit Sub
+            YAxisScaleMinimum = sngMinimum
+            YAxisScaleMaximum = sngMaximum
             YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
             If Not m_blnAutoRefresh Then
                 m_RefreshGraph(True)
@@ -147,15 +151,17 @@ Partial Public Class Super2d3dGraph
     Private Sub ContextMenu_ZAxisScaleFixed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strInput As String
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Z-axis", ZAxisScaleMinimum & "," & ZAxisScaleMaximum)
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Z-axis", ZAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & ZAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
         Else
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Z", ZAxisScaleMinimum & "," & ZAxisScaleMaximum)
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Z", ZAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & ZAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
         End If
         If strInput.IndexOf(",") >= 0 Then
             Dim strParts() As String
             strParts = strInput.Split(","c)
-            ZAxisScaleMinimum = CSng(strParts(0))
-            ZAxisScaleMaximum = CSng(strParts(1))
+            Dim sngMinimum, sngMaximum As Single
+            If Not Single.TryParse(strParts(0), NumberStyles.Float, CultureInfo.InvariantCulture, sngMinimum) OrElse Not Single.TryParse(strParts(1), NumberStyles.Float, CultureInfo.InvariantCulture, sngMaximum) Then Exit Sub
+            ZAxisScaleMinimum = sngMinimum
+            ZAxisScaleMaximum = sngMaximum
             ZAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
             If Not m_blnAutoRefresh Then
                 m_RefreshGraph(True)

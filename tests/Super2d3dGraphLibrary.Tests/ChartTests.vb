@@ -197,6 +197,46 @@ Public Class ChartTests
         Assert.True(chart.ChartInnerRectangle.Bottom <= bottom, chart.ChartInnerRectangle.Bottom & " below " & bottom)
     End Sub
 
+    ''' <summary>Clicks a menu entry and answers its dialog with the text, or with its default text when Nothing.</summary>
+    Private Shared Sub Answer(ByVal entry As MenuItem, ByVal text As String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.AcceptButton IsNot Nothing)
+                                   If dialog Is Nothing Then Return
+                                   timer.Stop()
+                                   If text IsNot Nothing Then dialog.Controls.OfType(Of TextBox)().First().Text = text
+                                   dialog.AcceptButton.PerformClick()
+                               End Sub
+        timer.Start()
+        entry.PerformClick()
+        timer.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ScaleDialogsReadBackTheirDefaultAndIgnoreBadInput()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_BAR, Values(10.0, 30.0, 20.0))
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            For Each axis As String In {"X", "Y", "Z"}
+                CallByName(chart, axis & "AxisScaleMinimum", CallType.Let, -0.5!)
+                CallByName(chart, axis & "AxisScaleMaximum", CallType.Let, 1.5!)
+                ' Taken as offered, the text gives the same limits, also where the decimal separator is a comma.
+                Answer(Entry(chart.ContextMenu, "Scales", axis & " axis fixed..."), Nothing)
+                Assert.Equal(-0.5!, CSng(CallByName(chart, axis & "AxisScaleMinimum", CallType.Get)))
+                Assert.Equal(1.5!, CSng(CallByName(chart, axis & "AxisScaleMaximum", CallType.Get)))
+                ' Text that is not two numbers leaves the limits as they were.
+                For Each text As String In {"abc,10", ",10", "5,"}
+                    Answer(Entry(chart.ContextMenu, "Scales", axis & " axis fixed..."), text)
+                    Assert.Equal(-0.5!, CSng(CallByName(chart, axis & "AxisScaleMinimum", CallType.Get)))
+                    Assert.Equal(1.5!, CSng(CallByName(chart, axis & "AxisScaleMaximum", CallType.Get)))
+                Next
+            Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     Private Shared Function Captions(ByVal chart As Super2d3dGraph) As ValueCaption()
         Dim all As Collection = CType(Field(chart, "m_vcc"), ValueCaptionRenderer).ValueCaptions
         Return all.Cast(Of ValueCaption)().ToArray()
