@@ -330,16 +330,15 @@ Partial Public Class Super2d3dGraph
         Select Case m_CalculationStyle
             Case CALCULATION.CALCULATION_TOP_LINE, CALCULATION.CALCULATION_TOP_SPLINE
                 For i = 1 To intPointCount
-                    ' Double.MinValue means no series has given a value yet. For array points the
-                    ' first present series sets it, and after that the largest absolute value
-                    ' wins.
+                    ' Double.MinValue means no series has given a value yet. The first present
+                    ' series sets it, and after that the largest absolute value wins.
                     dblTmp = Double.MinValue
                     If IsArray(m_arrSeries(0)(i - 1)) = True Then
                         'Es un array
                         For s = 1 To intSeriesCount
                             ' For array points the last element is the plotted value.
                             If m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1))) IsNot Nothing Then
-                                If s = 1 Or Math.Abs(dblTmp) < Math.Abs(m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1)))) Then
+                                If dblTmp = Double.MinValue Or Math.Abs(dblTmp) < Math.Abs(m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1)))) Then
                                     dblTmp = m_arrSeries(s - 1)(i - 1)(UBound(m_arrSeries(s - 1)(i - 1)))
                                 End If
                             End If

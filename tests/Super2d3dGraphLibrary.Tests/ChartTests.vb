@@ -185,6 +185,9 @@ Public Class ChartTests
         chart.Series = New ArrayList() {Values(-50.0, 5.0, Nothing), Values(20.0, -8.0, 3.0)}
         chart.Calculation = CALCULATION.CALCULATION_TOP_LINE
         Assert.Equal(New Double() {-50.0, -8.0, 3.0}, CType(Field(chart, "m_arrCalculation"), Double()))
+        ' Array points plot their last element, which a series may leave out.
+        chart.Series = New ArrayList() {New ArrayList(New Object() {New Object() {1.0, Nothing}}), New ArrayList(New Object() {New Object() {1.0, -7.0}})}
+        Assert.Equal(New Double() {-7.0}, CType(Field(chart, "m_arrCalculation"), Double()))
     End Sub
 
     <Fact>
