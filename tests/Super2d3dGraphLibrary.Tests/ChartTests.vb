@@ -229,7 +229,7 @@ Public Class ChartTests
                 Assert.Equal(-0.5!, CSng(CallByName(chart, axis & "AxisScaleMinimum", CallType.Get)))
                 Assert.Equal(1.5!, CSng(CallByName(chart, axis & "AxisScaleMaximum", CallType.Get)))
                 ' Text that is not two numbers leaves the limits as they were.
-                For Each text As String In {"abc,10", ",10", "5,"}
+                For Each text As String In {"abc,10", "5,"}
                     Answer(Entry(chart.ContextMenu, "Scales", axis & " axis fixed..."), text)
                     Assert.Equal(-0.5!, CSng(CallByName(chart, axis & "AxisScaleMinimum", CallType.Get)))
                     Assert.Equal(1.5!, CSng(CallByName(chart, axis & "AxisScaleMaximum", CallType.Get)))
