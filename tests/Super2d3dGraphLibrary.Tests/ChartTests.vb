@@ -72,6 +72,7 @@ Public Class ChartTests
     <InlineData(STYLE2D3D.STYLE2D_BAR)>
     <InlineData(STYLE2D3D.STYLE2D_HORIZONTAL_BAR)>
     <InlineData(STYLE2D3D.STYLE3D_COLUMN)>
+    <InlineData(STYLE2D3D.STYLE2D_RADAR)>
     Public Sub GridBackgroundImageShowsOverTheWalls(ByVal style As STYLE2D3D)
         Dim chart As Super2d3dGraph = Draw(style, Values(10.0, 30.0, 20.0, 40.0))
         chart.WallStyle = STYLEWALLS.STYLEWALLS_VISIBLE
@@ -81,6 +82,16 @@ Public Class ChartTests
         chart.GridBackgroundImage = image
         chart.RefreshChart()
         Assert.True(CountPixels(chart.Image, AddressOf IsBlue) > 1000)
+        ' At 90% transparency the image only tints what lies under it.
+        chart.GridBackgroundImageTransparency = 90
+        chart.RefreshChart()
+        Assert.True(CountPixels(chart.Image, AddressOf IsBlue) < 100)
+    End Sub
+
+    <Fact>
+    Public Sub ThreeDLineOfOnePointDraws()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE3D_LINE, Values(10.0))
+        Assert.Single(Captions(chart))
     End Sub
 
     <Fact>
@@ -160,6 +171,73 @@ Public Class ChartTests
         chart = Draw(STYLE2D3D.STYLE2D_XY_LINE_DATETIME, sf.Series(0))
         chart.YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
         Assert.Equal(0.0, CDbl(Field(chart, "m_dblSeriesMinY")))
+        ' A min-zero gauge reaches its largest value below the gauge maximum.
+        chart = Draw(STYLE2D3D.STYLE2D_GAUGE, Values(10.0, 30.0, 20.0))
+        chart.GaugesScaleMode = New SCALEMODE() {SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO}
+        chart.GaugesScaleMaximum = New Single() {100}
+        chart.Series = New ArrayList() {Values(10.0, 30.0, 20.0)}
+        Assert.Equal(New Double() {30.0}, CType(Field(chart, "m_GaugesMax"), Double()))
+    End Sub
+
+    <Fact>
+    Public Sub TopLineTakesTheLargestValueWhateverItsSign()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_BAR, Values(-50.0, 5.0), 2)
+        chart.Series = New ArrayList() {Values(-50.0, 5.0, Nothing), Values(20.0, -8.0, 3.0)}
+        chart.Calculation = CALCULATION.CALCULATION_TOP_LINE
+        Assert.Equal(New Double() {-50.0, -8.0, 3.0}, CType(Field(chart, "m_arrCalculation"), Double()))
+        ' Array points plot their last element, which a series may leave out.
+        chart.Series = New ArrayList() {New ArrayList(New Object() {New Object() {1.0, Nothing}}), New ArrayList(New Object() {New Object() {1.0, -7.0}})}
+        Assert.Equal(New Double() {-7.0}, CType(Field(chart, "m_arrCalculation"), Double()))
+    End Sub
+
+    <Fact>
+    Public Sub TopCentreLegendKeepsThePlotAboveTheBottom()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_BAR, Values(10.0, 30.0, 20.0))
+        Dim bottom As Integer = chart.ChartInnerRectangle.Bottom
+        chart.ShowLegend = True
+        chart.LegendAlignment = STYLEALIGNMENT.STYLEALIGNMENT_TOP_CENTER
+        chart.RefreshChart()
+        Assert.True(chart.ChartInnerRectangle.Bottom <= bottom, chart.ChartInnerRectangle.Bottom & " below " & bottom)
+    End Sub
+
+    ''' <summary>Clicks a menu entry and answers its dialog with the text, or with its default text when Nothing.</summary>
+    Private Shared Sub Answer(ByVal entry As MenuItem, ByVal text As String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.AcceptButton IsNot Nothing)
+                                   If dialog Is Nothing Then Return
+                                   timer.Stop()
+                                   If text IsNot Nothing Then dialog.Controls.OfType(Of TextBox)().First().Text = text
+                                   dialog.AcceptButton.PerformClick()
+                               End Sub
+        timer.Start()
+        entry.PerformClick()
+        timer.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ScaleDialogsReadBackTheirDefaultAndIgnoreBadInput()
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_BAR, Values(10.0, 30.0, 20.0))
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            For Each axis As String In {"X", "Y", "Z"}
+                CallByName(chart, axis & "AxisScaleMinimum", CallType.Let, -0.5!)
+                CallByName(chart, axis & "AxisScaleMaximum", CallType.Let, 1.5!)
+                ' Taken as offered, the text gives the same limits, also where the decimal separator is a comma.
+                Answer(Entry(chart.ContextMenu, "Scales", axis & " axis fixed..."), Nothing)
+                Assert.Equal(-0.5!, CSng(CallByName(chart, axis & "AxisScaleMinimum", CallType.Get)))
+                Assert.Equal(1.5!, CSng(CallByName(chart, axis & "AxisScaleMaximum", CallType.Get)))
+                ' Text that is not two numbers leaves the limits as they were.
+                For Each text As String In {"abc,10", "5,"}
+                    Answer(Entry(chart.ContextMenu, "Scales", axis & " axis fixed..."), text)
+                    Assert.Equal(-0.5!, CSng(CallByName(chart, axis & "AxisScaleMinimum", CallType.Get)))
+                    Assert.Equal(1.5!, CSng(CallByName(chart, axis & "AxisScaleMaximum", CallType.Get)))
+                Next
+            Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     Private Shared Function Captions(ByVal chart As Super2d3dGraph) As ValueCaption()
@@ -180,6 +258,27 @@ Public Class ChartTests
         Dim byX As ValueCaption() = Captions(chart).OrderBy(Function(c) c.X_HotSpot).ToArray()
         Assert.True(byX(1).Y < byX(1).Y_HotSpot)
         Assert.True(byX(3).Y > byX(3).Y_HotSpot)
+    End Sub
+
+    <Fact>
+    Public Sub HoverOnAFixedDateTimeScaleNamesTheDateUnderThePointer()
+        Dim sf As New SeriesFactory
+        sf.AddDateTimeValue(#1/1/2024#, 10) : sf.AddDateTimeValue(#1/5/2024#, 30) : sf.AddDateTimeValue(#1/9/2024#, 20)
+        Dim chart As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_XY_LINE_DATETIME, sf.Series(0))
+        chart.XAxisScaleMinimumDateTime = #1/1/2024#
+        chart.XAxisScaleMaximumDateTime = #1/10/2024#
+        chart.XAxisScaleMode = SCALEMODE.SCALEMODE_FIXED_DATETIME
+        chart.HotSpotDateTimeFormat = "yyyy-MM-dd HH:mm:ss"
+        chart.RefreshChart()
+        Dim vc As ValueCaption = Captions(chart)(1)
+        Dim e As New MouseEventArgs(MouseButtons.None, 0, CInt(vc.X_HotSpot), CInt(vc.Y_HotSpot), 0)
+        GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(chart, New Object() {e})
+        ' The caption names the date at its own place on the scale.
+        Dim shown As ValueCaption = CType(Field(chart, "m_caption"), ValueCaption)
+        Dim r As Rectangle = chart.ChartInnerRectangle
+        Dim expected As Date = #1/1/2024#.AddDays(9 * (shown.X - r.Left) / r.Width)
+        Dim named As Date = Date.ParseExact(shown.Caption.Split(New String() {": "}, StringSplitOptions.None)(0), "yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+        Assert.InRange((named - expected).TotalSeconds, -1, 1)
     End Sub
 
     <Fact>
