@@ -165,7 +165,7 @@ Public Class SettingsFactory
       Select Case type.Name
         Case "Pen"
           pen = CType(obj, Pen)
-          s = s & " type=""" & type.Name & """ color=""" & pen.Color.ToArgb & """ width=""" & pen.Width.ToString(Globalization.CultureInfo.InvariantCulture) & """"
+          s = s & " type=""" & type.Name & """ color=""" & pen.Color.ToArgb & """ width=""" & m_WriteNumber(pen.Width) & """"
           code = code & "" & newKW & " Pen(Color.FromArgb(" & pen.Color.ToArgb & "), " & m_WriteNumber(pen.Width) & "F)"
 
         Case "Font"
