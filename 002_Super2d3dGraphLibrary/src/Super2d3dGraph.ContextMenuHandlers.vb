@@ -78,6 +78,14 @@ Partial Public Class Super2d3dGraph
         End If
     End Sub
 
+    ''' <summary>
+    ''' Reads the first two parts of a scale dialog's answer with a period as the decimal point
+    ''' whatever the culture. False when either part is not a number.
+    ''' </summary>
+    Private Shared Function m_TryReadScaleLimits(ByVal strParts() As String, ByRef sngMinimum As Single, ByRef sngMaximum As Single) As Boolean
+        Return Single.TryParse(strParts(0), NumberStyles.Float, CultureInfo.InvariantCulture, sngMinimum) AndAlso Single.TryParse(strParts(1), NumberStyles.Float, CultureInfo.InvariantCulture, sngMaximum)
+    End Function
+
     Private Sub ContextMenu_XAxisScaleFixed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strInput As String
         ' Any language other than LANG_ENGLISH gets the Spanish prompts. The same two-way split is
@@ -95,7 +103,7 @@ Partial Public Class Super2d3dGraph
             ' The limits are shown and read with a period as the decimal point whatever the
             ' culture, so the comma only separates them.
             Dim sngMinimum, sngMaximum As Single
-            If Not Single.TryParse(strParts(0), NumberStyles.Float, CultureInfo.InvariantCulture, sngMinimum) OrElse Not Single.TryParse(strParts(1), NumberStyles.Float, CultureInfo.InvariantCulture, sngMaximum) Then Exit Sub
+            If Not m_TryReadScaleLimits(strParts, sngMinimum, sngMaximum) Then Exit Sub
             XAxisScaleMinimum = sngMinimum
             XAxisScaleMaximum = sngMaximum
             ' The mode is switched to fixed only after both limits are assigned, so the fixed
@@ -138,7 +146,7 @@ Partial Public Class Super2d3dGraph
             Dim strParts() As String
             strParts = strInput.Split(","c)
             Dim sngMinimum, sngMaximum As Single
-            If Not Single.TryParse(strParts(0), NumberStyles.Float, CultureInfo.InvariantCulture, sngMinimum) OrElse Not Single.TryParse(strParts(1), NumberStyles.Float, CultureInfo.InvariantCulture, sngMaximum) Then Exit Sub
+            If Not m_TryReadScaleLimits(strParts, sngMinimum, sngMaximum) Then Exit Sub
             YAxisScaleMinimum = sngMinimum
             YAxisScaleMaximum = sngMaximum
             YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
@@ -159,7 +167,7 @@ Partial Public Class Super2d3dGraph
             Dim strParts() As String
             strParts = strInput.Split(","c)
             Dim sngMinimum, sngMaximum As Single
-            If Not Single.TryParse(strParts(0), NumberStyles.Float, CultureInfo.InvariantCulture, sngMinimum) OrElse Not Single.TryParse(strParts(1), NumberStyles.Float, CultureInfo.InvariantCulture, sngMaximum) Then Exit Sub
+            If Not m_TryReadScaleLimits(strParts, sngMinimum, sngMaximum) Then Exit Sub
             ZAxisScaleMinimum = sngMinimum
             ZAxisScaleMaximum = sngMaximum
             ZAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
