@@ -280,8 +280,7 @@ Partial Public Class Super2d3dGraph
                         ' slot and the items after it move one slot to the left.
                         seriesDelta = seriesDelta + X2
                     Catch ex As Exception
-                        ' Each failing item shows its own message box during drawing.
-                        MessageBox.Show(ex.ToString)
+                        ' The failing item is skipped and drawing goes on.
                     End Try
 
                 Next
@@ -359,7 +358,7 @@ Partial Public Class Super2d3dGraph
                     X = X + 1
                     seriesDelta = seriesDelta + X2
                 Catch ex As Exception
-                    MessageBox.Show(ex.ToString)
+                    ' The failing item is skipped and drawing goes on.
                 End Try
 
             Next
@@ -448,7 +447,7 @@ Partial Public Class Super2d3dGraph
                     X = X + 1
                     seriesDelta = seriesDelta + X2
                 Catch ex As Exception
-                    MessageBox.Show(ex.ToString)
+                    ' The failing item is skipped and drawing goes on.
                 End Try
 
             Next

@@ -124,7 +124,7 @@ Partial Public Class Super2d3dGraph
                     'increment item
                     iPie += 1
                 Catch ex As Exception
-                    MessageBox.Show(ex.ToString)
+                    ' The failing item is skipped and drawing goes on.
                 End Try
 
             Next

@@ -248,7 +248,7 @@ Partial Public Class Super2d3dGraph
                 Catch ex As Exception
                     ' On an exception the previous corners and nCount2 are not updated, so the
                     ' next quad joins to the last point that succeeded.
-                    MessageBox.Show(ex.ToString)
+                    ' The failing item is skipped and drawing goes on.
                 End Try
 
             End While
@@ -389,7 +389,7 @@ Partial Public Class Super2d3dGraph
                 nPoint += 1
 
             Catch ex As Exception
-                MessageBox.Show(ex.ToString)
+                ' The failing item is skipped and drawing goes on.
             End Try
 
         End While

@@ -115,7 +115,18 @@ Public Class ChartTests
         Assert.True(GreenPixels(Draw(STYLE2D3D.STYLE2D_BUBBLE, sf.Series(0))) > 100)
         sf = New SeriesFactory
         sf.AddHighLowOpenClose(40, 5, 10, 30) : sf.AddHighLowOpenClose(50, 15, 45, 20)
-        Assert.True(GreenPixels(Draw(STYLE2D3D.STYLE2D_CANDLESTICK, sf.Series(0))) > 100)
+        Dim candles As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_CANDLESTICK, sf.Series(0))
+        Assert.True(GreenPixels(candles) > 100)
+        ' A three-value item among the candles is skipped; a message box would stop this draw.
+        Dim mixed As New ArrayList(sf.Series(0))
+        mixed.Insert(0, New Double() {40, 5, 10})
+        Dim painter As New Threading.Thread(Sub()
+                                                candles.ShowDataTable = False
+                                                candles.Series = New ArrayList() {mixed}
+                                                candles.RefreshChart()
+                                            End Sub) With {.IsBackground = True}
+        painter.Start()
+        Assert.True(painter.Join(30000) AndAlso GreenPixels(candles) > 100)
         sf = New SeriesFactory
         sf.AddTask(#1/1/2024#, #1/9/2024#, 0.4) : sf.AddTask(#1/5/2024#, #1/20/2024#, 0.8)
         Dim gantt As Super2d3dGraph = Draw(STYLE2D3D.STYLE2D_GANTT, sf.Series(0))
