@@ -79,6 +79,14 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     ''' <summary>
+    ''' The text a scale dialog offers: both limits with a period as the decimal point,
+    ''' separated by a comma, as m_TryReadScaleLimits reads them.
+    ''' </summary>
+    Private Shared Function m_WriteScaleLimits(ByVal sngMinimum As Single, ByVal sngMaximum As Single) As String
+        Return sngMinimum.ToString(CultureInfo.InvariantCulture) & "," & sngMaximum.ToString(CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
     ''' Reads the first two parts of a scale dialog's answer with a period as the decimal point
     ''' whatever the culture. False when either part is not a number.
     ''' </summary>
@@ -91,9 +99,9 @@ Partial Public Class Super2d3dGraph
         ' Any language other than LANG_ENGLISH gets the Spanish prompts. The same two-way split is
         ' used in every dialog below.
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for X-axis", XAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & XAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for X-axis", m_WriteScaleLimits(XAxisScaleMinimum, XAxisScaleMaximum))
         Else
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo: -500,1500):", "Especificar escala para eje X", XAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & XAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo: -500,1500):", "Especificar escala para eje X", m_WriteScaleLimits(XAxisScaleMinimum, XAxisScaleMaximum))
         End If
         ' "-500,1500" splits into "-500" and "1500". Parts after the second are ignored. An
         ' empty or non-numeric part leaves the scale unchanged.
@@ -138,9 +146,9 @@ Partial Public Class Super2d3dGraph
     Private Sub ContextMenu_YAxisScaleFixed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strInput As String
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Y-axis", YAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & YAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Y-axis", m_WriteScaleLimits(YAxisScaleMinimum, YAxisScaleMaximum))
         Else
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Y", YAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & YAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Y", m_WriteScaleLimits(YAxisScaleMinimum, YAxisScaleMaximum))
         End If
         If strInput.IndexOf(",") >= 0 Then
             Dim strParts() As String
@@ -159,9 +167,9 @@ Partial Public Class Super2d3dGraph
     Private Sub ContextMenu_ZAxisScaleFixed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strInput As String
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Z-axis", ZAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & ZAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Z-axis", m_WriteScaleLimits(ZAxisScaleMinimum, ZAxisScaleMaximum))
         Else
-            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Z", ZAxisScaleMinimum.ToString(CultureInfo.InvariantCulture) & "," & ZAxisScaleMaximum.ToString(CultureInfo.InvariantCulture))
+            strInput = MyInputBox.InputBox2(m_BultInDialogLanguage, "Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Z", m_WriteScaleLimits(ZAxisScaleMinimum, ZAxisScaleMaximum))
         End If
         If strInput.IndexOf(",") >= 0 Then
             Dim strParts() As String
